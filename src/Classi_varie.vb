@@ -1,0 +1,275 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' BindingList that can sort on any bound property and later return to the order it had before the
+''' first sort.
+''' </summary>
+Public Class MyBindingList(Of T)
+    Inherits BindingList(Of T)
+    Private m_SortProperty As PropertyDescriptor = Nothing
+    Private m_SortDirection As ListSortDirection = ListSortDirection.Ascending
+    Private m_IsSorted As Boolean
+    Private m_OriginalCollection As New List(Of T)
+
+    Public Sub New()
+
+    End Sub
+
+    Protected Overrides ReadOnly Property SupportsSortingCore() As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    Protected Overrides ReadOnly Property IsSortedCore() As Boolean
+        Get
+            Return m_IsSorted
+        End Get
+    End Property
+
+    Protected Overrides ReadOnly Property SortDirectionCore() As ListSortDirection
+        Get
+            Return m_SortDirection
+        End Get
+    End Property
+
+    Protected Overrides ReadOnly Property SortPropertyCore() As PropertyDescriptor
+        Get
+            Return m_SortProperty
+        End Get
+    End Property
+
+    Protected Overrides Sub ApplySortCore(ByVal prop As System.ComponentModel.PropertyDescriptor, _
+                                          ByVal direction As System.ComponentModel.ListSortDirection)
+        m_SortDirection = direction
+        m_SortProperty = prop
+        'save the original collection order unsorted
+        'so that we can restore it on remove sort
+        If m_OriginalCollection.Count = 0 Then
+            ' Runs only while no snapshot exists, so a second sort on another column still
+            ' restores the order from before the first sort.
+            m_OriginalCollection.AddRange(Me)
+        End If
+        ' Items is a List(Of T) unless another list is passed to the base constructor, which the
+        ' parameterless New here never does. Sort reorders that list in place and raises no
+        ' per-item events.
+        Dim items As List(Of T) = DirectCast(Me.Items, List(Of T))
+        'exit if nothing to sort
+        If IsNothing(items) Then Exit Sub
+        Dim pcomp As New SortComparer(Of T)(prop, direction)
+        items.Sort(pcomp)
+        m_IsSorted = True
+        ' The in-place Sort raised nothing, so this Reset with index -1 is what makes bound grids
+        ' reread every row.
+        Me.OnListChanged(New ListChangedEventArgs(ListChangedType.Reset, -1))
+    End Sub
+
+    Private Class SortComparer(Of CustomType)
+        Implements IComparer(Of CustomType)
+        Private m_PropDesc As PropertyDescriptor
+        Private m_Direction As ListSortDirection
+        Public Sub New(ByVal propDesc As PropertyDescriptor, _
+                    ByVal direction As ListSortDirection)
+            m_PropDesc = propDesc
+            m_Direction = direction
+        End Sub
+        Public Function Compare(ByVal x As CustomType, _
+                               ByVal y As CustomType) As Integer _
+                               Implements IComparer(Of CustomType).Compare
+            Dim xValue As Object = m_PropDesc.GetValue(x)
+            Dim yValue As Object = m_PropDesc.GetValue(y)
+            Return CompareValues(xValue, yValue, m_Direction)
+        End Function
+        Private Function CompareValues(ByVal xValue As Object, _
+                                      ByVal yValue As Object, _
+                                      ByVal direction As ListSortDirection) _
+                                      As Integer
+            Dim retValue As Integer
+            ' When only y is comparable, its result is negated so the sign still means x against
+            ' y: y.CompareTo(x) = 1 becomes -1. Values that are neither comparable nor equal are
+            ' compared as text.
+            If TypeOf xValue Is IComparable Then
+                retValue = DirectCast(xValue, IComparable).CompareTo(yValue)
+            ElseIf TypeOf yValue Is IComparable Then
+                retValue = -DirectCast(yValue, IComparable).CompareTo(xValue)
+            ElseIf xValue.Equals(yValue) Then
+                retValue = 0
+            Else
+                retValue = xValue.ToString().CompareTo(yValue.ToString())
+            End If
+            ' Descending only flips the sign of the ascending result.
+            If direction = ListSortDirection.Ascending Then
+                Return retValue
+            Else
+                Return retValue * -1
+            End If
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' Clear and each Add raise ListChanged on the list. The snapshot is emptied afterwards so the
+    ''' next sort takes a fresh one.
+    ''' </summary>
+    Public Sub RemoveSortCore()
+        If m_IsSorted Then
+            Me.Clear()
+            For Each item As T In m_OriginalCollection
+                Me.Add(item)
+            Next
+            m_OriginalCollection.Clear()
+            m_SortProperty = Nothing
+            m_IsSorted = False
+        End If
+    End Sub
+End Class
+
+Public Class MyTextBoxColumn
+    Inherits DataGridViewTextBoxColumn
+    ' definition of the cell that is used when the CellTemplate
+    ' or initialization of new rows are used
+    Public Sub New()
+        Me.CellTemplate = New MyTextBoxCell
+    End Sub
+    Public Overrides Property CellTemplate() As DataGridViewCell
+        Get
+            Return MyBase.CellTemplate
+        End Get
+        Set(ByVal value As DataGridViewCell)
+            ' The check accepts Nothing, MyTextBoxCell or any of its base types; a class derived
+            ' from MyTextBoxCell is rejected.
+            If value IsNot Nothing AndAlso Not value.GetType().IsAssignableFrom(GetType(MyTextBoxCell)) Then
+                Throw New InvalidCastException("In MyTextBoxColumn.CellTemplate() must be a MyTextBoxCell")
+            End If
+            MyBase.CellTemplate = value
+        End Set
+    End Property
+
+End Class
+Public Class MyTextBoxCell
+    Inherits DataGridViewTextBoxCell
+    ' definition of the Editing Control (TextBox) that is associated to the cell
+    Public Sub New()
+    End Sub
+    Public Overrides ReadOnly Property EditType() As System.Type
+        Get
+            Return GetType(MyTextBoxEditingControl)
+        End Get
+    End Property
+
+End Class
+Class MyTextBoxEditingControl
+    Inherits DataGridViewTextBoxEditingControl
+    Public Sub New()
+
+    End Sub
+    ''' <summary>
+    ''' Enter becomes a queued Tab, so focus moves to the next cell rather than the row below.
+    ''' Returning True stops the grid from processing Enter itself.
+    ''' </summary>
+    Public Overrides Function EditingControlWantsInputKey(ByVal key As System.Windows.Forms.Keys, ByVal dataGridViewWantsInputKey As Boolean) As Boolean
+        Select Case key
+            Case (Keys.Enter)
+                SendKeys.Send("{TAB}")
+                Return True
+            Case Else
+                Return MyBase.EditingControlWantsInputKey(key, dataGridViewWantsInputKey)
+        End Select
+    End Function
+End Class
+
+Public Class MyComboBoxColumn
+    Inherits DataGridViewComboBoxColumn
+    ' definition of the cell that is used when a new empty row is shown
+    ' or when the CellTemplate is initialized
+    Public Sub New()
+        Me.CellTemplate = New MyComboBoxCell
+    End Sub
+    Public Overrides Property CellTemplate() As DataGridViewCell
+        Get
+            Return MyBase.CellTemplate
+        End Get
+        Set(ByVal value As DataGridViewCell)
+            If value IsNot Nothing AndAlso Not value.GetType().IsAssignableFrom(GetType(MyComboBoxCell)) Then
+                Throw New InvalidCastException("In MyComboBoxColumn.CellTemplate() must be a MyComboBoxCell")
+            End If
+            MyBase.CellTemplate = value
+        End Set
+    End Property
+End Class
+Public Class MyComboBoxCell
+    Inherits DataGridViewComboBoxCell
+    ' definition of the editing control of the cell
+    Public Sub New()
+    End Sub
+    Public Overrides ReadOnly Property EditType() As System.Type
+        Get
+            Return GetType(MyComboBoxEditingControl)
+        End Get
+    End Property
+
+End Class
+Class MyComboBoxEditingControl
+    Inherits DataGridViewComboBoxEditingControl
+
+    Public Sub New()
+
+    End Sub
+
+    ''' <summary>
+    ''' Same Enter-to-Tab rule as the text cell, so both column kinds advance the same way.
+    ''' </summary>
+    Public Overrides Function EditingControlWantsInputKey(ByVal key As System.Windows.Forms.Keys, ByVal dataGridViewWantsInputKey As Boolean) As Boolean
+        Select Case key
+            Case (Keys.Enter)
+                SendKeys.Send("{TAB}")
+                Return True
+            Case Else
+                Return MyBase.EditingControlWantsInputKey(key, dataGridViewWantsInputKey)
+        End Select
+    End Function
+End Class
+
+Public Class MyCheckBoxColumn
+    Inherits DataGridViewCheckBoxColumn
+    ' definition of the cell that is used when a new empty row is shown
+    ' or when the CellTemplate is initialized
+    Public Sub New()
+        Me.CellTemplate = New MyCheckBoxCell
+    End Sub
+    Public Overrides Property CellTemplate() As DataGridViewCell
+        Get
+            Return MyBase.CellTemplate
+        End Get
+        Set(ByVal value As DataGridViewCell)
+            If value IsNot Nothing AndAlso Not value.GetType().IsAssignableFrom(GetType(MyCheckBoxCell)) Then
+                Throw New InvalidCastException("In MyCheckBoxColumn.CellTemplate() must be a MyCheckBoxCell")
+            End If
+            MyBase.CellTemplate = value
+        End Set
+    End Property
+End Class
+Public Class MyCheckBoxCell
+    Inherits DataGridViewCheckBoxCell
+
+    Public Sub New()
+        ' White selection background keeps a selected checkbox cell from showing the highlight
+        ' colour.
+        Me.Style.SelectionBackColor = System.Drawing.Color.White
+        Me.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+        ' The cell stores 1 and 0 instead of True and False.
+        Me.TrueValue = 1
+        Me.FalseValue = 0
+    End Sub
+
+    Protected Overrides Function GetFormattedValue(ByVal value As Object, ByVal rowIndex As Integer, ByRef cellStyle As DataGridViewCellStyle, ByVal valueTypeConverter As TypeConverter, ByVal formattedValueTypeConverter As TypeConverter, ByVal context As DataGridViewDataErrorContexts) As Object
+        ' CInt(Nothing) is 0, so an empty value shows unchecked. A Boolean True converts to -1 and
+        ' also shows unchecked, so only the integer 1 displays as checked.
+        If (CInt(value) = 1) Then
+            value = 1
+        Else
+            value = 0
+        End If
+        Return MyBase.GetFormattedValue(value, rowIndex, cellStyle, valueTypeConverter, formattedValueTypeConverter, context)
+    End Function
+
+End Class
