@@ -558,4 +558,17 @@ Partial Public Class calcolatore_banca
     End Sub
 #End Region
 
+
+    Public Shared Sub Aggiorna_capitalizzazioni_creditori(ByVal interessi_competenza As Double, _
+                                                          ByVal lista_capitalizzazioni(,) As List(Of riga_movimenti), _
+                                                          ByVal RIMESSA_AVERE As tipo_rimessa, _
+                                                          ByVal aliquota_fiscale As Double, _
+                                                          ByVal dettagli_creditori(,) As dati_creditori, _
+                                                          ByVal anno_iniziale As Integer, ByVal quarto_iniziale As Byte, _
+                                                          ByVal anno_finale As Integer, ByVal quarto_finale As Byte, _
+                                                          ByVal anno_capital As Integer, ByVal quarto_capital As Byte, _
+                                                          ByVal data_capital As Date, ByVal data_capital_effettiva As Date, _
+                                                          ByVal mantieni_creditori As Boolean)
+        Throw New NotImplementedException()
+    End Sub
 End Class

@@ -2364,7 +2364,7 @@ Partial Public Class dati_ricalcolo
 			' From v4 on, three flags and three reserved lines follow. Save always writes this
 			' layout, so every file it produces needs a versione of v4 or later to be read
 			' back in step.
-			If versione >= TIPO_VERSIONE_FILE.v4 Then
+			If versione >= TIPO_VERSIONE_FILE.VERSIONE_4 Then
 				' flag aliquota creditori trimestre
 				stringa = FileReader.ReadLine
 				row_index = row_index + 1
@@ -3274,7 +3274,7 @@ Partial Public Class dati_ricalcolo
 
 			' Files older than v2 do not contain the next five fields. They get the same
 			' defaults as the constructor.
-			If versione < TIPO_VERSIONE_FILE.v2 Then
+			If versione < TIPO_VERSIONE_FILE.VERSIONE_2 Then
 				m_utilizza_saldo = tipo_utilizza_saldo.rettificato
 				m_ridetermina_fido_inferiore = False
 				m_abilita_controllo_rettifiche = True
@@ -3682,4 +3682,20 @@ Partial Public Class dati_ricalcolo
 
 #End Region
 
+
+	Public Shared Sub Definisci_periodi(ByVal l_ultima_data_possibile As Date, _
+			ByRef lista_periodi_Creditori As List(Of dati_periodo), ByRef lista_periodi_Debitori As List(Of dati_periodo), _
+			ByRef lista_periodi_CMS As List(Of dati_periodo), ByRef lista_periodi_Spese As List(Of dati_periodo), _
+			ByVal lsoglia_passaggio_creditori As Date, ByVal lcapital_var_creditori_banca As Boolean, _
+			ByVal ante_creditori As tipo_capitalizzazione, ByVal ante_debitori As tipo_capitalizzazione, _
+			ByVal ante_CMS As tipo_capitalizzazione, ByVal ante_spese As tipo_capitalizzazione, _
+			ByVal soglia_creditori As Date, ByVal soglia_debitori As Date, ByVal soglia_CMS As Date, ByVal soglia_spese As Date, _
+			ByVal post_creditori As tipo_capitalizzazione, ByVal post_debitori As tipo_capitalizzazione, _
+			ByVal post_CMS As tipo_capitalizzazione, ByVal post_spese As tipo_capitalizzazione, _
+			ByVal ante_periodo_CMS As tipo_capitalizzazione, ByVal post_periodo_CMS As tipo_capitalizzazione, _
+			ByVal capital_var_creditori As Boolean, ByVal capital_var_debitori As Boolean, _
+			ByVal capital_var_CMS As Boolean, ByVal capital_var_spese As Boolean, _
+			ByVal cap_semplice_2013 As Boolean, ByVal cap_annuale_TUB As Boolean)
+		Throw New NotImplementedException()
+	End Sub
 End Class

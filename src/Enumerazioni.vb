@@ -294,3 +294,10 @@ Public Structure stato_usura
     Dim formula_rettifiche As tipo_formula_rettifiche_usura
     Dim rettifica_competenze As tipo_rettifica_competenze_usura
 End Structure
+''' <summary>
+''' Currency of a quarter or of an output: the same values as VALUTA_LIRE (0) and VALUTA_EURO (1).
+''' </summary>
+Public Enum tipo_valuta As Byte
+    lira = 0
+    euro = 1
+End Enum

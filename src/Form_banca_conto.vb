@@ -428,7 +428,7 @@ Public Class Form_banca_conto
                 ' Aggiorna griglia delle capitalizzazioni (dettaglio)
                 m_calcolatore_banca.Aggiorna_Griglia_Dettaglio_Capitalizzazioni( _
                                                         Me.capitalizzazioni_DataGrid, _
-                                                        1, 1900, 1, _
+                                                        tipo_valuta.euro, 1900, 1, _
                                                         2100, 4)
 
                 ' Abilitazione pulsanti

@@ -23,7 +23,7 @@ Partial Public Class Form_banca_usura
 
                 ' One entry per item of this collection, in its order, so list positions line up
                 ' with the quarters across all three slots.
-                For Each trimestre_iesimo As dati_trimestre In m_conto.Anni(1997).Trimestri(2)
+                For Each trimestre_iesimo As dati_trimestre In m_conto(1997, 2)
                     m_numeri_trimestrali(val_numeri).Add(trimestre_iesimo.dati_usura_calcolo_banca)
                 Next
 
@@ -36,7 +36,7 @@ Partial Public Class Form_banca_usura
             If m_calcolatore_banca.IsCalcolato And m_calcolatore_banca.IsCalcolatoEnucleato = True Then
                 m_numeri_trimestrali(val_numeri) = New List(Of dati_usura)
 
-                For Each trimestre_iesimo As dati_trimestre In m_conto.Anni(1997).Trimestri(2)
+                For Each trimestre_iesimo As dati_trimestre In m_conto(1997, 2)
                     m_numeri_trimestrali(val_numeri).Add(trimestre_iesimo.dati_usura_calcolo_banca)
                 Next
 
@@ -48,7 +48,7 @@ Partial Public Class Form_banca_usura
             If m_ricalcolatore.IsCalcolato Then
                 m_numeri_trimestrali(val_numeri) = New List(Of dati_usura)
 
-                For Each trimestre_iesimo As dati_trimestre In m_conto.Anni(1997).Trimestri(2)
+                For Each trimestre_iesimo As dati_trimestre In m_conto(1997, 2)
                     ' The recalculation slot reads dati_usura_ricalcolo rather than the bank
                     ' field.
                     m_numeri_trimestrali(val_numeri).Add(trimestre_iesimo.dati_usura_ricalcolo)

@@ -254,14 +254,14 @@ Public Class Form_dettagli_rimesse
 
         ' The currency code is passed so that amounts are formatted according to the quarter's
         ' currency.
-        DataGrid_CellFormatting(Me.dettagli_DataGridView, m_tipo_valuta, sender, e)
+        calcolatore_banca.DataGrid_CellFormatting(Me.dettagli_DataGridView, m_tipo_valuta, sender, e)
         Exit Sub
 
     End Sub
 
     Private Sub dettagli_DataGridView_CellMouseEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dettagli_DataGridView.CellMouseEnter
 
-        DataGrid_CellMouseEnter(Me.dettagli_DataGridView, m_tipo_valuta, sender, e)
+        calcolatore_banca.DataGrid_CellMouseEnter(Me.dettagli_DataGridView, m_tipo_valuta, sender, e)
 
     End Sub
 

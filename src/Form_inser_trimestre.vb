@@ -156,7 +156,7 @@ OK:
         ' user close that bypassed them. Pending grid edits are flushed, not committed.
         If e.CloseReason = CloseReason.UserClosing And Me.forced_closure Then
             If Me.modified_controls Then
-                MsgBox("Le ultime modifche inserite sono andate perse.", MsgBoxStyle.Exclamation, STR_CONTO)
+                MsgBox("Le ultime modifche inserite sono andate perse.", MsgBoxStyle.Exclamation, MSG0x0000)
                 Me.m_trimestre.FlushMovimentiBindingList()
                 Me.m_trimestre.FlushScalareBindingLists()
                 Me.m_trimestre.FlushCostiBindingLists()
@@ -198,7 +198,7 @@ OK:
         ' If the user cancels the prompt, the form stays open with its edits intact.
         If Me.modified_controls Then
             If MsgBox("Continuando tutte le modifiche inserite saranno perse. Vuoi procedere?", _
-                     MsgBoxStyle.Question Or MsgBoxStyle.OkCancel, STR_CONTO) = MsgBoxResult.Ok Then
+                     MsgBoxStyle.Question Or MsgBoxStyle.OkCancel, MSG0x0000) = MsgBoxResult.Ok Then
                 Me.m_trimestre.FlushMovimentiBindingList()
                 Me.m_trimestre.FlushScalareBindingLists()
                 Me.m_trimestre.FlushCostiBindingLists()
@@ -222,7 +222,7 @@ OK:
             If Not committ_data(tipo_inserimento_ComboBox.SelectedIndex, _
                                 Valuta_ComboBox.SelectedIndex) Then
                 MsgBox("L'aggiornamento dei dati inseriti non è andato a buon fine.", _
-                      MsgBoxStyle.Critical, STR_CONTO)
+                      MsgBoxStyle.Critical, MSG0x0000)
             End If
         End If
 
@@ -246,7 +246,7 @@ OK:
                     & vbCrLf & "Per il salvataggio di tutti i dati di progetto, relativi all’intero periodo caricato, è necessario cliccare su OK (per tornare alla schermata principale) e " _
                     & "quindi su SALVA PROGETTO." & vbCr & vbLf & vbCr & vbLf _
                     & "Vuoi proseguire?", _
-                                            MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, STR_CONTO)) _
+                                            MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, MSG0x0000)) _
                 = MsgBoxResult.No Then Exit Sub
 
         ' Edits are committed before writing, so the file reflects the committed quarter. If the
@@ -255,7 +255,7 @@ OK:
             If Not committ_data(tipo_inserimento_ComboBox.SelectedIndex, _
                                 Valuta_ComboBox.SelectedIndex) Then
                 MsgBox("L'aggiornamento dei dati inseriti non è andato a buon fine.", _
-                      MsgBoxStyle.Critical, STR_CONTO)
+                      MsgBoxStyle.Critical, MSG0x0000)
                 Exit Sub
             End If
             ' The quarter now holds committed data, so FormClosing must not dispose it as an
@@ -268,7 +268,7 @@ OK:
             If Not Me.m_scalare_datagrid.Save(SaveFileDialog) Then
 
                 MsgBox("Il salvataggio dei dati del conto scalare non è andato a buon fine.", _
-                      MsgBoxStyle.Critical, STR_CONTO)
+                      MsgBoxStyle.Critical, MSG0x0000)
             End If
 
         ElseIf Me.TabControl.SelectedTab Is Me.m_movimenti_tab Then
@@ -276,7 +276,7 @@ OK:
             If Not Me.m_movimenti_datagrid.Save(SaveFileDialog) Then
 
                 MsgBox("Il salvataggio dei dati del conto movimenti non è andato a buon fine.", _
-                      MsgBoxStyle.Critical, STR_CONTO)
+                      MsgBoxStyle.Critical, MSG0x0000)
             End If
 
         ElseIf Me.TabControl.SelectedTab Is Me.m_competenze_tab Then
@@ -306,7 +306,7 @@ OK:
                                                        "FINE_COMPETENZE_CARTACEE", _
                                                        True) Then
                 MsgBox("Il salvataggio dei dati delle competenze non è andato a buon fine.", _
-                       MsgBoxStyle.Critical, STR_CONTO)
+                       MsgBoxStyle.Critical, MSG0x0000)
             End If
         End If
 
@@ -323,7 +323,7 @@ OK:
             ' replace.
             If Not Me.m_trimestre.IsEmpty Then
                 If MsgBox("Continuando verranno eliminati tutti i dati del conto scalare del trimestre e persi quelli non salvati, vuoi veramente procedere?", _
-                          MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, STR_CONTO) _
+                          MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, MSG0x0000) _
                     = MsgBoxResult.Cancel Then Exit Sub
             End If
 
@@ -334,7 +334,7 @@ OK:
             If Not Me.m_scalare_datagrid.Load(OpenFileDialog, risposta) Then
 
                 MsgBox("Il caricamento dei dati del conto scalare non è andato a buon fine.", _
-                       MsgBoxStyle.Critical, STR_CONTO)
+                       MsgBoxStyle.Critical, MSG0x0000)
                 Exit Sub
             ElseIf Not Me.m_scalare_datagrid.modified_controls Then
                 Exit Sub
@@ -343,7 +343,7 @@ OK:
         ElseIf Me.TabControl.SelectedTab Is Me.m_movimenti_tab Then
             If Not Me.m_trimestre.IsEmpty Then
                 If MsgBox("Continuando verranno eliminati tutti i dati del conto movimenti del trimestre e persi quelli non salvati, vuoi veramente procedere?", _
-                          MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, STR_CONTO) _
+                          MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, MSG0x0000) _
                     = MsgBoxResult.Cancel Then Exit Sub
             End If
 
@@ -352,7 +352,7 @@ OK:
             If Not Me.m_movimenti_datagrid.Load(OpenFileDialog, risposta) Then
 
                 MsgBox("Il caricamento dei dati del conto movimenti non è andato a buon fine.", _
-                       MsgBoxStyle.Critical, STR_CONTO)
+                       MsgBoxStyle.Critical, MSG0x0000)
                 Exit Sub
             ElseIf Not Me.m_movimenti_datagrid.modified_controls Then
                 Exit Sub
@@ -361,7 +361,7 @@ OK:
         ElseIf Me.TabControl.SelectedTab Is Me.m_competenze_tab Then
             If Not Me.m_trimestre.IsEmpty Then
                 If MsgBox("Continuando verranno eliminati tutti i dati delle competenze del trimestre e persi quelli non salvati, vuoi veramente procedere?", _
-                          MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, STR_CONTO) _
+                          MsgBoxStyle.Question Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, MSG0x0000) _
                     = MsgBoxResult.Cancel Then Exit Sub
             End If
 
@@ -406,7 +406,7 @@ OK:
                                                       myTesto, _
                                                       True) Then
                 MsgBox("Il caricamento dei dati delle competenze non è andato a buon fine.", _
-                       MsgBoxStyle.Critical, STR_CONTO)
+                       MsgBoxStyle.Critical, MSG0x0000)
                 Exit Sub
             ElseIf Not (Me.m_tassi_debito_datagrid.modified_controls _
                 Or Me.m_tassi_credito_datagrid.modified_controls _
@@ -423,7 +423,7 @@ OK:
 
         If Not committ_data(tipo_inserimento_ComboBox.SelectedIndex, Valuta_ComboBox.SelectedIndex) Then
             MsgBox("L'aggiornamento dei dati inseriti non è andato a buon fine.", _
-                        MsgBoxStyle.Critical, STR_CONTO)
+                        MsgBoxStyle.Critical, MSG0x0000)
         End If
         ' Same reason as in Salva: the committed quarter must survive FormClosing.
         Me.now_allocated = False

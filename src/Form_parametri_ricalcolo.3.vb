@@ -252,7 +252,7 @@ Partial Public Class Form_parametri_ricalcolo
         End If
 
         ' Runs on every allocated quarter; there is no per-quarter selection.
-        For Each trimestre As dati_trimestre In m_conto.trimestri_allocati
+        For Each trimestre As dati_trimestre In m_conto.get_trimestri_allocati
             trimestre.Annulla_spese_trimestrali_in_ricalcolo()
         Next
 
@@ -265,7 +265,7 @@ Partial Public Class Form_parametri_ricalcolo
             Exit Sub
         End If
 
-        For Each trimestre As dati_trimestre In m_conto.trimestri_allocati
+        For Each trimestre As dati_trimestre In m_conto.get_trimestri_allocati
             trimestre.Ripristina_spese_trimestrali_in_ricalcolo()
         Next
 

@@ -52,7 +52,7 @@ Partial Public Class Form_principale
 
         Disable_panels()
 
-        If m_conto_banca.trimestri_allocati.Count > 0 Then
+        If m_conto_banca.get_trimestri_allocati.Count > 0 Then
             If Not FILE_SAVED Then
                 ' Adding the flags gives OkCancel (1) plus AbortRetryIgnore (2) = 3, which is
                 ' YesNoCancel, and Question (32) plus Critical (16) = 48, the exclamation icon.
@@ -397,7 +397,7 @@ Partial Public Class Form_principale
 
                 End If
 
-                Dim tri_alloc As List(Of dati_trimestre) = m_conto_banca.trimestri_allocati
+                Dim tri_alloc As List(Of dati_trimestre) = m_conto_banca.get_trimestri_allocati
 
                 If Not IsNothing(tri_alloc) AndAlso tri_alloc.Count > 0 Then
                     ' The first allocated quarter becomes the starting point for the next quarter
@@ -542,7 +542,7 @@ Partial Public Class Form_principale
 
         If Not IsNothing(m_conto_banca) Then
 
-            If m_conto_banca.trimestri_allocati.Count > 0 Then
+            If m_conto_banca.get_trimestri_allocati.Count > 0 Then
                 If Not FILE_SAVED Then
                     msg_res = MsgBox("Salvare le modifiche al progetto corrente (" + CalcolaNomeIntestazione(False) + ")?" + vbCrLf + vbCrLf + _
                           "Premere 'Si' per salvare il progetto corrente prima di uscire. Premere 'No' per uscire senza salvare il progetto corrente. Premere 'Annulla' per interrompere l'uscita e rimanere sul progetto corrente.",
@@ -578,7 +578,7 @@ Partial Public Class Form_principale
 
     Private Sub visualizza_trimestre_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles visualizza_trimestre_Button.Click
 
-        Dim trimestri_allocati As List(Of dati_trimestre) = m_conto_banca.trimestri_allocati
+        Dim trimestri_allocati As List(Of dati_trimestre) = m_conto_banca.get_trimestri_allocati
 
         Dim visual_form As Form_visual_trimestre = Nothing
         ' This starts True so that, with no allocated quarters, an already open form causes the

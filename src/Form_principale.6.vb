@@ -125,7 +125,7 @@ Partial Public Class Form_principale
          AppendDatagrid(estrattoGRD, tempGrd, False, "Comm. max scoperto " & item_trimestre.quarto.ToString & "-" & item_trimestre.anno.ToString, primo_giro)
          tempGrd = Nothing
          tempGrd = New forms.DataGridView
-         m_ricalcolatore.Aggiorna_Griglia_Competenze(tempGrd, item_trimestre, tipo_competenza.tutte)
+         m_ricalcolatore.Aggiorna_Griglia_Competenze(tempGrd, item_trimestre, -1)
          AppendDatagrid(estrattoGRD, tempGrd, False, "Riassunto competenze " & item_trimestre.quarto.ToString & "-" & item_trimestre.anno.ToString, primo_giro)
          tempGrd = Nothing
 
@@ -265,7 +265,7 @@ Partial Public Class Form_principale
          If Not conto_riuscito Then Exit For
 
          tempGrd = New forms.DataGridView
-         m_ricalcolatore.Aggiorna_Griglia_Competenze(tempGrd, item_trimestre, tipo_competenza.tutte)
+         m_ricalcolatore.Aggiorna_Griglia_Competenze(tempGrd, item_trimestre, -1)
          conto_riuscito = AppendDatagridToFile(nome_file, tempGrd, False, "Riassunto competenze " & item_trimestre.quarto.ToString & "-" & item_trimestre.anno.ToString)
          tempGrd = Nothing
          If Not conto_riuscito Then Exit For

@@ -390,7 +390,7 @@ Partial Public Class Form_visual_trimestre
     Private Sub Aggiorna_controlli()
 
         ' Any type other than scalare is shown as a movements account.
-        If m_trimestre.tipo_inserimento = tipo_inserimento.scalare Then
+        If m_trimestre.tipo_inserimento = INS_SCALARE Then
             Label_inserimento.Text = "Conto scalare"
         Else
             Label_inserimento.Text = "Conto movimenti"
@@ -449,7 +449,7 @@ Partial Public Class Form_visual_trimestre
             data_valuta_RadioButton.Checked = True
         End If
 
-        If m_trimestre.data_disponibilità_scalare = dati_trimestre.tipo_data_valuta_scalare Then
+        If m_trimestre.data_disponibilità_scalare = 0 Then
             disp_valuta_scalare_RadioButton.Checked = True
         Else
             disp_operazione_scalare_RadioButton.Checked = True
@@ -457,7 +457,7 @@ Partial Public Class Form_visual_trimestre
 
         ' The sequential type is shown on the rettifiche_additive button. Every other type is
         ' shown on rettifiche_incrementali.
-        If m_trimestre.tipo_rettifiche_coincidenti = dati_trimestre.tipo_rettifiche.tipo_sequenziale Then
+        If m_trimestre.tipo_rettifiche_coincidenti = dati_trimestre.AGGIUNTA_RETTIFICHE_ADDIVITIVE Then
             rettifiche_additive_RadioButton.Checked = True
         Else
             rettifiche_incrementali_RadioButton.Checked = True

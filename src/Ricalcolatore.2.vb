@@ -448,7 +448,7 @@ Partial Public Class ricalcolatore
                         spese_usura_intra_periodo += movimento.avere - movimento.dare + movimento.rettifica_banca
                     End If
                 Next
-                If trimestre.tipo_valuta = tipo_valuta_euro.lira Then
+                If trimestre.tipo_valuta = tipo_valuta.lira Then
                     riga_valori_competenza.Converti_Lira2Euro(spese_usura_intra_periodo)
                 End If
             End If

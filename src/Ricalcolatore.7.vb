@@ -17,10 +17,10 @@ Partial Public Class ricalcolatore
         Scrivi_cella("TASSO (%)", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
 
         Dim stringa_tmp As String
-        ' Only a tipo_valuta of 0 adds the mille divisor to the caption; any other value leaves
+        ' Only a tipo_valuta of 0 adds the 1000 divisor to the caption; any other value leaves
         ' the caption bare.
         If tipo_valuta = 0 Then
-            stringa_tmp = "NUMERI DEBITORI / " & (mille * 1) & ""
+            stringa_tmp = "NUMERI DEBITORI / " & (1000 * 1) & ""
         Else
             stringa_tmp = "NUMERI DEBITORI"
         End If
@@ -43,7 +43,7 @@ Partial Public Class ricalcolatore
 
         Dim stringa_tmp As String
         If tipo_valuta = 0 Then
-            stringa_tmp = "NUMERI CREDITORI / " & (mille * 1) & ""
+            stringa_tmp = "NUMERI CREDITORI / " & (1000 * 1) & ""
         Else
             stringa_tmp = "NUMERI CREDITORI"
         End If

@@ -116,14 +116,14 @@ Partial Public Class ricalcolatore
         ' Conversion runs only when the currency recorded for the recalculated quarter differs
         ' from the quarter's own currency. When the currencies match, the four amounts are left
         ' untouched.
-        If m_capitalizzazioni_valuta(trimestre.anno - 1900, trimestre.quarto - 1) = tipo_valuta.lire And _
+        If m_capitalizzazioni_valuta(trimestre.anno - 1900, trimestre.quarto - 1) = tipo_valuta.lira And _
             trimestre.tipo_valuta = tipo_valuta.euro Then
             riga_valori_competenza.Converti_Euro2Lira(importo_creditori)
             riga_valori_competenza.Converti_Euro2Lira(importo_spese_dirimpetto)
             riga_valori_competenza.Converti_Euro2Lira(poste_attive)
             riga_valori_competenza.Converti_Euro2Lira(poste_buone)
         ElseIf m_capitalizzazioni_valuta(trimestre.anno - 1900, trimestre.quarto - 1) = tipo_valuta.euro And _
-            trimestre.tipo_valuta = tipo_valuta.lire Then
+            trimestre.tipo_valuta = tipo_valuta.lira Then
             riga_valori_competenza.Converti_Lira2Euro(importo_creditori)
             riga_valori_competenza.Converti_Lira2Euro(importo_spese_dirimpetto)
             riga_valori_competenza.Converti_Lira2Euro(poste_attive)
@@ -136,7 +136,7 @@ Partial Public Class ricalcolatore
         For scorriRiga = competenze.GetLowerBound(0) To competenze.GetUpperBound(0)
             Aggiungi_riga()
 
-            If CType(competenze.GetValue(scorriRiga), tipo_competenza) = tipo_competenza.interessi_creditori Then
+            If CType(competenze.GetValue(scorriRiga), tipo_competenza) = tipo_competenza.tasso_credito Then
                 Scrivi_cella("Interessi creditori (netti)", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
                 ' A Double used as a condition is True when it is nonzero. Both bank amounts are
                 ' shown only when both are nonzero. When dare is zero, the avere cell is written
@@ -179,7 +179,7 @@ Partial Public Class ricalcolatore
                 ' A positive value means the recalculation favours the account holder. The same
                 ' variable is then overwritten by the ratio.
                 importo = importo_creditori - (trimestre.lista_competenze_cartacee(scorriRiga).avere - trimestre.lista_competenze_cartacee(scorriRiga).dare)
-            ElseIf CType(competenze.GetValue(scorriRiga), tipo_competenza) = tipo_competenza.interessi_debitori Then
+            ElseIf CType(competenze.GetValue(scorriRiga), tipo_competenza) = tipo_competenza.tasso_debito Then
                 Scrivi_cella("Interessi debitori", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
                 ' Debit rows mirror the credit row: when avere is zero, the dare cell is written
                 ' even if it is zero.
@@ -216,7 +216,7 @@ Partial Public Class ricalcolatore
                 ' credit-positive form. Example: bank dare 150 and recalculated 100 give -100 -
                 ' (-150) = 50.
                 importo = -importo_spese_dirimpetto - (trimestre.lista_competenze_cartacee(scorriRiga).avere - trimestre.lista_competenze_cartacee(scorriRiga).dare)
-            ElseIf CType(competenze.GetValue(scorriRiga), tipo_competenza) = tipo_competenza.commissione_massimo_scoperto Then
+            ElseIf CType(competenze.GetValue(scorriRiga), tipo_competenza) = tipo_competenza.CMS Then
                 Scrivi_cella("Commissione massimo scoperto", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
                 If trimestre.lista_competenze_cartacee(scorriRiga).avere Then
                     If trimestre.lista_competenze_cartacee(scorriRiga).dare Then

@@ -384,7 +384,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
         l_tassi_debito = New List(Of riga_condizioni_competenza)
         For Each riga_cond As riga_condizioni_competenza In m_parametri.lista_tassi_debito
-            If m_parametri.tipo_valuta = tipo_valuta.LIRA Then
+            If m_parametri.tipo_valuta = tipo_valuta.lira Then
                 ' The clone is converted, not the row held by m_parametri, so the stored
                 ' conditions keep their original lira values. Non-lira rows are added as they are.
                 l_temp = riga_cond.Clone
@@ -403,7 +403,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
         l_tassi_credito = New List(Of riga_condizioni_competenza)
         For Each riga_cond As riga_condizioni_competenza In m_parametri.lista_tassi_credito
-            If m_parametri.tipo_valuta = tipo_valuta.LIRA Then
+            If m_parametri.tipo_valuta = tipo_valuta.lira Then
                 l_temp = riga_cond.Clone
                 riga_condizioni_competenza.Converti_Lira2Euro(l_temp)
                 l_tassi_credito.Add(l_temp)
@@ -418,7 +418,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
         l_CMS = New List(Of riga_condizioni_competenza)
         For Each riga_cond As riga_condizioni_competenza In m_parametri.lista_CMS
-            If m_parametri.tipo_valuta = tipo_valuta.LIRA Then
+            If m_parametri.tipo_valuta = tipo_valuta.lira Then
                 l_temp = riga_cond.Clone
                 riga_condizioni_competenza.Converti_Lira2Euro(l_temp)
                 l_CMS.Add(l_temp)

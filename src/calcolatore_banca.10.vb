@@ -196,7 +196,7 @@ Partial Public Class calcolatore_banca
             Aggiungi_riga()
 
             ' scrive la singola aliquota
-            If CType(aliquote.GetValue(j), tipo_competenza) = tipo_competenza.creditore Then
+            If CType(aliquote.GetValue(j), tipo_competenza) = tipo_competenza.tasso_credito Then
 
                 ' scrive intera riga di creditore
                 Scrivi_cella("Interessi creditori (netti)", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
@@ -237,7 +237,7 @@ Partial Public Class calcolatore_banca
                 ' determina differenza tra le due competenze
                 competenza_cartacea = credito_fin_netto - (trimestre.lista_competenze_cartacee(j).avere - trimestre.lista_competenze_cartacee(j).dare)
 
-            ElseIf CType(aliquote.GetValue(j), tipo_competenza) = tipo_competenza.debitore Then
+            ElseIf CType(aliquote.GetValue(j), tipo_competenza) = tipo_competenza.tasso_debito Then
 
                 ' scrive intera riga di debitore
                 Scrivi_cella("Interessi debitori", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)

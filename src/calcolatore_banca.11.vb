@@ -12,7 +12,6 @@ Partial Public Class calcolatore_banca : Implements IDisposable
     ''' <summary>
     ''' Grid of the last call; the row and column cursors below refer to it.
     ''' </summary>
-    Private Property m_DataGrid() As DataGridView
 
 #Region "INTERFACCIA PUBBLICA"
     ''' <summary>

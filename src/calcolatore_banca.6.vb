@@ -246,10 +246,10 @@ Partial Public Class calcolatore_banca
 
 
                             'converte in euro o lire se richiesto
-                            If m_conto.get_trimestre(y, x).tipo_valuta = tipo_valuta.Lire And l_tipo_valuta = tipo_valuta.Euro Then
+                            If m_conto.get_trimestre(y, x).tipo_valuta = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
                                 riga_movimenti.Converti_Lira2Euro(tempAvere)
                                 riga_movimenti.Converti_Lira2Euro(tempDare)
-                            ElseIf m_conto.get_trimestre(y, x).tipo_valuta = tipo_valuta.Euro And l_tipo_valuta = tipo_valuta.Lire Then
+                            ElseIf m_conto.get_trimestre(y, x).tipo_valuta = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
                                 riga_movimenti.Converti_Euro2Lira(tempAvere)
                                 riga_movimenti.Converti_Euro2Lira(tempDare)
                             End If
@@ -350,12 +350,12 @@ Partial Public Class calcolatore_banca
             ' Capitalizzazioni creditori    
             If Not IsNothing(m_capitalizzazioni_creditori(y - 1900, x - 1)) Then
                 'converte in euro o lire se richiesto
-                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Lire And l_tipo_valuta = tipo_valuta.Euro Then
+                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
                     ' Conversion is called on the stored list for this quarter, not on locals. The
                     ' rows below are read with no further conversion, and the quarter's currency
                     ' marker is set afterwards to match.
                     riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(y - 1900, x - 1))
-                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Euro And l_tipo_valuta = tipo_valuta.Lire Then
+                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
                     riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(y - 1900, x - 1))
                 End If
 
@@ -382,9 +382,9 @@ Partial Public Class calcolatore_banca
             ' Capitalizzazioni debitori 
             If Not IsNothing(m_capitalizzazioni_debitori(y - 1900, x - 1)) Then
                 'converte in euro o lire se richiesto
-                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Lire And l_tipo_valuta = tipo_valuta.Euro Then
+                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
                     riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(y - 1900, x - 1))
-                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Euro And l_tipo_valuta = tipo_valuta.Lire Then
+                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
                     riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(y - 1900, x - 1))
                 End If
 
@@ -408,9 +408,9 @@ Partial Public Class calcolatore_banca
             ' Competenze marturate
             If Not IsNothing(m_capitalizzazioni_CMS(y - 1900, x - 1)) Then
                 'converte in euro o lire se richiesto
-                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Lire And l_tipo_valuta = tipo_valuta.Euro Then
+                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
                     riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(y - 1900, x - 1))
-                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Euro And l_tipo_valuta = tipo_valuta.Lire Then
+                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
                     riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(y - 1900, x - 1))
                 End If
 
@@ -437,9 +437,9 @@ Partial Public Class calcolatore_banca
             'Spese
             If Not IsNothing(m_capitalizzazioni_spese(y - 1900, x - 1)) Then
                 'converte in euro o lire se richiesto
-                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Lire And l_tipo_valuta = tipo_valuta.Euro Then
+                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
                     riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(y - 1900, x - 1))
-                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Euro And l_tipo_valuta = tipo_valuta.Lire Then
+                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
                     riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(y - 1900, x - 1))
                 End If
 
@@ -524,14 +524,14 @@ Partial Public Class calcolatore_banca
             lista_movimenti_dettaglio = Nothing
 
             ' RIFISSAGGIO VALUTA
-            If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Lire And l_tipo_valuta = tipo_valuta.Euro Then
+            If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
                 ' The marker takes the requested currency even when the quarter had no lists. The
                 ' checks above convert only when marker and requested currency differ. So a second
                 ' call with the same currency converts nothing, and switching back converts once
                 ' the other way.
-                m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Euro
-            ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Euro And l_tipo_valuta = tipo_valuta.Lire Then
-                m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.Lire
+                m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro
+            ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
+                m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira
             End If
 
             ' OPERAZIONI FINALI         

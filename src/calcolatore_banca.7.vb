@@ -254,20 +254,20 @@ Partial Public Class calcolatore_banca
             ' The bank section is filled only for quarters that exist and are consistent.
             ' Otherwise the bank amounts stay zero and the quarter is still shown when calculated
             ' data exist.
-            If IsNothing(m_conto.trimestre(x, y)) = False Then
-                If m_conto.trimestre(x, y).IsConsistente = True Then
+            If IsNothing(m_conto.get_trimestre(x, y)) = False Then
+                If m_conto.get_trimestre(x, y).IsConsistente = True Then
                     row_val = True
                     ' WORKAROUND PER LA VALUTA
-                    lista = m_conto.trimestre(x, y).lista_competenze_cartacee
+                    lista = m_conto.get_trimestre(x, y).lista_competenze_cartacee
                     For i = 0 To lista.Count - 1
                         l_riga_mov = lista.Item(i)
                         l_avere = l_riga_mov.avere
                         l_dare = l_riga_mov.dare
                         'workaround
-                        If (m_conto.trimestre(x, y).tipo_valuta = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
+                        If (m_conto.get_trimestre(x, y).tipo_valuta = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
                             Call riga_movimenti.Converti_Lira2Euro(l_avere)
                             Call riga_movimenti.Converti_Lira2Euro(l_dare)
-                        ElseIf (m_conto.trimestre(x, y).tipo_valuta = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
+                        ElseIf (m_conto.get_trimestre(x, y).tipo_valuta = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
                             Call riga_movimenti.Converti_Euro2Lira(l_avere)
                             Call riga_movimenti.Converti_Euro2Lira(l_dare)
                         End If

@@ -1,7 +1,6 @@
 Partial Public Class calcolatore_banca
     Implements IDisposable
 
-    Private Property m_DataGrid() As System.Windows.Forms.DataGridView
 
     ''' <summary>
     ''' Writes the five-column header row for the debit interest section.

@@ -154,7 +154,7 @@ Partial Public Class calcolatore_banca
                 If l_tipo = tipo_competenza.tasso_debito Or l_tipo = tipo_competenza.tasso_credito Then
                     ' In Lire the label says the numbers are in thousands. The value is
                     ' written as stored.
-                    If Me.m_tipo_valuta = tipo_valuta_enum.Lira Then
+                    If Me.m_tipo_valuta = tipo_valuta.lira Then
                         Scrivi_cella("Numeri orfani" & ml_spazio1 & "non liquidati (/" & 1000L.ToString & ")", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                     Else
                         Scrivi_cella("Numeri orfani" & ml_spazio1 & "non liquidati", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
@@ -175,7 +175,7 @@ Partial Public Class calcolatore_banca
                     ' Only debit interest or CMS can reach here, since pl_intra_fido is False
                     ' for credit interest.
                     If l_tipo = tipo_competenza.tasso_debito Then
-                        If Me.m_tipo_valuta = tipo_valuta_enum.Lira Then
+                        If Me.m_tipo_valuta = tipo_valuta.lira Then
                             Scrivi_cella("Numeri orfani" & ml_spazio2 & "non liquidati (/" & 1000L.ToString & ")", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                         Else
                             Scrivi_cella("Numeri orfani" & ml_spazio2 & "non liquidati", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
@@ -443,7 +443,7 @@ Partial Public Class calcolatore_banca
                     Dim interessi_lordi As Long = .interessi_lordi
                     Dim ritenuta_fiscale As Long = .ritenuta_fiscale
 
-                    If Me.m_tipo_valuta = tipo_valuta_enum.Lira Then
+                    If Me.m_tipo_valuta = tipo_valuta.lira Then
                         riga_valori_competenza.Converti_Euro2Lira(interessi_lordi)
                         riga_valori_competenza.Converti_Euro2Lira(ritenuta_fiscale)
                     End If

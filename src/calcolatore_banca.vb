@@ -1045,4 +1045,8 @@ Partial Public Class calcolatore_banca
 
 #End Region
 
+
+  Public Function calcolo_bancario(ByVal controlla_licenza As Boolean, ByVal enucleato As Boolean, ByVal lista_associazioni As List(Of riga_condizioni_competenza)) As Boolean
+    Throw New NotImplementedException()
+  End Function
 End Class

@@ -1190,7 +1190,7 @@ Partial Public Class dati_conto
                 ' running balance. A quarter loaded as scalare replaces the balance with the saldi
                 ' of its last scalare row, since saldi there are already cumulative. In both cases
                 ' lira amounts are brought back to euro first.
-                If ptr_trimestre.tipo_inserimento = tipo_inserimento.movimenti Then
+                If ptr_trimestre.tipo_inserimento = INS_MOVIMENTI Then
                     If ptr_trimestre.IsEmpty = False AndAlso
                         IsNothing(ptr_trimestre.lista_movimenti) = False AndAlso
                         ptr_trimestre.lista_movimenti.Count > 0 Then
@@ -2097,9 +2097,9 @@ prossimo_trimestre:
         ' The closest-amount fallback is used only when this quarter or the next consistent one
         ' was loaded as scalare. For quarters loaded by movements an unmatched amount stays a
         ' failure.
-        If (trimestre.tipo_inserimento = tipo_inserimento.scalare) Or
+        If (trimestre.tipo_inserimento = INS_SCALARE) Or
             (trimestre_successivo IsNot Nothing AndAlso
-              trimestre_successivo.tipo_inserimento = tipo_inserimento.scalare) Then
+              trimestre_successivo.tipo_inserimento = INS_SCALARE) Then
             ' min_index stays -1 when no movement has the requested valuta. The fallback then does
             ' nothing and the search fails.
             If min_index > -1 Then
@@ -2256,7 +2256,7 @@ prossimo_trimestre:
                         Return False
                     End If
                     'la nota del conto e' prevista solo dalle versioni piu' recenti del file
-                    If versione < TIPO_VERSIONE_FILE.versione_2_4_0 Then
+                    If versione < TIPO_VERSIONE_FILE.VERSIONE_2 Then
                         m_nota = ""
                     Else
                         auxline = FileReader.ReadLine
@@ -2788,4 +2788,9 @@ non_multiline_nota_conto:
         debito_no_spese = 5
         solo_spese = 6
     End Enum
+
+
+    Public Function AggiornaConto(ByVal anno As Integer, ByVal quarto As Byte, ByVal controlla_licenza As Boolean, ByVal silent As Boolean) As Boolean
+        Throw New NotImplementedException()
+    End Function
 End Class

@@ -3572,7 +3572,7 @@ tipo_valuta:
 
         ' From REV_A on, the usury expenses follow, plus five reserved lines that are read and
         ' ignored. Earlier files leave the usury expenses at 0.
-        If versione >= TIPO_VERSIONE_FILE.REV_A Then
+        If versione >= TIPO_VERSIONE_FILE.VERSIONE_1 Then
           '----- CARICA VALORE DI SPESE TRIMESTRALI PER VERIFICA USURA -----
           l_stringa = fileReader.ReadLine
           row_index += 1
@@ -3950,4 +3950,9 @@ tipo_valuta:
     Return True
   End Function
 #End Region
+
+
+  Public Sub New(ByVal lanno As Integer, ByVal lquarto As Byte, ByVal default_trimestre As dati_trimestre)
+    Throw New NotImplementedException()
+  End Sub
 End Class

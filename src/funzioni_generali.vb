@@ -996,4 +996,27 @@ Module funzioni_generali
 
     End Sub
 
+
+    ''' <summary>
+    ''' Reads a date written as giorno/mese/anno (DTFI.ShortDatePattern) or typed in a cell. With
+    ''' only day and month, the year is l_anno; -1 accepts whole dates only. l_data is set only on
+    ''' success.
+    ''' </summary>
+    Public Function CalcolaData(ByVal l_stringa As String, ByRef l_data As Date, ByVal l_anno As Integer) As Boolean
+        Dim l_parti() As String
+        Dim l_risultato As Date
+
+        If String.IsNullOrEmpty(l_stringa) Then Return False
+        l_parti = l_stringa.Trim.Split(New Char() {"/"c, "-"c, "."c})
+        If l_parti.Length = 2 AndAlso l_anno > 0 Then
+            ReDim Preserve l_parti(2)
+            l_parti(2) = l_anno.ToString("0000")
+        ElseIf l_parti.Length <> 3 Then
+            Return False
+        End If
+        If Not Date.TryParseExact(String.Join("/", l_parti), New String() {"d/M/yyyy", "d/M/yy"},
+                                  CultureInfo.InvariantCulture, DateTimeStyles.None, l_risultato) Then Return False
+        l_data = l_risultato
+        Return True
+    End Function
 End Module

@@ -3,7 +3,7 @@ Imports System.ComponentModel
 ''' <summary>
 ''' This class drives one DataGridView of rate or commission conditions (date, rate, limit, note)
 ''' for a quarter or an account. Bind or Use must be called before the grid is shown. Limits are
-''' stored in lire, or in millionths of a euro, with LONG_MAX meaning no limit. Rates are stored as
+''' stored in lire, or in millionths of a euro, with Long.MaxValue meaning no limit. Rates are stored as
 ''' fractions.
 ''' </summary>
 Public Class gestore_competenze_datagrid
@@ -71,7 +71,7 @@ Public Class gestore_competenze_datagrid
 
 
     Public Overridable Sub Use(Optional ByVal binding_costi As MyBindingList(Of riga_condizioni_competenza) = Nothing, _
-                               Optional ByVal l_tipo_valuta As Byte = tipi_valuta.valuta_euro)
+                               Optional ByVal l_tipo_valuta As Byte = tipo_valuta.euro)
 
         ' Data source priority: an explicit list with the given currency, then the bound quarter's
         ' list and currency, then the bound account's list in euro.
@@ -93,7 +93,7 @@ Public Class gestore_competenze_datagrid
 
             binding_costi = m_conto.GetCostiBindingList(m_tipo)
 
-            m_tipo_valuta = tipi_valuta.valuta_euro
+            m_tipo_valuta = tipo_valuta.euro
 
 
         Else
@@ -418,11 +418,11 @@ Public Class gestore_competenze_datagrid
 
                 str_tooltip += "nothing"
 
-            ElseIf CLng(m_competenze_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value) = LONG_MAX Then
+            ElseIf CLng(m_competenze_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value) = Long.MaxValue Then
 
                 str_tooltip += "limite massimo consentito"
 
-            ElseIf m_tipo_valuta = tipi_valuta.valuta_lira Then
+            ElseIf m_tipo_valuta = tipo_valuta.lira Then
 
                 str_tooltip += CLng(m_competenze_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value).ToString
 
@@ -543,11 +543,11 @@ Public Class gestore_competenze_datagrid
 
         If e.ColumnIndex = m_Ilimite And e.RowIndex < m_competenze_DataGrid.Rows.Count - 1 And Not m_read_only Then
 
-            ' Double-clicking a limit sets it to no limit (LONG_MAX). Read-only grids and the
+            ' Double-clicking a limit sets it to no limit (Long.MaxValue). Read-only grids and the
             ' placeholder row are left unchanged.
-            If CLng(m_competenze_DataGrid.Rows(e.RowIndex).Cells(m_Ilimite).Value) <> LONG_MAX Then
+            If CLng(m_competenze_DataGrid.Rows(e.RowIndex).Cells(m_Ilimite).Value) <> Long.MaxValue Then
 
-                m_competenze_DataGrid.Rows(e.RowIndex).Cells(m_Ilimite).Value = LONG_MAX
+                m_competenze_DataGrid.Rows(e.RowIndex).Cells(m_Ilimite).Value = Long.MaxValue
                 m_modified_controls = True
 
             End If
@@ -587,15 +587,15 @@ Public Class gestore_competenze_datagrid
 
                         valore_reale = CLng(e.Value)
 
-                        ' LONG_MAX is the no-limit marker and is shown as text instead of a
+                        ' Long.MaxValue is the no-limit marker and is shown as text instead of a
                         ' number.
-                        If valore_reale = LONG_MAX Then
+                        If valore_reale = Long.MaxValue Then
 
                             valore_mostrato = "Nessun limite"
 
                         Else
 
-                            If m_tipo_valuta = tipi_valuta.valuta_lira Then
+                            If m_tipo_valuta = tipo_valuta.lira Then
 
                                 valore_mostrato = FormatNumber(valore_reale, 0, TriState.True, TriState.False, TriState.True)
 
@@ -688,11 +688,11 @@ Public Class gestore_competenze_datagrid
                     ' Conversion works from m_validated_value, stored by CellValidating, not from
                     ' e.Value. Validation must therefore run first for the same cell, which the
                     ' grid does before parsing.
-                    If CLng(m_validated_value) = LONG_MAX Then
+                    If CLng(m_validated_value) = Long.MaxValue Then
 
-                        e.Value = LONG_MAX
+                        e.Value = Long.MaxValue
 
-                    ElseIf m_tipo_valuta = tipi_valuta.valuta_euro Then
+                    ElseIf m_tipo_valuta = tipo_valuta.euro Then
 
                         ' Euro limits are stored as a Long in millionths of a euro. For example,
                         ' 1500.25 is stored as 1500250000.
@@ -767,15 +767,15 @@ Public Class gestore_competenze_datagrid
                         ' An empty limit or the displayed text "Nessun limite" both mean no limit.
                         If String.IsNullOrEmpty(formattedValue) Then
 
-                            m_validated_value = LONG_MAX
+                            m_validated_value = Long.MaxValue
 
                         ElseIf String.Compare(formattedValue, "Nessun limite", True) = 0 Then
 
-                            m_validated_value = LONG_MAX
+                            m_validated_value = Long.MaxValue
 
                         Else
 
-                            If m_tipo_valuta = tipi_valuta.valuta_lira Then
+                            If m_tipo_valuta = tipo_valuta.lira Then
 
                                 If Not Long.TryParse(formattedValue, _
                                                      Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowTrailingWhite Or _
@@ -789,7 +789,7 @@ Public Class gestore_competenze_datagrid
 
                                 ElseIf valore_limite > 17858938573800797 Then
 
-                                    m_validated_value = LONG_MAX
+                                    m_validated_value = Long.MaxValue
 
                                 Else
 
@@ -812,7 +812,7 @@ Public Class gestore_competenze_datagrid
 
                                 ElseIf valore_reale > (9223372036854775807 / 1000000 - 1) Then
 
-                                    m_validated_value = LONG_MAX
+                                    m_validated_value = Long.MaxValue
 
                                 Else
 
@@ -1255,7 +1255,7 @@ Public Class gestore_competenze_datagrid
             For j = e.Row.Index - 1 To 0 Step -1
 
                 If new_decorrenza = CDate(m_competenze_DataGrid.Rows(j).Cells(m_Idecorrenza).Value) AndAlso _
-                   CLng(m_competenze_DataGrid.Rows(j).Cells(m_Ilimite).Value) = LONG_MAX Then
+                   CLng(m_competenze_DataGrid.Rows(j).Cells(m_Ilimite).Value) = Long.MaxValue Then
 
                     found_limite_max = True
 
@@ -1276,7 +1276,7 @@ Public Class gestore_competenze_datagrid
         If m_Iparametro >= 0 Then
             row.Cells(m_Iparametro).Value = 0.0
         End If
-        row.Cells(m_Ilimite).Value = LONG_MAX
+        row.Cells(m_Ilimite).Value = Long.MaxValue
         row.Cells(m_Inota).Value = ""
 
 
@@ -1694,7 +1694,7 @@ Public Class gestore_competenze_datagrid
 
         ' The keypad decimal key is replaced with DECIMAL_SEPARATOR only in euro mode. Lire values
         ' have no decimals.
-        If m_KeyDown_forced_comma And (m_tipo_valuta = tipi_valuta.valuta_euro Or m_tipo_valuta = tipi_valuta.valuta_euro) Then
+        If m_KeyDown_forced_comma And (m_tipo_valuta = tipo_valuta.euro Or m_tipo_valuta = tipo_valuta.euro) Then
 
             e.KeyChar = Chr(DECIMAL_SEPARATOR)
 
@@ -1764,7 +1764,7 @@ Public Class gestore_competenze_datagrid
 
                 ElseIf currentCell.ColumnIndex = m_Ilimite Then
 
-                    m_competenze_DataGrid.Rows(currentCell.RowIndex).Cells(currentCell.ColumnIndex).Value = LONG_MAX
+                    m_competenze_DataGrid.Rows(currentCell.RowIndex).Cells(currentCell.ColumnIndex).Value = Long.MaxValue
 
                 ElseIf currentCell.ColumnIndex = m_Inota Then
 
@@ -1902,7 +1902,7 @@ Public Class gestore_competenze_datagrid
                         ' the displayed text "Nessun limite". Load accepts the matching form for
                         ' each.
                         If (datarow.Cells.IndexOf(datacell) = m_Ilimite AndAlso _
-                            CLng(datacell.Value) = LONG_MAX) Then
+                            CLng(datacell.Value) = Long.MaxValue) Then
 
                             str_row += "nessun_limite" & vbTab
 
@@ -2182,7 +2182,7 @@ Public Class gestore_competenze_datagrid
                 If String.IsNullOrEmpty(str.Trim(vbTab)) Then Continue Do
 
                 val_param = 0
-                lim = LONG_MAX
+                lim = Long.MaxValue
 
                 'cerca il primo separatore
                 str_descrizione = ": "
@@ -2295,11 +2295,11 @@ Public Class gestore_competenze_datagrid
                         'controlla se si tratta di limite massimo
                         If with_extension Then
 
-                            If (String.Compare(Left(str, index_comma - 1).Trim(), LONG_MAX.ToString(), True) = 0 OrElse _
+                            If (String.Compare(Left(str, index_comma - 1).Trim(), Long.MaxValue.ToString(), True) = 0 OrElse _
                                 String.Compare(Left(str, index_comma - 1).Trim(), "nessun_limite", True) = 0 OrElse _
                                 String.Compare(Left(str, index_comma - 1).Trim(), Replace("nessun_limite", "_", " ", 1, -1, CompareMethod.Binary), True) = 0) Then
 
-                                lim = LONG_MAX
+                                lim = Long.MaxValue
 
                                 GoTo salta_controllo_verosimiglianza_lim
 
@@ -2309,9 +2309,9 @@ Public Class gestore_competenze_datagrid
 
                         If Not with_extension AndAlso String.Compare(Left(str, index_comma - 1).Trim(), "Nessun limite", True) = 0 Then
 
-                            lim = LONG_MAX
+                            lim = Long.MaxValue
 
-                        ElseIf m_tipo_valuta = tipi_valuta.valuta_lira Then
+                        ElseIf m_tipo_valuta = tipo_valuta.lira Then
 
                             'prova a convertire il limite
                             If Not Long.TryParse(Left(str, index_comma - 1), _
@@ -2328,7 +2328,7 @@ Public Class gestore_competenze_datagrid
 
                             If lim > 17858938573800797 Then
 
-                                lim = LONG_MAX
+                                lim = Long.MaxValue
 
                             End If
 
@@ -2350,7 +2350,7 @@ Public Class gestore_competenze_datagrid
 
                             If val_reale > (9223372036854775807 / 1000000 - 1) Then
 
-                                lim = LONG_MAX
+                                lim = Long.MaxValue
 
                             Else
 

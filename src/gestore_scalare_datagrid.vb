@@ -74,7 +74,7 @@ Public Class gestore_scalare_datagrid
             m_tipo_valuta = m_trimestre.tipo_valuta
         ElseIf Not IsNothing(m_conto) Then
             my_BindingList = m_conto.GetScalareBindingList()
-            m_tipo_valuta = dati_trimestre.EURO
+            m_tipo_valuta = tipo_valuta.euro
         Else
             Throw New MissingMemberException("gestore_scalare_datagrid.Use(): Bind method must be called before at least once.")
         End If
@@ -90,16 +90,16 @@ Public Class gestore_scalare_datagrid
 
         ' Column 0 is always Data valuta, so > 0 also skips the -100 marker.
         If m_Idebitori > 0 Then
-            If m_tipo_valuta = dati_trimestre.LIRA Then
+            If m_tipo_valuta = tipo_valuta.lira Then
                 m_scalare_DataGrid.Columns(m_Idebitori).Name = "Debitori / " & (1000L).ToString
-            Else    ' attuali dati_trimestre.EURO = 1
+            Else    ' attuali tipo_valuta.euro = 1
                 m_scalare_DataGrid.Columns(m_Idebitori).Name = "Debitori"
             End If
         End If
         If m_Icreditori > 0 Then
-            If m_tipo_valuta = dati_trimestre.LIRA Then
+            If m_tipo_valuta = tipo_valuta.lira Then
                 m_scalare_DataGrid.Columns(m_Icreditori).Name = "Creditori / " & (1000L).ToString
-            Else    ' attuali dati_trimestre.EURO = 1
+            Else    ' attuali tipo_valuta.euro = 1
                 m_scalare_DataGrid.Columns(m_Icreditori).Name = "Creditori"
             End If
         End If
@@ -348,9 +348,9 @@ Public Class gestore_scalare_datagrid
             temp_string &= vbCr & "Valuta reale considerata: "
             If IsNothing(m_scalare_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value) Then
                 temp_string &= "nothing"
-            ElseIf m_tipo_valuta = dati_trimestre.LIRA Then
+            ElseIf m_tipo_valuta = tipo_valuta.lira Then
                 temp_string &= CLng(m_scalare_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value).ToString
-            Else    ' attuali dati_trimestre.EURO = 1
+            Else    ' attuali tipo_valuta.euro = 1
                 ' The real value divides euro millionths by 1,000,000: a stored 12,340,000 shows
                 ' as 12.34.
                 temp_value = CDbl(m_scalare_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value) / 1000000.0
@@ -458,7 +458,7 @@ Public Class gestore_scalare_datagrid
                     Case m_Isaldi, _
                          m_IrettBanca, _
                          m_IrettRicalc
-                        If m_tipo_valuta = dati_trimestre.LIRA Then
+                        If m_tipo_valuta = tipo_valuta.lira Then
                             ' A zero amount is shown empty, except in the Saldi column when
                             ' read-only or on an editable data row. So zero adjustments, and the
                             ' zero saldo of the input row, appear blank.
@@ -471,7 +471,7 @@ Public Class gestore_scalare_datagrid
                             Else
                                 tempstring = ""
                             End If
-                        Else    ' attuali dati_trimestre.EURO <> dati_trimestre.LIRA
+                        Else    ' attuali tipo_valuta.euro <> tipo_valuta.lira
                             ' Scala_arrotonda_EURO turns the stored millionths back into euros
                             ' before the two-decimal display.
                             double_value = Scala_arrotonda_EURO(CLng(e.Value))
@@ -488,7 +488,7 @@ Public Class gestore_scalare_datagrid
                         e.FormattingApplied = True
 
                     Case m_Idebitori, m_Icreditori
-                        If m_tipo_valuta = dati_trimestre.LIRA Then
+                        If m_tipo_valuta = tipo_valuta.lira Then
                             ' Debitori and Creditori are shown in thousands of lire (as the Use
                             ' header says) or in whole euros. A stored euro value of
                             ' 12,345,678,000 is 12,345.678 before Arrotonda.
@@ -500,7 +500,7 @@ Public Class gestore_scalare_datagrid
                             Else
                                 tempstring = ""
                             End If
-                        Else    ' attuali dati_trimestre.EURO <> dati_trimestre.LIRA
+                        Else    ' attuali tipo_valuta.euro <> tipo_valuta.lira
                             long_value = Arrotonda(CDbl(e.Value) / 1000000.0)        ' per separare le migliaia facendo delle approssimazioni viene troncata la parte decimale < 1 di ogni migliaio
                             If CDbl(e.Value) <> 0.0 Then
                                 tempstring = FormatNumber(long_value, 0, TriState.True, TriState.False, TriState.True)
@@ -572,7 +572,7 @@ Public Class gestore_scalare_datagrid
                 Case m_Isaldi, _
                      m_IrettBanca, _
                      m_IrettRicalc
-                    If m_tipo_valuta = dati_trimestre.EURO Then     ' attuali dati_trimestre.EURO <> dati_trimestre.LIRA
+                    If m_tipo_valuta = tipo_valuta.euro Then     ' attuali tipo_valuta.euro <> tipo_valuta.lira
                         ' Euro amounts are kept as Long in millionths of a euro, so 12.34 typed
                         ' becomes 12,340,000. Lire are kept as whole lire with no scaling.
                         ' Formatting, the tooltip, the double-click offset and Load all rely on
@@ -623,7 +623,7 @@ Public Class gestore_scalare_datagrid
                             ' An empty amount counts as zero.
                             m_validated_value = 0
                             Exit Sub
-                        ElseIf m_tipo_valuta = dati_trimestre.LIRA Then
+                        ElseIf m_tipo_valuta = tipo_valuta.lira Then
                             ' Lire are whole numbers, so no decimal point is accepted. A value
                             ' past the fixed magnitude limit is rejected like unparsable text.
                             If Not Long.TryParse(string_value, NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, int_value) OrElse Math.Abs(int_value) > 17858938573800797L Then
@@ -635,7 +635,7 @@ Public Class gestore_scalare_datagrid
                             ' commit it.
                             m_validated_value = int_value
                             Exit Sub
-                        Else  ' attuali dati_trimestre.EURO <> dati_trimestre.LIRA
+                        Else  ' attuali tipo_valuta.euro <> tipo_valuta.lira
                             ' This bound keeps the later multiplication by 1,000,000 inside Long.
                             ' 9.223372036853775E+12 × 1,000,000 is just under Long.MaxValue (about
                             ' 9.2234E+18), so CLng in CellParsing cannot overflow.
@@ -1046,7 +1046,7 @@ Public Class gestore_scalare_datagrid
         ' e in automatico passo al euro la keypress riconosce un .!!! E viene convertita in ,
         ' non sapendo distinguere il punto delle migliaia
 
-        If m_KeyDown_forced_comma And m_tipo_valuta = dati_trimestre.EURO Then   ' attuali dati_trimestre.EURO <> dati_trimestre.LIRA
+        If m_KeyDown_forced_comma And m_tipo_valuta = tipo_valuta.euro Then   ' attuali tipo_valuta.euro <> tipo_valuta.lira
             ' Only in euro is the keypad decimal key turned into DECIMAL_SEPARATOR, since lire
             ' amounts have no decimal part.
             e.KeyChar = Chr(DECIMAL_SEPARATOR)      ' forzo l'ascii della virgola se in euro
@@ -1283,12 +1283,12 @@ Public Class gestore_scalare_datagrid
                 If int_index = 1 Then
                     long_value = 0
                 Else
-                    If m_tipo_valuta = dati_trimestre.LIRA Then
+                    If m_tipo_valuta = tipo_valuta.lira Then
                         If Not Long.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, long_value) OrElse Math.Abs(long_value) > 17858938573800797L Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore saldi non valido"
                             GoTo registrazione_errore
                         End If
-                    Else    ' attuali dati_trimestre.EURO = 1
+                    Else    ' attuali tipo_valuta.euro = 1
                         If Not Double.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > 9.223372036853775E+12 Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore saldi non valido"
                             GoTo registrazione_errore
@@ -1307,12 +1307,12 @@ Public Class gestore_scalare_datagrid
                 If int_index = 1 Then
                     rettifica_banca = 0
                 Else
-                    If m_tipo_valuta = dati_trimestre.LIRA Then
+                    If m_tipo_valuta = tipo_valuta.lira Then
                         If Not Long.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, rettifica_banca) OrElse Math.Abs(rettifica_banca) > 17858938573800797L Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore rettifica banca non valido"
                             GoTo registrazione_errore
                         End If
-                    Else    ' attuali dati_trimestre.EURO = 1
+                    Else    ' attuali tipo_valuta.euro = 1
                         If Not Double.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > 9.223372036853775E+12 Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore rettifica banca non valido"
                             GoTo registrazione_errore
@@ -1329,12 +1329,12 @@ Public Class gestore_scalare_datagrid
                 If int_index = 1 Then
                     rettifica_ricalcolo = 0
                 Else
-                    If m_tipo_valuta = dati_trimestre.LIRA Then
+                    If m_tipo_valuta = tipo_valuta.lira Then
                         If Not Long.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, rettifica_ricalcolo) OrElse Math.Abs(rettifica_ricalcolo) > 17858938573800797L Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore rettifica ricalcolo non valido"
                             GoTo registrazione_errore
                         End If
-                    Else    ' attuali dati_trimestre.EURO = 1
+                    Else    ' attuali tipo_valuta.euro = 1
                         If Not Double.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > 9.223372036853775E+12 Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore rettifica ricalcolo non valido"
                             GoTo registrazione_errore

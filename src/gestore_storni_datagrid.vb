@@ -460,4 +460,20 @@ Public Class gestore_storni_datagrid
         Return False
     End Function
 
+
+    ''' <summary>
+    ''' Binds the grid to the recalculation parameters that Use reads.
+    ''' </summary>
+    Public Overloads Sub Bind(ByVal l_parametri_ricalcolo As dati_ricalcolo, ByVal read_only_flag As Boolean)
+
+        m_parametri_ricalcolo = l_parametri_ricalcolo
+        m_trimestre = Nothing
+        m_conto = Nothing
+        m_read_only = read_only_flag
+        m_show_NON_editable = m_read_only
+
+        datagrid_setup()
+        m_modified_controls = False
+
+    End Sub
 End Class

@@ -13,7 +13,7 @@ Partial Public Class gestore_usura_datagrid
         Dim i As Integer
         Dim i_riga As Integer
 
-        Dim l_gestore_usura As gestore_usura
+        Dim l_gestore_usura As gestore_usura_datagrid
 
         Dim dt1 As dati_trimestre
 

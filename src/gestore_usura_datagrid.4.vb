@@ -1,6 +1,5 @@
 Partial Public Class gestore_usura_datagrid
 
-    Private Property m_usura_DataGrid As DataGridView
 
     ''' <summary>
     ''' Recomputes one quarter row: uncovered credit, thresholds, total, TEG and the compliance

@@ -66,10 +66,10 @@ Partial Public Class gestore_usura_datagrid
                     ' manual item is added once and selected. When the rows agree again it is
                     ' removed and the shared value is selected by index, which relies on item
                     ' index = enum value.
-                    If l_mis_match AndAlso (m_controllo_tipo_conto.Items.Count - 1) <= gestore_usura_datagrid.tipo_conto_usura.anticipi Then
-                        gestore_usura_datagrid.tipo_conto_aggiungi_item_manuali(m_controllo_tipo_conto, gestore_usura_datagrid.tipo_conto_usura.manuale)
+                    If l_mis_match AndAlso (m_controllo_tipo_conto.Items.Count - 1) <= tipo_conto_usura.anticipi Then
+                        gestore_usura_datagrid.tipo_conto_aggiungi_item_manuali(m_controllo_tipo_conto, tipo_conto_usura.manuale)
                         m_controllo_tipo_conto.SelectedIndex = (m_controllo_tipo_conto.Items.Count - 1)
-                    ElseIf Not l_mis_match AndAlso (m_controllo_tipo_conto.Items.Count - 1) > gestore_usura_datagrid.tipo_conto_usura.anticipi Then
+                    ElseIf Not l_mis_match AndAlso (m_controllo_tipo_conto.Items.Count - 1) > tipo_conto_usura.anticipi Then
                         gestore_usura_datagrid.tipo_conto_rimuovi_item_manuali(m_controllo_tipo_conto)
                         m_controllo_tipo_conto.SelectedIndex = l_previous_value
                     End If
@@ -427,12 +427,6 @@ Partial Public Class gestore_usura_datagrid
     ''' Values must stay contiguous from 0, because combo box indexes are used as enum values. Items
     ''' 0-2 are always present, and manuale (3) appears only while data rows disagree.
     ''' </summary>
-    Public Enum tipo_conto_usura
-        ordinario = 0
-        ord_non_affidato = 1
-        anticipi = 2
-        manuale = 3
-    End Enum
 
     ''' <summary>
     ''' Returns display strings in enum order, including "Scelta manuale".
@@ -598,22 +592,6 @@ Partial Public Class gestore_usura_datagrid
     ''' Each modified state is its base state + 3 (3 &lt;- 0, 4 &lt;- 1, 5 &lt;- 2).
     ''' CellValueChanged relies on this offset when it picks the item to add.
     ''' </summary>
-    Public Enum tipo_caricamento_numeri_usura
-        'rate/competenze caricate dal database
-        banca = 0
-        banca_enucleato = 1
-
-        'rate/competenze e parametri tecnici ricalcolati al variare degli input
-        ricalcolo = 2
-
-        'in questo stato si hanno: 
-        '   rate/competenze caricate dal database e modificate manualmente
-        '   oppure un caricamento manuale dei parametri tecnici
-        'ricalcolo automatico al variare degli input disattivo
-        banca_modificato = 3
-        banca_enucleato_modificato = 4
-        ricalcolo_modificato = 5
-    End Enum
 
     ''' <summary>
     ''' Strings in enum order, so the array position equals the enum value.
@@ -696,7 +674,7 @@ Partial Public Class gestore_usura_datagrid
         'carica elementi item manuali
         Dim elenco As Array = System.Enum.GetValues(GetType(tipo_caricamento_numeri_usura))
 
-        For l_ricorsione = gestore_usura_datagrid.tipo_caricamento_numeri_usura.banca_modificato To elenco.GetUpperBound(0)
+        For l_ricorsione = tipo_caricamento_numeri_usura.banca_modificato To elenco.GetUpperBound(0)
 
             'se index non è specificato carica tutti gli item
             If index < 0 OrElse index = l_ricorsione Then
@@ -709,7 +687,7 @@ Partial Public Class gestore_usura_datagrid
     ''' </summary>
     Public Shared Sub tipo_caricamento_numeri_rimuovi_item_manuali(ByRef l_controllo_tipo_caricamento_numeri As ComboBox)
         'indipendentemente dall'impostazione di index rimuove tutti gli item manuali. Vengono conservati gli items tipo 0 1 2
-        While (l_controllo_tipo_caricamento_numeri.Items.Count - 1) > gestore_usura_datagrid.tipo_caricamento_numeri_usura.ricalcolo
+        While (l_controllo_tipo_caricamento_numeri.Items.Count - 1) > tipo_caricamento_numeri_usura.ricalcolo
             l_controllo_tipo_caricamento_numeri.Items.Remove(l_controllo_tipo_caricamento_numeri.Items(l_controllo_tipo_caricamento_numeri.Items.Count - 1))
         End While
     End Sub

@@ -1,7 +1,6 @@
 Partial Public Class ricalcolatore
     Implements IDisposable
 
-    Private Property m_DataGrid As DataGridView
 
     ''' <summary>
     ''' Rebuilds the grid with the bank and recalculated balances side by side. Exits without
@@ -182,7 +181,7 @@ Partial Public Class ricalcolatore
                 Dim r1 As riga_scalare
                 Dim ind_fine_scalare As String
 
-                If l_tipo_valuta = tipo_generazione_output.output_in_termini_euro Then
+                If l_tipo_valuta = tipo_valuta.euro Then
                     r1 = m_disponibile_banca_complessivo(start_banca)
                     ind_fine_scalare = " € " & FormatNumber(Scala_arrotonda_EURO(r1.rettifica_banca), 2, TriState.True, TriState.False, TriState.True)
                 Else
@@ -204,7 +203,7 @@ Partial Public Class ricalcolatore
                 ' date. Conversion works on the local copy v, so the running balance stays in euro
                 ' and is never converted twice.
                 Dim v As Int64 = disponibile_saldo_banca
-                If l_tipo_valuta = tipo_generazione_output.output_in_termini_lire Then
+                If l_tipo_valuta = tipo_valuta.lira Then
                     riga_valori_competenza.Converti_Euro2Lira(v)
                 End If
                 Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)
@@ -220,7 +219,7 @@ Partial Public Class ricalcolatore
 
             If ha_ancora_rettificato_non_finalizzata Then
                 letto_rettificato = False
-                If l_tipo_valuta = tipo_generazione_output.output_in_termini_euro Then
+                If l_tipo_valuta = tipo_valuta.euro Then
                     r2 = m_disponibile_rettificato_complessivo(start_ricalcolato)
                     ind_fine_scalare_2 = " € " & FormatNumber(Scala_arrotonda_EURO(r2.rettifica_ricalcolo), 2, TriState.True, TriState.False, TriState.True)
                 Else
@@ -234,7 +233,7 @@ Partial Public Class ricalcolatore
                 start_ricalcolato += 1
             ElseIf Not letto_rettificato Then
                 Dim v As Int64 = disponibile_saldo_rettificato
-                If l_tipo_valuta = tipo_generazione_output.output_in_termini_lire Then
+                If l_tipo_valuta = tipo_valuta.lira Then
                     riga_valori_competenza.Converti_Euro2Lira(v)
                 End If
 
@@ -254,7 +253,7 @@ Partial Public Class ricalcolatore
                 disponibile_interessi = disponibile_saldo_rettificato - disponibile_saldo_banca
                 Dim saldo_banca As Double = disponibile_saldo_banca
 
-                If l_tipo_valuta = tipo_generazione_output.output_in_termini_lire Then
+                If l_tipo_valuta = tipo_valuta.lira Then
                     riga_valori_competenza.Converti_Euro2Lira(disponibile_interessi)
                     riga_valori_competenza.Converti_Euro2Lira(saldo_banca)
                 End If

@@ -128,9 +128,9 @@ Partial Public Class ricalcolatore
 
         ' Converts the caller's movement in place, before it is cloned, so the caller sees the
         ' converted amounts.
-        If m_parametri.tipo_valuta = tipo_valuta_usura.lira And l_valuta = tipo_valuta_usura.euro Then
+        If m_parametri.tipo_valuta = tipo_valuta.lira And l_valuta = tipo_valuta.euro Then
             riga_movimenti.Converti_Euro2Lira(l_movimento)
-        ElseIf m_parametri.tipo_valuta = tipo_valuta_usura.euro And l_valuta = tipo_valuta_usura.lira Then
+        ElseIf m_parametri.tipo_valuta = tipo_valuta.euro And l_valuta = tipo_valuta.lira Then
             riga_movimenti.Converti_Lira2Euro(l_movimento)
         End If
 
@@ -227,7 +227,7 @@ Partial Public Class ricalcolatore
         interessi_addebitati = 0
         valore = CLng(l_trimestre.dati_usura_ricalcolo.interessi_debitori)
 
-        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta_usura.lira Then
+        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta.lira Then
             riga_valori_competenza.Converti_Lira2Euro(valore)
         End If
         If valore > 0 Then
@@ -241,7 +241,7 @@ Partial Public Class ricalcolatore
                 movimento_storno.IsRettificaUsuraInteressi = True
 
                 'Aggiungo il movimento di storno la lista
-                Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta_usura.euro)
+                Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta.euro)
                 movimento_storno = Nothing
             End If
         End If
@@ -249,7 +249,7 @@ Partial Public Class ricalcolatore
         'Annullo il CMS
         CMS_addebitate = 0
         valore = CLng(l_trimestre.dati_usura_ricalcolo.CMS)
-        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta_usura.lira Then
+        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta.lira Then
             riga_valori_competenza.Converti_Lira2Euro(valore)
         End If
         If valore > 0 Then
@@ -261,7 +261,7 @@ Partial Public Class ricalcolatore
                                                  0, _
                                                  valore, tipo_operazione.storno_avere, tipo_rimessa.mai, 0, 0, "annullam.")
                 movimento_storno.IsRettificaUsuraCMS = True
-                Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta_usura.euro)
+                Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta.euro)
                 movimento_storno = Nothing
             End If
         End If
@@ -269,7 +269,7 @@ Partial Public Class ricalcolatore
         'Annullo le spese per la chiusura del fido (qualora ci siano)
         spese_addebitate = 0
         valore = CLng(l_trimestre.dati_usura_ricalcolo.spese)
-        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta_usura.lira Then
+        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta.lira Then
             riga_valori_competenza.Converti_Lira2Euro(valore)
         End If
         If valore > 0 Then
@@ -280,14 +280,14 @@ Partial Public Class ricalcolatore
                                                  dati_trimestre.data_fine_solare(l_trimestre.anno, l_trimestre.quarto), 0, _
                                                  valore, tipo_operazione.storno_avere, tipo_rimessa.mai, 0, 0, "annullam.")
                 movimento_storno.IsRettificaUsuraSpese = True
-                Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta_usura.euro)
+                Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta.euro)
                 movimento_storno = Nothing
             End If
         End If
 
         'Annullo le altre spese
         valore = CLng(l_trimestre.dati_usura_ricalcolo.altre_spese)
-        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta_usura.lira Then
+        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta.lira Then
             riga_valori_competenza.Converti_Lira2Euro(valore)
         End If
         If valore > 0 Then
@@ -296,7 +296,7 @@ Partial Public Class ricalcolatore
                     movimento_singolo_storno = New riga_movimenti
                     Dim dare_sm As Int64 = movimento_corrente.dare
                     Dim avere_sm As Int64 = movimento_corrente.avere + movimento_corrente.rettifica_banca
-                    If l_trimestre.tipo_valuta = tipo_valuta_usura.lira Then
+                    If l_trimestre.tipo_valuta = tipo_valuta.lira Then
                         'Devo convertire il movimento in euro
                         riga_valori_competenza.Converti_Lira2Euro(dare_sm)
                         riga_valori_competenza.Converti_Lira2Euro(avere_sm)
@@ -320,7 +320,7 @@ Partial Public Class ricalcolatore
                                                                  tipo_rimessa.mai, 0, 0, "annull. altre")
                         'Inserisco il movimento singolo di storno nella lista
                         movimento_singolo_storno.IsRettificaUsuraSpese = True
-                        Aggiungi_movimento_rettifica_usura(movimento_singolo_storno, tipo_valuta_usura.euro)
+                        Aggiungi_movimento_rettifica_usura(movimento_singolo_storno, tipo_valuta.euro)
                     End If
                     movimento_singolo_storno = Nothing
 
@@ -340,7 +340,7 @@ Partial Public Class ricalcolatore
                                                       dati_trimestre.data_fine_solare(l_trimestre.anno, l_trimestre.quarto), 0, _
                                                       (l_altre_spese_tabella - valore), tipo_operazione.storno_avere, tipo_rimessa.mai, 0, 0, "annull. addeb.")
                 movimento_competenza.IsRettificaUsuraSpese = True
-                Aggiungi_movimento_rettifica_usura(movimento_competenza, tipo_valuta_usura.euro)
+                Aggiungi_movimento_rettifica_usura(movimento_competenza, tipo_valuta.euro)
                 movimento_competenza = Nothing
             End If
         End If
@@ -392,7 +392,7 @@ Partial Public Class ricalcolatore
                                               spese_msgs)
 
         valore = l_trimestre.dati_usura_ricalcolo.numeri_debitori
-        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta_usura.lira Then
+        If l_trimestre.dati_usura_ricalcolo.tipo_valuta = tipo_valuta.lira Then
             riga_scalare.Converti_Lira2Euro(valore)
         End If
         ' The charge at the threshold is soglia × debit numbers / days, e.g. 0.1 × 3,650,000 / 365
@@ -406,7 +406,7 @@ Partial Public Class ricalcolatore
                                          dati_trimestre.data_fine_solare(l_trimestre.anno, l_trimestre.quarto), 0, _
                                          spese_msgs, tipo_operazione.storno_avere, tipo_rimessa.mai, 0, 0, "ricond.")
         movimento_storno.IsRettificaUsuraSpese = True
-        Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta_usura.euro)
+        Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta.euro)
         movimento_storno = Nothing
 
         movimento_storno = New riga_movimenti
@@ -415,7 +415,7 @@ Partial Public Class ricalcolatore
                                          competenza_msgs, tipo_operazione.storno_avere, tipo_rimessa.mai, 0, 0, "ricond.")
         movimento_storno.IsRettificaUsuraCMS = True
 
-        Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta_usura.euro)
+        Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta.euro)
         movimento_storno = Nothing
 
         'Aggiungo la competenza per arrivare a competenza_soglia
@@ -432,7 +432,7 @@ Partial Public Class ricalcolatore
                                          dati_trimestre.data_fine_solare(l_trimestre.anno, l_trimestre.quarto), competenza_soglia, _
                                          competenza_legale, tipo_competenza, tipo_rimessa.mai, 0, 0, "ricond.")
         movimento_storno.IsRettificaUsuraInteressi = True
-        Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta_usura.euro)
+        Aggiungi_movimento_rettifica_usura(movimento_storno, tipo_valuta.euro)
         movimento_storno = Nothing
     End Sub
 

@@ -11,7 +11,6 @@ Partial Public Class ricalcolatore
     ''' <summary>
     ''' Each call rebinds this to the grid being filled, and all cell writes go to it.
     ''' </summary>
-    Private Property m_DataGrid As DataGridView
 
 
     ''' <summary>

@@ -39,46 +39,46 @@ Partial Public Class ricalcolatore
         If IsNothing(l_DataGrid) Then Exit Sub
 
         'Assegna le competenze disponibili
-        If Not IsNothing(m_competenze_banca(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI)) Then competenze_disponibili(0) = m_competenze_banca(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI).Clone Else competenze_disponibili(0) = Nothing
+        If Not IsNothing(m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(0) = m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(0) = Nothing
         ' Every store here and below is indexed by year minus 1900 and quarter minus one. For
         ' example, year 2004, quarter 2 reads slot (104, 1). An l_quarto of 0 gives index -1 and
         ' throws.
-        If Not IsNothing(m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI)) Then competenze_disponibili(1) = m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI).Clone Else competenze_disponibili(1) = Nothing
-        If Not IsNothing(m_competenze(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI)) Then competenze_disponibili(2) = m_competenze(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI).Clone Else competenze_disponibili(2) = Nothing
-        If Not IsNothing(m_competenze_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI)) Then competenze_disponibili(3) = m_competenze_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI).Clone Else competenze_disponibili(3) = Nothing
+        If Not IsNothing(m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(1) = m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(1) = Nothing
+        If Not IsNothing(m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(2) = m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(2) = Nothing
+        If Not IsNothing(m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(3) = m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(3) = Nothing
 
         'Assegna le competenze CMS
-        If Not IsNothing(m_competenze_banca(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS)) Then competenze_disponibili_cms(0) = m_competenze_banca(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS).Clone Else competenze_disponibili_cms(0) = Nothing
-        If Not IsNothing(m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS)) Then competenze_disponibili_cms(1) = m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS).Clone Else competenze_disponibili_cms(1) = Nothing
-        If Not IsNothing(m_competenze(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS)) Then competenze_disponibili_cms(2) = m_competenze(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS).Clone Else competenze_disponibili_cms(2) = Nothing
-        If Not IsNothing(m_competenze_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS)) Then competenze_disponibili_cms(3) = m_competenze_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS).Clone Else competenze_disponibili_cms(3) = Nothing
+        If Not IsNothing(m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(0) = m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(0) = Nothing
+        If Not IsNothing(m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(1) = m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(1) = Nothing
+        If Not IsNothing(m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(2) = m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(2) = Nothing
+        If Not IsNothing(m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(3) = m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(3) = Nothing
 
         'Assegna le spese/storni bancarie
-        If Not IsNothing(m_competenze_banca(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI)) Then competenze_disponibili_storni(0) = m_competenze_banca(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI).Clone Else competenze_disponibili_storni(0) = Nothing
-        If Not IsNothing(m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI)) Then competenze_disponibili_storni(1) = m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI).Clone Else competenze_disponibili_storni(1) = Nothing
-        If Not IsNothing(m_competenze(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI)) Then competenze_disponibili_storni(2) = m_competenze(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI).Clone Else competenze_disponibili_storni(2) = Nothing
-        If Not IsNothing(m_competenze_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI)) Then competenze_disponibili_storni(3) = m_competenze_extra(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI).Clone Else competenze_disponibili_storni(3) = Nothing
+        If Not IsNothing(m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(0) = m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(0) = Nothing
+        If Not IsNothing(m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(1) = m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(1) = Nothing
+        If Not IsNothing(m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(2) = m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(2) = Nothing
+        If Not IsNothing(m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(3) = m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(3) = Nothing
 
         'Assegna l'ammontare dei valori iniziali nella contabilità
-        valore_iniziale(0) = m_competenze_banca_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI)
+        valore_iniziale(0) = m_competenze_banca_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)
         ' Initial values are read whether or not the matching entry exists. The vertical blocks
         ' use the recalculated initial values even when the recalculated entry is Nothing.
-        valore_iniziale(1) = m_competenze_banca_extra_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI)
-        valore_iniziale(2) = m_competenze_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI)
-        valore_iniziale(3) = m_competenze_extra_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.LIMITI_MAGGIORI)
+        valore_iniziale(1) = m_competenze_banca_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)
+        valore_iniziale(2) = m_competenze_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)
+        valore_iniziale(3) = m_competenze_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)
 
         'Assegna l'ammontare dei valori iniziali nella contabilità
-        valore_iniziale_cms(0) = m_competenze_banca_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS)
-        valore_iniziale_cms(1) = m_competenze_banca_extra_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS)
-        valore_iniziale_cms(2) = m_competenze_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS)
-        valore_iniziale_cms(3) = m_competenze_extra_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.CMS)
-        valore_iniziale_storni(0) = m_competenze_banca_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI)
-        valore_iniziale_storni(1) = m_competenze_banca_extra_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI)
-        valore_iniziale_storni(2) = m_competenze_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI)
-        valore_iniziale_storni(3) = m_competenze_extra_iniziale(l_anno - 1900, l_quarto - 1, proprieta_deposito_competenze.PAGAMENTI_STORNI)
+        valore_iniziale_cms(0) = m_competenze_banca_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)
+        valore_iniziale_cms(1) = m_competenze_banca_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)
+        valore_iniziale_cms(2) = m_competenze_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)
+        valore_iniziale_cms(3) = m_competenze_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)
+        valore_iniziale_storni(0) = m_competenze_banca_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.spese)
+        valore_iniziale_storni(1) = m_competenze_banca_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.spese)
+        valore_iniziale_storni(2) = m_competenze_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.spese)
+        valore_iniziale_storni(3) = m_competenze_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.spese)
 
         'Converte l'ammontare dei valori iniziali nella contabilità nella valuta richiesta
-        If l_tipo_valuta = tipo_valuta.LIRA Then
+        If l_tipo_valuta = tipo_valuta.lira Then
             ' Initial values are plain Long amounts and are always converted, even when the method
             ' exits early below. The entries are converted separately, and only when present.
             For n = 0 To 3
@@ -183,7 +183,7 @@ Partial Public Class ricalcolatore
         Scrivi_cella(nome, tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
 
         'Converte le competenze nel valuta di riferimento
-        If m_tipo_valuta = tipo_valuta.LIRA Then
+        If m_tipo_valuta = tipo_valuta.lira Then
             ' This conversion runs after the early exit and skips missing entries, which later
             ' show as "Nessun dato".
             For n = 0 To 3
@@ -618,4 +618,18 @@ Partial Public Class ricalcolatore
 
     End Sub
 
+
+    Public Function ricalcolo(ByVal controlla_licenza As Boolean) As Boolean
+        Throw New NotImplementedException()
+    End Function
+
+    Public Sub Aggiorna_Griglia_Competenze(ByVal l_DataGrid As DataGridView, ByVal l_trimestre As dati_trimestre, Optional ByVal l_tipo As tipo_competenza = -1)
+        Throw New NotImplementedException()
+    End Sub
+
+    Public Sub Aggiorna_Griglia_Confronto_Creditori(ByVal l_DataGrid As DataGridView, ByVal l_tipo_valuta As Byte, ByVal l_dettagli_banca(,) As dati_creditori, _
+                                                    ByVal l_credito_imposta_banca As Integer, ByVal ANNO As Integer, ByVal QUARTO As Byte, _
+                                                    ByVal ANNO_END As Integer, ByVal QUARTO_END As Byte)
+        Throw New NotImplementedException()
+    End Sub
 End Class

@@ -485,7 +485,7 @@ Public Class riga_condizioni_competenza
 
             ' Newer versions add a message column after the note. The last field may lack a
             ' trailing tab, so it runs to the end of the line.
-            If versione >= TIPO_VERSIONE_FILE.est_trattamenti_fiscali Then
+            If versione >= TIPO_VERSIONE_FILE.VERSIONE_2 Then
                 str_riga = Trim(Right(str_riga, Len(str_riga) - indice))
 
                 indice = InStr(1, str_riga, vbTab, CompareMethod.Text)

@@ -1286,4 +1286,13 @@ Public Class riga_movimenti
         Return True
     End Function
 #End Region
+
+
+    Public Function load_in_sequenza(ByVal InputLine As String, ByVal l_tipo_valuta As Integer, ByRef err_msg As String) As Boolean
+        Throw New NotImplementedException()
+    End Function
+
+    Public Function load_in_sequenza_cartacea(ByVal InputLine As String, ByVal l_tipo_valuta As Integer, ByRef err_msg As String) As Boolean
+        Throw New NotImplementedException()
+    End Function
 End Class
