@@ -1,0 +1,30 @@
+Imports System.Reflection
+
+''' <summary>
+''' Answers the message boxes that a test's path shows on this thread, with the given button,
+''' and keeps their texts.
+''' </summary>
+Public Class MessageBoxCatcher
+    Implements IDisposable
+
+    Public ReadOnly Texts As New List(Of String)
+    Private ReadOnly m_answer As DialogResult
+    Private WithEvents m_timer As New Timer With {.Interval = 100}
+
+    Public Sub New(Optional ByVal answer As DialogResult = DialogResult.OK)
+        m_answer = answer
+        m_timer.Start()
+    End Sub
+
+    Private Sub m_timer_Tick(sender As Object, e As EventArgs) Handles m_timer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.GetType.Name <> "MessageBoxForm" Then Continue For
+            Texts.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+            f.DialogResult = m_answer
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_timer.Dispose()
+    End Sub
+End Class
