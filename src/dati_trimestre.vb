@@ -1,4 +1,4 @@
-Imports System.Globalization
+﻿Imports System.Globalization
 Imports System.IO
 
 Partial Public Class dati_trimestre
@@ -3952,7 +3952,96 @@ tipo_valuta:
 #End Region
 
 
+  'costruttore con trimestre di riferimento (ne copia le impostazioni, mai le liste)
   Public Sub New(ByVal lanno As Integer, ByVal lquarto As Byte, ByVal default_trimestre As dati_trimestre)
-    Throw New NotImplementedException()
+    Dim l_i_tipo_competenza As Integer
+    Dim row_movimento As riga_movimenti
+    Dim l_tipo_rimessa As tipo_rimessa
+
+    '----- CHIAVE PRIMARIA E VALUTA -----
+    m_anno = lanno
+    m_quarto = lquarto
+    If lanno < DEFAULT_PRIMO_ANNO_EURO Then
+      m_tipo_valuta = VALUTA_LIRE
+    Else
+      m_tipo_valuta = VALUTA_EURO
+    End If
+
+    '----- LISTE DATI (le binding lists restano Nothing) -----
+    m_lista_scalare = New List(Of riga_scalare)(DEFAULT_LUNGHEZZA_SCALARE)
+    m_residui_scalare = New List(Of riga_scalare)(DEFAULT_LUNGHEZZA_SCALARE)
+    m_lista_movimenti = New List(Of riga_movimenti)(DEFAULT_LUNGHEZZA_MOVIMENTI)
+    m_lista_tassi_debito = New List(Of riga_condizioni_competenza)(DEFAULT_LUNGHEZZA_COSTI)
+    m_lista_tassi_credito = New List(Of riga_condizioni_competenza)(DEFAULT_LUNGHEZZA_COSTI)
+    m_lista_CMS = New List(Of riga_condizioni_competenza)(DEFAULT_LUNGHEZZA_COSTI)
+    m_lista_competenze_cartacee = New List(Of riga_movimenti)(DEFAULT_LUNGHEZZA_COSTI)
+    m_lista_competenze_calcolo_banca = New List(Of dati_competenze)
+    m_lista_competenze_ricalcolo = New List(Of dati_competenze)
+
+    '----- VALORI DI DEFAULT -----
+    m_dati_scalare_valid = False
+    m_dati_movimenti_valid = False
+    m_consistente = False
+    m_tipo_inserimento = INS_MOVIMENTI
+    'aliquota fiscale del periodo: 30% fino a giugno 1996, 27% fino al 2011, 20% fino a giugno 2014, poi 26%
+    If lanno < 1996 OrElse (lanno = 1996 And lquarto <= 2) Then
+      m_aliquota_fiscale = DEFAULT_ALIQUOTA_FISCALE_ANTE_GIUGNO_1996
+    ElseIf lanno < 2012 Then
+      m_aliquota_fiscale = DEFAULT_ALIQUOTA_FISCALE_ANTE_2012
+    ElseIf lanno < 2014 OrElse (lanno = 2014 And lquarto <= 2) Then
+      m_aliquota_fiscale = DEFAULT_ALIQUOTA_FISCALE_DAL_2012
+    Else
+      m_aliquota_fiscale = DEFAULT_ALIQUOTA_FISCALE_DAL_2014
+    End If
+    m_spese_no_ricalcolo = 0
+    m_spese_usura = 0
+    m_aggiungi_spese_usura = False
+    m_saldo_iniziale_movimenti = 0
+    m_postergati_scalare = 0
+    m_saldo_finale_movimenti = 0
+    m_tipo_data_operazione_scalare = tipo_data_scalare.data_valuta
+    m_data_specifica_operazione_scalare = data_fine_solare(lanno, lquarto)
+    m_data_disponibilità_scalare = 0
+    m_tipo_rimessa_scalare = DEFAULT_RIMESSA_MOVIMENTI
+    m_tipo_rettifiche_coincidenti = AGGIUNTA_RETTIFICHE_SOSTITUTIVE
+    m_liquidazione_debitori = tipo_liquidazione_antergata.saldo_precedenti
+    m_liquidazione_creditori = tipo_liquidazione_antergata.saldo_precedenti
+    m_liquidazione_CMS = tipo_liquidazione_antergata.saldo_precedenti
+    m_saldi_CMS = tipo_saldi_CMS.valuta_scalare
+
+    '----- IMPOSTAZIONI DAL TRIMESTRE DI RIFERIMENTO -----
+    'lette dalle proprietà, senza controllo di dispose: il riferimento può essere già distrutto
+    If Not IsNothing(default_trimestre) Then
+      m_tipo_inserimento = default_trimestre.tipo_inserimento
+      m_liquidazione_debitori = default_trimestre.liquidazione_debitori
+      m_liquidazione_creditori = default_trimestre.liquidazione_creditori
+      m_liquidazione_CMS = default_trimestre.liquidazione_CMS
+      m_saldi_CMS = default_trimestre.saldi_CMS
+      m_tipo_data_operazione_scalare = default_trimestre.tipo_data_operazione_scalare
+      m_data_disponibilità_scalare = default_trimestre.data_disponibilità_scalare
+      m_tipo_rettifiche_coincidenti = default_trimestre.tipo_rettifiche_coincidenti
+      m_tipo_rimessa_scalare = default_trimestre.tipo_rimessa_scalare
+      m_aggiungi_spese_usura = default_trimestre.aggiungi_spese_usura
+    End If
+
+    '----- RIGHE FISSE DELLE COMPETENZE CARTACEE (una per tipo di competenza, come in Load) -----
+    For l_i_tipo_competenza = 0 To [Enum].GetValues(GetType(tipo_competenza)).GetUpperBound(0)
+      If CType(l_i_tipo_competenza, tipo_competenza) = tipo_competenza.tasso_credito Then
+        l_tipo_rimessa = tipo_rimessa.saldo_neg_extra
+      Else
+        l_tipo_rimessa = tipo_rimessa.mai
+      End If
+      row_movimento = New riga_movimenti
+      row_movimento.SetAllData(data_fine_solare(m_anno, m_quarto), data_fine_solare(m_anno, m_quarto), 0, 0, _
+                               riga_condizioni_competenza.competenza2tipo_operazione(CType(l_i_tipo_competenza, tipo_competenza)), _
+                               l_tipo_rimessa, 0, 0, New Date(0L), _
+                               riga_condizioni_competenza.competenza2stringa(CType(l_i_tipo_competenza, tipo_competenza)), "")
+      m_lista_competenze_cartacee.Add(row_movimento)
+      row_movimento = Nothing
+    Next
+
+    '----- COMPETENZE CALCOLATE (dopo la valuta: i dati usura la prendono) -----
+    Reset_competenze_calcolo_banca()
+    Reset_competenze_ricalcolo()
   End Sub
 End Class

@@ -12,8 +12,9 @@ Module variabili_globali
     ''' </summary>
     Public PARAMETRI_DATA_DISPONIBILE() As tipo_data_disponibilità
 
-    Public FATTORE_ORDINE_FINALE_LUT(,) As Long
-    Public FATTORE_ORDINE_INIZIALE_LUT(,) As Long
+    'righe: anni 1900-2100, colonne: quarti 1-4 (cfr. Inizializza_LUT_ORDINE_CAPITALIZZAZIONI)
+    Public FATTORE_ORDINE_FINALE_LUT(200, 3) As Long
+    Public FATTORE_ORDINE_INIZIALE_LUT(200, 3) As Long
     Public FATTORE_ORDINE_OPERAZIONE_LUT As Long
 
     'versione (non) DEMO--------------------------------------------------
@@ -42,7 +43,10 @@ Module variabili_globali
     Public Const STRINGA_VERSIONE_FILE_CORRENTE As String = "VERSIONE 6.0"
 
     'Variabili separatori screttore------------------------------------
-    Public DECIMAL_SEPARATOR As Integer
+    'cultura fissa del programma (numeri con la virgola decimale, date giorno/mese/anno),
+    'indipendente dalle impostazioni della macchina
+    Private Const NOME_CULTURA As String = "it-IT"
+    Public DECIMAL_SEPARATOR As Integer = AscW(CultureInfo.GetCultureInfo(NOME_CULTURA).NumberFormat.NumberDecimalSeparator)
 
     'variabili di progetto TASTIERINI--------------------------------------------------
     Public Const TASTIERINO_VIRGOLA_LIRE As Boolean = True
@@ -158,8 +162,8 @@ Module variabili_globali
     ''' Nothing until assigned. The separators the number styles above accept come from whatever
     ''' culture is set here.
     ''' </summary>
-    Public STILE_CULTURA As System.Globalization.CultureInfo
-    Public DTFI As System.Globalization.DateTimeFormatInfo
+    Public STILE_CULTURA As System.Globalization.CultureInfo = Imposta_cultura(NOME_CULTURA)
+    Public DTFI As System.Globalization.DateTimeFormatInfo = STILE_CULTURA.DateTimeFormat
 
     Public Const VALUTA_LIRE As Byte = 0
     Public Const VALUTA_EURO As Byte = 1
@@ -182,14 +186,15 @@ Module variabili_globali
 
 
     'date capitalizzazione------------------
-    Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_DEBITORI As Date
+    'fine trimestre 30/06/2000: dal 1/07/2000 la capitalizzazione segue la delibera CICR del 9/02/2000
+    Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_DEBITORI As Date = New Date(2000, 6, 30)
     ''' <summary>
     ''' Not Const: these dates hold Date.MinValue until assigned.
     ''' </summary>
-    Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_CREDITORI As Date
-    Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_CMS As Date
-    Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_SPESE As Date
-    Public DEFAULT_SOGLIA_PERIODO_CREDITORI As Date
+    Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_CREDITORI As Date = New Date(2000, 6, 30)
+    Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_CMS As Date = New Date(2000, 6, 30)
+    Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_SPESE As Date = New Date(2000, 6, 30)
+    Public DEFAULT_SOGLIA_PERIODO_CREDITORI As Date = New Date(2000, 6, 30)
 
     'variabile estensione competenze-------------------------------
     Public Const INTERESSI_CREDITORI_STRINGA As String = "Interessi creditori"
@@ -258,5 +263,16 @@ Module variabili_globali
     ''' The spaces on both sides are part of the separator.
     ''' </summary>
     Public Const TAG_NOTA_ADDED As String = " - "
+
+    ''' <summary>
+    ''' Culture used to read and write numbers and dates; it also becomes the culture of the
+    ''' program's threads, since FormatNumber and Date.TryParse use the current culture.
+    ''' </summary>
+    Private Function Imposta_cultura(ByVal l_nome As String) As CultureInfo
+        Dim l_cultura As CultureInfo = CultureInfo.GetCultureInfo(l_nome)
+        CultureInfo.DefaultThreadCurrentCulture = l_cultura
+        Threading.Thread.CurrentThread.CurrentCulture = l_cultura
+        Return l_cultura
+    End Function
 
 End Module
