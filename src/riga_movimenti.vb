@@ -1288,11 +1288,78 @@ Public Class riga_movimenti
 #End Region
 
 
+#Region "Caricamento da sequenza"
+    ''' <summary>
+    ''' Reads one line of a movement sequence (.mvn) in the layout of Save: data, valuta, dare,
+    ''' avere, descrizione, rimessa, rettifica banca, rettifica ricalcolo, nota, messaggio. From dare
+    ''' on a field may be empty or missing and takes the default of the grid import. l_tipo_valuta
+    ''' 0 reads whole lire, 1 euro. err_msg has no row number: the caller adds it.
+    ''' </summary>
     Public Function load_in_sequenza(ByVal InputLine As String, ByVal l_tipo_valuta As Integer, ByRef err_msg As String) As Boolean
-        Throw New NotImplementedException()
+        If load(Completa_riga_sequenza(Split(InputLine, vbTab), tipo_operazione.generica_data_valuta), False, TIPO_VERSIONE_FILE.VERSIONE_6, CByte(l_tipo_valuta), err_msg) Then Return True
+        ' toglie il prefisso "Riga 0, " messo da load
+        err_msg = Mid(err_msg, InStr(err_msg, ", ") + 2)
+        Return False
     End Function
 
+    ''' <summary>
+    ''' Reads one paper row of a competence sequence (.cmp): valuta, dare, avere, descrizione
+    ''' (default spese trimestrali), nota, messaggio. As in the commit of the paper rows, the
+    ''' operation date is the solar end of the valuta's quarter, the rettifiche are 0 and the
+    ''' rimessa follows description and sign.
+    ''' </summary>
     Public Function load_in_sequenza_cartacea(ByVal InputLine As String, ByVal l_tipo_valuta As Integer, ByRef err_msg As String) As Boolean
-        Throw New NotImplementedException()
+        Dim l_campi() As String = Split(InputLine, vbTab)
+        Dim l_valuta As DateTime
+        Dim l_anno As Integer
+        Dim l_quarto As Byte
+
+        If Not CalcolaData(Microsoft.VisualBasic.Trim(l_campi(0)), l_valuta, -1) Then
+            err_msg = "competenza: " & InputLine & vbNewLine & vbTab & "errore: data valuta non valida"
+            Return False
+        End If
+        dati_trimestre.trova_trimestre_solare(l_valuta, l_anno, l_quarto)
+        ' riga nel tracciato di load: data operazione, valuta, dare, avere, descrizione, rimessa e
+        ' rettifiche (di default), nota, messaggio
+        ReDim Preserve l_campi(5)
+        If Microsoft.VisualBasic.Trim(l_campi(3)) = "" Then l_campi(3) = tipo_operazione.spese_trimestrali.ToString
+        If Not load_in_sequenza(dati_trimestre.data_fine_solare(l_anno, l_quarto).ToString(DTFI.ShortDatePattern) & vbTab & _
+                                String.Join(vbTab, l_campi, 0, 4) & vbTab & vbTab & vbTab & vbTab & _
+                                l_campi(4) & vbTab & l_campi(5), l_tipo_valuta, err_msg) Then Return False
+
+        'rimessa in deposito secondo descrizione e segno
+        If m_descrizione = riga_condizioni_competenza.competenza2tipo_operazione(tipo_competenza.tasso_credito) And m_avere >= m_dare Then
+            m_rimessa = tipo_rimessa.saldo_neg_extra
+        ElseIf (m_descrizione = riga_condizioni_competenza.competenza2tipo_operazione(tipo_competenza.tasso_debito) Or _
+                m_descrizione = riga_condizioni_competenza.competenza2tipo_operazione(tipo_competenza.CMS) Or _
+                Is_spese_trimestrali(m_descrizione)) And m_avere > m_dare Then
+            m_rimessa = tipo_rimessa.mai
+        ElseIf m_avere > m_dare Then
+            m_rimessa = DEFAULT_RIMESSA_MOVIMENTI
+        Else
+            m_rimessa = tipo_rimessa.mai
+        End If
+        Return True
     End Function
+
+    ''' <summary>
+    ''' Fills the empty or missing fields from dare to rettifica ricalcolo with the defaults of the
+    ''' grid import, so that load can read the line.
+    ''' </summary>
+    Private Shared Function Completa_riga_sequenza(ByVal l_campi() As String, ByVal l_descrizione_default As tipo_operazione) As String
+        If l_campi.Length < 9 Then ReDim Preserve l_campi(8)
+        For l_i As Integer = 2 To 7
+            If Microsoft.VisualBasic.Trim(l_campi(l_i)) = "" Then
+                If l_i = 4 Then
+                    l_campi(l_i) = l_descrizione_default.ToString
+                ElseIf l_i = 5 Then
+                    l_campi(l_i) = DEFAULT_RIMESSA_MOVIMENTI.ToString
+                Else
+                    l_campi(l_i) = "0"
+                End If
+            End If
+        Next
+        Return String.Join(vbTab, l_campi)
+    End Function
+#End Region
 End Class
