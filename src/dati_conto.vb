@@ -2790,7 +2790,219 @@ non_multiline_nota_conto:
     End Enum
 
 
+    ''' <summary>
+    ''' Ricostruisce il conto storico complessivo (in euro) dai trimestri non vuoti fino al trimestre (anno, quarto):
+    ''' movimenti, scalare, postergati, date disponibilita', consistenza dei trimestri, ultimo trimestre aggiornato,
+    ''' saldo finale e liste di costi e competenze cartacee.
+    ''' </summary>
+    ''' <param name="controlla_licenza">Se True l'aggiornamento e' subordinato alla validazione della licenza</param>
+    ''' <param name="silent">Se True non mostra messaggi; le domande prendono la risposta che non blocca</param>
+    ''' <returns>True se l'aggiornamento e' andato a buon fine</returns>
+    ''' <remarks></remarks>
     Public Function AggiornaConto(ByVal anno As Integer, ByVal quarto As Byte, ByVal controlla_licenza As Boolean, ByVal silent As Boolean) As Boolean
-        Throw New NotImplementedException()
+        If disposed Then
+            Throw New ObjectDisposedException(Me.GetType().ToString(), "dati_conto.AggiornaConto(): This object has been disposed.")
+        End If
+        Dim loc_trimestri As New List(Of dati_trimestre)
+        Dim ptr_trimestre, ptr_successivo As dati_trimestre
+        Dim loc_lista_movimenti As List(Of riga_movimenti)
+        Dim loc_lista_scalare As List(Of riga_scalare)
+        Dim ptr_riga_movimento As riga_movimenti
+        Dim ptr_riga_scalare As riga_scalare
+        Dim loc_i, loc_indice, offset_posizione, offset_precedente As Integer
+        Dim msg_1, msg_2, msg_3, msg_4 As Integer
+        Dim postergati, saldo_fine, saldo_successivi As Long
+        Dim data_fine As Date
+        Dim chiuso As Boolean = False
+        Dim loc_errore As String = ""
+
+        'verifica della licenza prima di toccare qualsiasi dato
+        If controlla_licenza Then
+            Dim l_credito As Long = 0
+            Dim l_tipo As Byte = 0
+            Dim l_aggiornamenti As Integer = 0
+            Dim l_scadenza As DateTime = Nothing
+            Dim l_messaggio As String = ""
+            Dim l_cliente As String = ""
+            If Not CGSecurity.Registry.OnValidate(0, 0, 0, False, l_credito, l_tipo, l_aggiornamenti, l_scadenza, l_messaggio, l_cliente) Then
+                If Not silent Then MsgBox(MSG0x0A0C & l_messaggio, MsgBoxStyle.Critical, MSG0x0000)
+                Return False
+            End If
+        End If
+
+        'trimestri allocati e non vuoti fino a (anno, quarto), in ordine temporale; le celle possono contenere
+        'trimestri gia' distrutti, che risultano vuoti
+        For loc_indice = 0 To (anno - 1900) * 4 + quarto - 1
+            ptr_trimestre = m_lista_trimestri(loc_indice \ 4, loc_indice Mod 4)
+            If IsNothing(ptr_trimestre) = False AndAlso ptr_trimestre.IsEmpty = False Then loc_trimestri.Add(ptr_trimestre)
+        Next
+        If loc_trimestri.Count = 0 Then
+            If Not silent Then MsgBox(MSG0x0A09, MsgBoxStyle.Exclamation, MSG0x0000)
+            Return False
+        End If
+        'trimestri vuoti o mancanti tra il primo e l'ultimo
+        If (loc_trimestri(loc_trimestri.Count - 1).anno - loc_trimestri(0).anno) * 4 + loc_trimestri(loc_trimestri.Count - 1).quarto -
+            loc_trimestri(0).quarto + 1 > loc_trimestri.Count AndAlso silent = False Then
+            If MsgBox(MSG0x0A0D, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MSG0x0000) = MsgBoxResult.No Then Return False
+        End If
+
+        Try
+            Abilita_cursore_attesa()
+            m_esito_ultimo_aggiornamento = False
+            m_competenze_associate = False
+            m_rettifiche_modificate = False
+            Array.Clear(m_lista_trimestri_consistenti, 0, m_lista_trimestri_consistenti.Length)
+            Flush_lista_scalare()
+            Flush_lista_movimenti()
+            Flush_liste_costi()
+            Flush_lista_competenze_cartacee()
+            FlushScalareBindingList()
+            FlushMovimentiBindingList()
+            FlushCostiBindingLists()
+            FlushCompetenzeCartaceeBindingList()
+            offset_posizione = 0
+            msg_1 = 0
+            msg_2 = 0
+            msg_3 = 0
+            msg_4 = 0
+
+            For loc_i = 0 To loc_trimestri.Count - 1
+                ptr_trimestre = loc_trimestri(loc_i)
+                data_fine = dati_trimestre.data_fine_solare(ptr_trimestre.anno, ptr_trimestre.quarto)
+                If ptr_trimestre.tipo_inserimento = INS_MOVIMENTI Then
+                    '----- TRIMESTRE PER MOVIMENTI: i movimenti entrano nel conto (in euro) e la scalare ne deriva -----
+                    dati_trimestre.AggiornaDataDisponibilità(ptr_trimestre.lista_movimenti, ptr_trimestre)
+                    For Each ptr_riga_movimento In ptr_trimestre.lista_movimenti
+                        m_lista_movimenti.Add(ptr_riga_movimento.Clone)
+                        If ptr_trimestre.tipo_valuta = VALUTA_LIRE Then riga_movimenti.Converti_Lira2Euro(m_lista_movimenti(m_lista_movimenti.Count - 1))
+                    Next
+                    If AggiornaScalareDaMovimenti() = False Then
+                        loc_errore = MSG0x0A08
+                        Exit For
+                    End If
+                    If ptr_trimestre.CommittDaContoAggiornato(m_lista_movimenti, m_lista_scalare) = False Then
+                        loc_errore = MSG0x0A07
+                        Exit For
+                    End If
+                Else
+                    '----- TRIMESTRE PER SCALARE: le righe entrano nella scalare e generano i movimenti -----
+                    loc_lista_scalare = New List(Of riga_scalare)
+                    For Each ptr_riga_scalare In ptr_trimestre.lista_scalare
+                        loc_lista_scalare.Add(ptr_riga_scalare.Clone)
+                    Next
+                    If ptr_trimestre.tipo_valuta = VALUTA_LIRE Then riga_scalare.Converti_Lira2Euro(loc_lista_scalare)
+                    loc_lista_scalare.Sort(AddressOf comparatore.ComparaScalareByDataValuta)
+                    loc_lista_movimenti = New List(Of riga_movimenti)
+                    offset_precedente = offset_posizione
+                    For Each ptr_riga_scalare In loc_lista_scalare
+                        inserisci_riga_scalare(ptr_riga_scalare, loc_lista_movimenti, ptr_trimestre.data_default_operazione_scalare(ptr_riga_scalare.valuta),
+                                               ptr_trimestre.tipo_rettifiche_coincidenti, ptr_trimestre.tipo_rimessa_scalare, offset_posizione)
+                    Next
+
+                    '----- POSTERGATI DEL TRIMESTRE SCALARE -----
+                    postergati = ptr_trimestre.postergati_scalare
+                    If ptr_trimestre.tipo_valuta = VALUTA_LIRE Then riga_scalare.Converti_Lira2Euro(postergati)
+                    If postergati <> 0 Then
+                        'saldo a fine trimestre e variazione gia' portata da valute successive inserite in precedenza
+                        comparatore.data_confronto = data_fine
+                        loc_indice = m_lista_scalare.FindLastIndex(AddressOf comparatore.ValutaScalareNonSuccessiva)
+                        saldo_fine = 0
+                        If loc_indice >= 0 Then saldo_fine = m_lista_scalare(loc_indice).saldi
+                        saldo_successivi = 0
+                        If m_lista_scalare.Count > 0 Then saldo_successivi = m_lista_scalare(m_lista_scalare.Count - 1).saldi - saldo_fine
+                        If saldo_successivi <> 0 Then
+                            postergati -= saldo_successivi
+                            msg_4 += 1
+                        End If
+                        If Math.Abs(postergati) > 100000 Then
+                            If ptr_trimestre.quarto = 4 Then
+                                ptr_successivo = If(ptr_trimestre.anno < 2100, m_lista_trimestri(ptr_trimestre.anno + 1 - 1900, 0), Nothing)
+                            Else
+                                ptr_successivo = m_lista_trimestri(ptr_trimestre.anno - 1900, ptr_trimestre.quarto)
+                            End If
+                            If IsNothing(ptr_successivo) = False AndAlso loc_trimestri.Contains(ptr_successivo) AndAlso
+                                ptr_successivo.tipo_inserimento = INS_SCALARE AndAlso ptr_successivo.lista_scalare.Count > 0 Then
+                                'la scalare del trimestre successivo riprende i postergati con la propria competenza
+                                msg_2 += 1
+                            Else
+                                'riga fittizia al primo giorno del trimestre successivo
+                                If IsNothing(ptr_successivo) = False AndAlso loc_trimestri.Contains(ptr_successivo) AndAlso
+                                    ptr_successivo.tipo_inserimento = INS_SCALARE Then
+                                    msg_3 += 1
+                                Else
+                                    msg_1 += 1
+                                End If
+                                comparatore.data_confronto = data_fine.AddDays(1)
+                                loc_indice = m_lista_scalare.FindLastIndex(AddressOf comparatore.ValutaScalareNonSuccessiva)
+                                If loc_indice >= 0 Then postergati += m_lista_scalare(loc_indice).saldi
+                                ptr_riga_scalare = New riga_scalare
+                                ptr_riga_scalare.SetEditableData(data_fine.AddDays(1), postergati, 0, 0, "")
+                                inserisci_riga_scalare(ptr_riga_scalare, loc_lista_movimenti, ptr_trimestre.data_default_operazione_scalare(ptr_riga_scalare.valuta),
+                                                       ptr_trimestre.tipo_rettifiche_coincidenti, ptr_trimestre.tipo_rimessa_scalare, offset_posizione)
+                                ptr_riga_scalare = Nothing
+                            End If
+                        End If
+                    End If
+
+                    dati_trimestre.AggiornaDataDisponibilità(loc_lista_movimenti, ptr_trimestre)
+                    If ptr_trimestre.CommittDaContoAggiornato(loc_lista_movimenti, m_lista_movimenti, m_lista_scalare, offset_precedente) = False Then
+                        loc_errore = MSG0x0A07
+                        Exit For
+                    End If
+                End If
+                aggiungi_liste_costi_competenze(ptr_trimestre)
+                m_lista_trimestri_consistenti(ptr_trimestre.anno - 1900, ptr_trimestre.quarto - 1) = ptr_trimestre.IsConsistente
+            Next
+            genera_stringa_postergati(msg_1, msg_2, msg_3, msg_4, silent)
+
+            If loc_errore = "" Then
+                'i trimestri successivi con dati restano da aggiornare
+                For loc_indice = (anno - 1900) * 4 + quarto To m_lista_trimestri.Length - 1
+                    ptr_trimestre = m_lista_trimestri(loc_indice \ 4, loc_indice Mod 4)
+                    If IsNothing(ptr_trimestre) = False AndAlso ptr_trimestre.IsEmpty = False Then ptr_trimestre.CommittDaContoAggiornato()
+                Next
+
+                '----- CHIUSURA DEL CONTO STORICO -----
+                ptr_trimestre = loc_trimestri(loc_trimestri.Count - 1)
+                m_anno_ultimo_aggiornamento = ptr_trimestre.anno
+                m_quarto_ultimo_aggiornamento = ptr_trimestre.quarto
+                data_fine = dati_trimestre.data_fine_solare(ptr_trimestre.anno, ptr_trimestre.quarto)
+                dati_trimestre.Inserisci_riprese_trimestrali(m_lista_scalare, data_fine)
+                If dati_trimestre.Finalizza_conto(m_lista_movimenti, m_lista_scalare, m_postergati_scalare, data_fine, VALUTA_EURO) = False Then
+                    loc_errore = MSG0x0A05
+                End If
+            End If
+            If loc_errore <> "" Then
+                If Not silent Then MsgBox(loc_errore, MsgBoxStyle.Critical, MSG0x0000)
+                Return False
+            End If
+            m_saldo_finale_movimenti = 0
+            For Each ptr_riga_movimento In m_lista_movimenti
+                m_saldo_finale_movimenti += ptr_riga_movimento.avere - ptr_riga_movimento.dare
+            Next
+            m_lista_movimenti.Sort(AddressOf comparatore.ComparaMovimentiByDataOperazioneValuta)
+
+            'conto chiuso nell'ultimo trimestre? (in modalita' silenziosa no: le competenze proseguono a fine trimestre)
+            If silent = False AndAlso m_lista_scalare.Count > 0 AndAlso
+                MsgBox(MSG0x0A0A, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MSG0x0000) = MsgBoxResult.Yes Then
+                chiuso = m_postergati_scalare = 0 OrElse
+                    MsgBox(MSG0x0A0B & NUMERO_GIORNI_A_CHIUSURA_SCALARE.ToString & "?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MSG0x0000) = MsgBoxResult.Yes
+            End If
+            m_conto_completo = chiuso
+            If chiuso Then
+                m_ultima_data_possibile = m_lista_scalare(m_lista_scalare.Count - 1).valuta
+                dati_trimestre.Ultimo_giorno_finale(m_lista_scalare, m_ultima_data_possibile.AddDays(NUMERO_GIORNI_A_CHIUSURA_SCALARE), STRINGA_CHIUSURA_CONTO)
+            Else
+                m_ultima_data_possibile = data_fine
+            End If
+
+            m_esito_ultimo_aggiornamento = True
+            Return True
+        Catch ex As Exception
+            If Not silent Then MsgBox(MSG0x0A06, MsgBoxStyle.Critical, MSG0x0000)
+            Return False
+        Finally
+            Ripristina_cursore()
+        End Try
     End Function
 End Class
