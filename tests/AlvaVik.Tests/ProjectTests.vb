@@ -114,6 +114,26 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub Sequenza_competenze_righe_cartacee_a_fine_trimestre_con_rimessa()
+        Dim conto As New dati_conto()
+        Dim righe As String = String.Join(vbCrLf, "INIZIO_INTERESSI_CREDITORI", "FINE_INTERESSI_CREDITORI", "INIZIO_INTERESSI_DEBITORI",
+            "FINE_INTERESSI_DEBITORI", "INIZIO_CMS", "FINE_CMS", "INIZIO_COMPETENZE_CARTACEE",
+            "30/03/2002" & vbTab & vbTab & "12,34" & vbTab & "accredito_competenze", "30/03/2002" & vbTab & "3,00" & vbTab & vbTab & "addebito_competenze",
+            "30/03/2002" & vbTab & "5,00", "FINE_COMPETENZE_CARTACEE")
+        Using reader As New StreamReader(New MemoryStream(Text.Encoding.UTF8.GetBytes(righe)))
+            Assert.True(conto.Load_sequenza_competenze(reader, True, True))
+        End Using
+        Dim cartacee = conto.get_trimestre(2002, 1).lista_competenze_cartacee
+        Assert.Equal(4, cartacee.Count)
+        Assert.Equal(#3/31/2002#, cartacee(0).data)
+        Assert.Equal(12340000L, cartacee(0).avere)
+        Assert.Equal(tipo_rimessa.saldo_neg_extra, cartacee(0).rimessa)
+        Assert.Equal(0L, cartacee(2).dare)
+        Assert.Equal(tipo_operazione.spese_trimestrali, cartacee(3).descrizione)
+        Assert.Equal(tipo_rimessa.mai, cartacee(3).rimessa)
+    End Sub
+
+    <Fact>
     Public Sub Postergati_di_uno_scalare_senza_successivo_con_valuta_fittizia_al_trimestre_dopo()
         Dim conto As New dati_conto()
         Dim t As dati_trimestre = Trimestre(conto, 2002, 1, Nothing, {Scalare(#1/15/2002#, 100000000)}, 50000000)
