@@ -159,8 +159,7 @@ Module variabili_globali
     Public Const STILE_VALUTA_LIRE As NumberStyles = NumberStyles.AllowThousands Or NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign
 
     ''' <summary>
-    ''' Nothing until assigned. The separators the number styles above accept come from whatever
-    ''' culture is set here.
+    ''' The separators the number styles above accept come from the culture set here.
     ''' </summary>
     Public STILE_CULTURA As System.Globalization.CultureInfo = Imposta_cultura(NOME_CULTURA)
     Public DTFI As System.Globalization.DateTimeFormatInfo = STILE_CULTURA.DateTimeFormat
@@ -189,7 +188,7 @@ Module variabili_globali
     'fine trimestre 30/06/2000: dal 1/07/2000 la capitalizzazione segue la delibera CICR del 9/02/2000
     Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_DEBITORI As Date = New Date(2000, 6, 30)
     ''' <summary>
-    ''' Not Const: these dates hold Date.MinValue until assigned.
+    ''' Not Const: Date values are set at start.
     ''' </summary>
     Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_CREDITORI As Date = New Date(2000, 6, 30)
     Public DEFAULT_SOGLIA_CAPITALIZZAZIONE_CMS As Date = New Date(2000, 6, 30)
