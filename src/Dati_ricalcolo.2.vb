@@ -3696,6 +3696,99 @@ Partial Public Class dati_ricalcolo
 			ByVal capital_var_creditori As Boolean, ByVal capital_var_debitori As Boolean, _
 			ByVal capital_var_CMS As Boolean, ByVal capital_var_spese As Boolean, _
 			ByVal cap_semplice_2013 As Boolean, ByVal cap_annuale_TUB As Boolean)
-		Throw New NotImplementedException()
+
+		' I trimestri sono numerati da 0 (1900 Q1): n = (anno - 1900) * 4 + quarto - 1
+		Dim l_anno_fine As Integer
+		Dim l_quarto_fine As Byte
+		Dim l_anno As Integer
+		Dim l_quarto As Byte
+		calcolatore_banca.trova_trimestre_capitalizzazione(l_ultima_data_possibile, l_anno_fine, l_quarto_fine)
+		Dim n_fine As Integer = Math.Min((l_anno_fine - 1900) * 4 + l_quarto_fine - 1, 200 * 4 + 3)
+		dati_trimestre.trova_trimestre_solare(lsoglia_passaggio_creditori, l_anno, l_quarto)
+		Dim n_banca As Integer = (l_anno - 1900) * 4 + l_quarto - 1
+		' semplice dopo il 31/12/2013, annuale dalla riforma art. 120 TUB (in vigore dal 1/10/2016)
+		Dim n_2013 As Integer = (2013 - 1900) * 4 + 3
+		Dim n_TUB As Integer = (2016 - 1900) * 4 + 2
+
+		Dim ante() As tipo_capitalizzazione = {ante_creditori, ante_debitori, ante_CMS, ante_spese}
+		Dim post() As tipo_capitalizzazione = {post_creditori, post_debitori, post_CMS, post_spese}
+		Dim soglia() As Date = {soglia_creditori, soglia_debitori, soglia_CMS, soglia_spese}
+		Dim capital_var() As Boolean = {capital_var_creditori, capital_var_debitori, capital_var_CMS, capital_var_spese}
+		Dim liste(3) As List(Of dati_periodo)
+
+		' ordine: creditori, debitori, CMS, spese
+		For c As Integer = 0 To 3
+			liste(c) = New List(Of dati_periodo)
+			dati_trimestre.trova_trimestre_solare(soglia(c), l_anno, l_quarto)
+			Dim n_soglia As Integer = Math.Min((l_anno - 1900) * 4 + l_quarto - 1, n_fine)
+			Dim n As Integer = 0
+			While n <= n_fine
+				' tratto di capitalizzazione omogenea in cui cade il trimestre n: nessun periodo lo scavalca
+				Dim tipo As tipo_capitalizzazione
+				Dim periodo_CMS As tipo_capitalizzazione
+				Dim seg_fine As Integer
+				Dim cv As Boolean = capital_var(c)
+				Dim TUB As Boolean = False
+				If n <= n_soglia Then
+					tipo = ante(c) : periodo_CMS = ante_periodo_CMS : seg_fine = n_soglia
+				Else
+					tipo = post(c) : periodo_CMS = post_periodo_CMS : seg_fine = n_fine
+				End If
+				If c <= 1 Then
+					If cap_annuale_TUB AndAlso n > n_TUB Then
+						tipo = tipo_capitalizzazione.annuale : seg_fine = n_fine : TUB = True
+					ElseIf cap_semplice_2013 AndAlso n > n_2013 Then
+						tipo = tipo_capitalizzazione.semplice : seg_fine = n_fine
+						If cap_annuale_TUB Then seg_fine = Math.Min(n_TUB, n_fine)
+					Else
+						If cap_semplice_2013 Then seg_fine = Math.Min(seg_fine, n_2013)
+						If cap_annuale_TUB Then seg_fine = Math.Min(seg_fine, n_TUB)
+					End If
+				End If
+				' creditori: mai trimestrale prima della soglia di passaggio della banca
+				If c = 0 AndAlso tipo = tipo_capitalizzazione.trimestrale AndAlso n <= n_banca Then
+					tipo = tipo_capitalizzazione.annuale
+					If n_banca < seg_fine Then seg_fine = n_banca : cv = lcapital_var_creditori_banca
+				End If
+
+				' durata del periodo: annuale, o per la CMS quella scelta se non capitalizza trimestralmente
+				Dim n_end As Integer = n
+				If tipo = tipo_capitalizzazione.annuale OrElse _
+					(c = 2 AndAlso tipo = tipo_capitalizzazione.semplice AndAlso periodo_CMS = tipo_capitalizzazione.annuale) Then
+					n_end = Math.Min((n \ 4) * 4 + 3, seg_fine)
+				End If
+				' trimestre di capitalizzazione
+				Dim n_cap As Integer
+				If tipo = tipo_capitalizzazione.trimestrale Then
+					n_cap = n_end
+				ElseIf tipo = tipo_capitalizzazione.annuale Then
+					n_cap = (n \ 4) * 4 + 3
+					If seg_fine < n_cap AndAlso cv Then n_cap = seg_fine
+					If n_cap > n_fine Then n_cap = n_fine
+				Else
+					n_cap = seg_fine
+				End If
+
+				Dim l_periodo As New dati_periodo
+				With l_periodo
+					.saldo_scalare_finale = 0
+					.anno_iniziale = n \ 4 + 1900
+					.quarto_iniziale = CByte(n Mod 4 + 1)
+					.anno_finale = n_end \ 4 + 1900
+					.quarto_finale = CByte(n_end Mod 4 + 1)
+					.anno_capital = n_cap \ 4 + 1900
+					.quarto_capital = CByte(n_cap Mod 4 + 1)
+					' TUB: gli interessi debitori annuali sono addebitati il 1 marzo dell'anno successivo
+					If TUB AndAlso c = 1 Then .forced_date = New Date(.anno_capital + 1, 3, 1)
+				End With
+				liste(c).Add(l_periodo)
+				n = n_end + 1
+			End While
+		Next
+
+		lista_periodi_Creditori = liste(0)
+		lista_periodi_Debitori = liste(1)
+		lista_periodi_CMS = liste(2)
+		lista_periodi_Spese = liste(3)
 	End Sub
 End Class
