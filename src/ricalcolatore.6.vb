@@ -619,8 +619,331 @@ Partial Public Class ricalcolatore
     End Sub
 
 
+    ''' <summary>
+    ''' Ricalcola l'intero conto (trimestri consistenti) con i parametri di ricalcolo. Con controlla_licenza
+    ''' la licenza deve consentire il ricalcolo (tipi 3 e 4).
+    ''' </summary>
     Public Function ricalcolo(ByVal controlla_licenza As Boolean) As Boolean
-        Throw New NotImplementedException()
+        m_calcolato = False
+
+        'controlli preliminari
+        If IsNothing(m_conto) OrElse IsNothing(m_parametri) Then
+            If Not m_silent_mode Then MsgBox(MSG0x9F01, MsgBoxStyle.Critical, MSG0x0000)
+            Return False
+        End If
+        If IsNothing(m_calcolatore_banca) Then
+            If Not m_silent_mode Then MsgBox(MSG0x9F07, MsgBoxStyle.Critical, MSG0x0000)
+            Return False
+        End If
+        If Not m_conto.IsConsistente Then
+            If Not m_silent_mode Then MsgBox(MSG0x9F02, MsgBoxStyle.Critical, MSG0x0000)
+            Return False
+        End If
+        Dim lista_trimestri As List(Of dati_trimestre) = m_conto.lista_trimestri_consistenti
+        If IsNothing(lista_trimestri) OrElse lista_trimestri.Count = 0 Then
+            If Not m_silent_mode Then MsgBox(MSG0x9F03, MsgBoxStyle.Critical, MSG0x0000)
+            Return False
+        End If
+
+        'licenza: il ricalcolo e' concesso ai tipi 3 e 4
+        If controlla_licenza Then
+            Dim credito As Long = 0, tipo As Byte = 0, aggiornamenti As Integer = 0, scadenza As Date = Nothing
+            Dim messaggio As String = "", customer_info As String = ""
+            If Not CGSecurity.Registry.OnValidate(0, 0, 0, False, credito, tipo, aggiornamenti, scadenza, messaggio, customer_info) OrElse tipo < 3 Then
+                If Not m_silent_mode Then MsgBox(MSG0x9F08 & messaggio, MsgBoxStyle.Critical, MSG0x0000)
+                Return False
+            End If
+        End If
+
+        Try
+            '----- azzeramento dei risultati precedenti -----
+            Array.Clear(m_capitalizzazioni_creditori, 0, m_capitalizzazioni_creditori.Length)
+            Array.Clear(m_capitalizzazioni_debitori, 0, m_capitalizzazioni_debitori.Length)
+            Array.Clear(m_capitalizzazioni_CMS, 0, m_capitalizzazioni_CMS.Length)
+            Array.Clear(m_capitalizzazioni_spese, 0, m_capitalizzazioni_spese.Length)
+            Array.Clear(m_competenze, 0, m_competenze.Length)
+            Array.Clear(m_competenze_extra, 0, m_competenze_extra.Length)
+            Array.Clear(m_competenze_banca, 0, m_competenze_banca.Length)
+            Array.Clear(m_competenze_banca_extra, 0, m_competenze_banca_extra.Length)
+            Array.Clear(m_competenze_iniziale, 0, m_competenze_iniziale.Length)
+            Array.Clear(m_competenze_extra_iniziale, 0, m_competenze_extra_iniziale.Length)
+            Array.Clear(m_competenze_banca_iniziale, 0, m_competenze_banca_iniziale.Length)
+            Array.Clear(m_competenze_banca_extra_iniziale, 0, m_competenze_banca_extra_iniziale.Length)
+            Array.Clear(m_dettagli_creditori, 0, m_dettagli_creditori.Length)
+            Array.Clear(m_scalare_trimestre, 0, m_scalare_trimestre.Length)
+            Array.Clear(m_postergati_trimestre, 0, m_postergati_trimestre.Length)
+            Array.Clear(m_saldo_finale_trimestre, 0, m_saldo_finale_trimestre.Length)
+            Array.Clear(creditori_precedenti_LUT, 0, creditori_precedenti_LUT.Length)
+            Array.Clear(debitori_precedenti_LUT, 0, debitori_precedenti_LUT.Length)
+            Array.Clear(CMS_precedenti_LUT, 0, CMS_precedenti_LUT.Length)
+            Array.Clear(debitori_precedenti_extra_LUT, 0, debitori_precedenti_extra_LUT.Length)
+            Array.Clear(CMS_precedenti_extra_LUT, 0, CMS_precedenti_extra_LUT.Length)
+            For i As Integer = 0 To 200
+                For j As Integer = 0 To 3
+                    m_capitalizzazioni_valuta(i, j) = VALUTA_EURO
+                Next
+            Next
+            m_credito_imposta = 0
+            m_postergati_complessivi = 0
+            m_disponibile_banca_complessivo = Nothing
+            m_disponibile_rettificato_complessivo = Nothing
+            If Not IsNothing(m_rimesse_solutorie) Then
+                For Each rimessa As rimessa_solutoria In m_rimesse_solutorie
+                    rimessa.Dispose()
+                Next
+                m_rimesse_solutorie.Clear()
+                m_rimesse_solutorie = Nothing
+            End If
+            'le competenze ricalcolate dei trimestri sono riprese da zero
+            For Each trimestre As dati_trimestre In m_conto.get_trimestri_allocati()
+                trimestre.Reset_competenze_ricalcolo()
+            Next
+
+            '----- tassi, fidi e periodi -----
+            Dim l_lista_fidi As List(Of riga_condizioni_competenza) = Nothing
+            If setup_tassi_fidi(l_lista_fidi) <> 0 Then Return False
+
+            Dim ultima_data As Date = m_conto.ultima_data_possibile
+            With m_parametri
+                dati_ricalcolo.Definisci_periodi(ultima_data, m_lista_periodi_Creditori, m_lista_periodi_Debitori, m_lista_periodi_CMS, m_lista_periodi_Spese, _
+                        m_calcolatore_banca.parametri.soglia_passaggio_creditori, m_calcolatore_banca.parametri.capital_variazione_creditori, _
+                        .ante_capitalizzazione_creditori, .ante_capitalizzazione_debitori, .ante_capitalizzazione_CMS, .ante_capitalizzazione_spese, _
+                        .soglia_capitalizzazione_creditori, .soglia_capitalizzazione_debitori, .soglia_capitalizzazione_CMS, .soglia_capitalizzazione_spese, _
+                        .post_capitalizzazione_creditori, .post_capitalizzazione_debitori, .post_capitalizzazione_CMS, .post_capitalizzazione_spese, _
+                        .ante_periodo_CMS, .post_periodo_CMS, _
+                        .capital_variazione_creditori, .capital_variazione_debitori, .capital_variazione_CMS, .capital_variazione_spese, _
+                        .cap_semplice_2013, .cap_annuale_TUB)
+            End With
+
+            '----- movimenti: le competenze cartacee della banca sono annullate con la rettifica ricalcolo -----
+            Dim l_conto_aggiornato As Boolean
+            If Not m_conto.Associa_competenze(l_conto_aggiornato, m_silent_mode, m_parametri.calcolo_creditori = tipo_calcolo_creditori.banca_mantenuti) Then
+                If Not m_silent_mode AndAlso MsgBox(MSG0x3A07, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MSG0x0000) = MsgBoxResult.No Then Return False
+            End If
+            lista_trimestri = m_conto.lista_trimestri_consistenti
+            m_movimenti_complessivi = New List(Of riga_movimenti)
+            For Each movimento As riga_movimenti In m_conto.lista_movimenti
+                m_movimenti_complessivi.Add(movimento.Clone)
+            Next
+            For Each storno As riga_movimenti In m_parametri.lista_storni
+                Dim l_storno As riga_movimenti = storno.Clone
+                If m_parametri.tipo_valuta = tipo_valuta.lira Then riga_movimenti.Converti_Lira2Euro(l_storno)
+                m_movimenti_complessivi.Add(l_storno)
+            Next
+            m_movimenti_complessivi.Sort(AddressOf comparatore.ComparaMovimentiByDataOperazioneValuta)
+
+            'ex sentenza: competenze della banca, che le rimesse solutorie possono pagare
+            If m_calcola_extra Then
+                For i As Integer = 0 To 200
+                    For j As Integer = 0 To 3
+                        For q As Integer = 0 To 2
+                            If Not IsNothing(m_calcolatore_banca.competenze(i, j, q)) Then
+                                m_competenze_banca(i, j, q) = m_calcolatore_banca.competenze(i, j, q).Clone
+                                m_competenze_banca_iniziale(i, j, q) = m_competenze_banca(i, j, q).dare - m_competenze_banca(i, j, q).avere
+                            End If
+                            If Not IsNothing(m_calcolatore_banca.competenze_extra(i, j, q)) Then
+                                m_competenze_banca_extra(i, j, q) = m_calcolatore_banca.competenze_extra(i, j, q).Clone
+                                m_competenze_banca_extra_iniziale(i, j, q) = m_competenze_banca_extra(i, j, q).dare - m_competenze_banca_extra(i, j, q).avere
+                            End If
+                        Next
+                    Next
+                Next
+                m_rimesse_solutorie = New List(Of rimessa_solutoria)
+            End If
+
+            '----- contabilizzazione trimestre per trimestre -----
+            Dim idx_creditori As Integer = 0, idx_debitori As Integer = 0, idx_CMS As Integer = 0, idx_spese As Integer = 0
+            Dim forzati As Boolean = False
+            Dim orfani_cred As Boolean = False, orfani_deb As Boolean = False, orfani_CMS As Boolean = False
+            Dim saldo_globale_spese As Long = 0
+            Dim saldo_globale_creditori_lordi As Long = 0
+            Dim contabilizza_cred As Boolean = m_parametri.calcolo_creditori <> tipo_calcolo_creditori.banca_mantenuti
+            Dim mantieni_creditori As Boolean = m_parametri.calcolo_creditori = tipo_calcolo_creditori.banca_ricapitalizzati
+            Dim num_tipi As Integer = [Enum].GetValues(GetType(tipo_competenza)).Length
+            'righe di capitalizzazione gia' riportate nei movimenti, per lista (creditori, debitori, CMS, spese)
+            Dim riportate(200, 3, 3) As Integer
+            Dim capitalizzazioni()(,) As List(Of riga_movimenti) = {m_capitalizzazioni_creditori, m_capitalizzazioni_debitori, m_capitalizzazioni_CMS, m_capitalizzazioni_spese}
+
+            For k As Integer = 0 To lista_trimestri.Count - 1
+                Dim trimestre As dati_trimestre = lista_trimestri(k)
+                Dim credito_imposta_prec As Integer = m_credito_imposta
+
+                'spese del trimestre (le annullate in ricalcolo sono tolte) e creditori originari della banca
+                Dim spese_trimestre As Long = trimestre.spese_no_ricalcolo
+                Dim creditori_trimestre As Long = 0
+                For j As Integer = 0 To trimestre.lista_competenze_cartacee.Count - 1
+                    With trimestre.lista_competenze_cartacee(j)
+                        If j = tipo_competenza.tasso_credito Then
+                            creditori_trimestre += .avere - .dare
+                        ElseIf j >= num_tipi AndAlso .descrizione <> tipo_operazione.rettifica_interessi_banca AndAlso .descrizione <> tipo_operazione.rettifica_CMS_banca Then
+                            spese_trimestre += .avere - .dare
+                        End If
+                    End With
+                Next
+                If trimestre.tipo_valuta = tipo_valuta.lira Then
+                    riga_valori_competenza.Converti_Lira2Euro(spese_trimestre)
+                    riga_valori_competenza.Converti_Lira2Euro(creditori_trimestre)
+                End If
+                saldo_globale_spese += spese_trimestre
+                saldo_globale_creditori_lordi += creditori_trimestre
+
+                allinea_primo_periodo_utile(idx_debitori, m_lista_periodi_Debitori, trimestre)
+                If Not calcolatore_banca.forza_trimestre_successivo(m_lista_periodi_Debitori(idx_debitori), lista_trimestri, k, forzati) Then
+                    contabilizza_periodo(m_lista_periodi_Debitori, idx_debitori, lista_trimestri, k, ultima_data, True, False, False, False, _
+                                         m_credito_imposta, orfani_cred, orfani_deb, orfani_CMS)
+                End If
+                allinea_primo_periodo_utile(idx_CMS, m_lista_periodi_CMS, trimestre)
+                If Not calcolatore_banca.forza_trimestre_successivo(m_lista_periodi_CMS(idx_CMS), lista_trimestri, k, forzati) Then
+                    contabilizza_periodo(m_lista_periodi_CMS, idx_CMS, lista_trimestri, k, ultima_data, False, False, True, False, _
+                                         m_credito_imposta, orfani_cred, orfani_deb, orfani_CMS)
+                End If
+                allinea_primo_periodo_utile(idx_spese, m_lista_periodi_Spese, trimestre)
+                If Not calcolatore_banca.forza_trimestre_successivo(m_lista_periodi_Spese(idx_spese), lista_trimestri, k, forzati) Then
+                    contabilizza_periodo(m_lista_periodi_Spese, idx_spese, lista_trimestri, k, ultima_data, False, False, False, True, _
+                                         m_credito_imposta, orfani_cred, orfani_deb, orfani_CMS, saldo_globale_spese)
+                    saldo_globale_spese = 0
+                End If
+                allinea_primo_periodo_utile(idx_creditori, m_lista_periodi_Creditori, trimestre)
+                If Not calcolatore_banca.forza_trimestre_successivo(m_lista_periodi_Creditori(idx_creditori), lista_trimestri, k, forzati) Then
+                    If contabilizza_cred Then
+                        contabilizza_periodo(m_lista_periodi_Creditori, idx_creditori, lista_trimestri, k, ultima_data, False, True, False, False, _
+                                             m_credito_imposta, orfani_cred, orfani_deb, orfani_CMS, 0, saldo_globale_creditori_lordi, mantieni_creditori)
+                    End If
+                    saldo_globale_creditori_lordi = 0
+                End If
+
+                'ex sentenza: valori iniziali delle competenze ricalcolate
+                If m_calcola_extra Then
+                    For q As Integer = 0 To 2
+                        If Not IsNothing(m_competenze(trimestre.anno - 1900, trimestre.quarto - 1, q)) Then
+                            m_competenze_iniziale(trimestre.anno - 1900, trimestre.quarto - 1, q) = m_competenze(trimestre.anno - 1900, trimestre.quarto - 1, q).dare - m_competenze(trimestre.anno - 1900, trimestre.quarto - 1, q).avere
+                        End If
+                        If Not IsNothing(m_competenze_extra(trimestre.anno - 1900, trimestre.quarto - 1, q)) Then
+                            m_competenze_extra_iniziale(trimestre.anno - 1900, trimestre.quarto - 1, q) = m_competenze_extra(trimestre.anno - 1900, trimestre.quarto - 1, q).dare - m_competenze_extra(trimestre.anno - 1900, trimestre.quarto - 1, q).avere
+                        End If
+                    Next
+                End If
+
+                'le nuove capitalizzazioni entrano nel conto ricalcolato
+                For c As Integer = 0 To 3
+                    For i As Integer = 0 To 200
+                        For j As Integer = 0 To 3
+                            If Not IsNothing(capitalizzazioni(c)(i, j)) Then
+                                For r As Integer = riportate(i, j, c) To capitalizzazioni(c)(i, j).Count - 1
+                                    m_movimenti_complessivi.Add(capitalizzazioni(c)(i, j)(r).Clone)
+                                Next
+                                riportate(i, j, c) = capitalizzazioni(c)(i, j).Count
+                            End If
+                        Next
+                    Next
+                Next
+                m_movimenti_complessivi.Sort(AddressOf comparatore.ComparaMovimentiByDataOperazioneValuta)
+
+                If m_credito_imposta > credito_imposta_prec AndAlso Not m_silent_mode Then
+                    MsgBox(MSG0x9F0B_a & trimestre.quarto.ToString & "-" & trimestre.anno.ToString & MSG0x9F0B_b, MsgBoxStyle.Exclamation, MSG0x0000)
+                End If
+            Next
+
+            '----- rettifiche di usura per trimestre -----
+            For Each trimestre As dati_trimestre In lista_trimestri
+                Dim rett_interessi As Long = 0, rett_CMS As Long = 0, rett_spese As Long = 0
+                For Each storno As riga_movimenti In m_parametri.lista_storni
+                    If storno.valuta = dati_trimestre.data_fine_solare(trimestre.anno, trimestre.quarto) Then
+                        Dim valore As Long = storno.avere - storno.dare
+                        If m_parametri.tipo_valuta = tipo_valuta.lira Then riga_valori_competenza.Converti_Lira2Euro(valore)
+                        If storno.IsRettificaUsuraInteressi Then
+                            rett_interessi += valore
+                        ElseIf storno.IsRettificaUsuraCMS Then
+                            rett_CMS += valore
+                        ElseIf storno.IsRettificaUsuraSpese Then
+                            rett_spese += valore
+                        End If
+                    End If
+                Next
+                trimestre.Imposta_dati_usura_ricalcolo_rettifica_interessi(rett_interessi, VALUTA_EURO)
+                trimestre.Imposta_dati_usura_ricalcolo_rettifica_CMS(rett_CMS, VALUTA_EURO)
+                trimestre.Imposta_dati_usura_ricalcolo_rettifica_spese(rett_spese, VALUTA_EURO)
+            Next
+
+            '----- scalare complessivo (k = -1) e scalari trimestrali dai movimenti ricalcolati -----
+            Dim l_ordinati As New List(Of riga_movimenti)(m_movimenti_complessivi)
+            Dim data_ordinamento As Func(Of riga_movimenti, Date)
+            If m_parametri.ordinamento_data = tipo_ordinamento_data.data_valuta Then
+                l_ordinati.Sort(AddressOf comparatore.ComparaMovimentiByDataValuta)
+                data_ordinamento = Function(m As riga_movimenti) m.valuta
+            ElseIf m_parametri.ordinamento_data = tipo_ordinamento_data.data_disponibilità Then
+                l_ordinati.Sort(AddressOf comparatore.ComparaMovimentiByDataDisponibilità)
+                data_ordinamento = Function(m As riga_movimenti) m.data_disponibilità
+            Else
+                l_ordinati.Sort(AddressOf comparatore.ComparaMovimentiByDataOperazione)
+                data_ordinamento = Function(m As riga_movimenti) m.data
+            End If
+            For k As Integer = -1 To lista_trimestri.Count - 1
+                Dim data_iniziale, data_finale, data_taglio As Date
+                If k < 0 Then
+                    data_iniziale = dati_trimestre.data_inizio_contabile(lista_trimestri(0).anno, lista_trimestri(0).quarto)
+                    If l_ordinati.Count > 0 AndAlso data_ordinamento(l_ordinati(0)) < data_iniziale Then data_iniziale = data_ordinamento(l_ordinati(0))
+                    data_finale = ultima_data
+                    data_taglio = ultima_data
+                Else
+                    data_iniziale = dati_trimestre.data_inizio_contabile(lista_trimestri(k).anno, lista_trimestri(k).quarto)
+                    data_finale = dati_trimestre.data_fine_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto)
+                    data_taglio = dati_trimestre.data_fine_contabile(lista_trimestri(k).anno, lista_trimestri(k).quarto)
+                    If data_finale > ultima_data Then
+                        data_finale = ultima_data
+                        data_taglio = ultima_data
+                    End If
+                End If
+                Dim saldo_iniziale As Long = 0
+                Dim postergati As Long = 0
+                Dim l_sub_movimenti As New List(Of riga_movimenti)
+                For Each movimento As riga_movimenti In l_ordinati
+                    Dim data_mov As Date = data_ordinamento(movimento)
+                    If data_mov < data_iniziale Then
+                        saldo_iniziale += movimento.avere - movimento.dare + movimento.rettifica_ricalcolo
+                    ElseIf data_mov <= data_taglio Then
+                        l_sub_movimenti.Add(movimento)
+                    ElseIf data_mov > data_finale AndAlso (k < 0 OrElse (movimento.data >= dati_trimestre.data_inizio_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto) _
+                                                                        AndAlso movimento.data <= dati_trimestre.data_fine_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto))) Then
+                        'movimenti con data successiva alla fine (del trimestre)
+                        postergati += movimento.avere - movimento.dare + movimento.rettifica_ricalcolo
+                    End If
+                Next
+                Dim l_scalare As List(Of riga_scalare) = Nothing
+                If m_parametri.ordinamento_data = tipo_ordinamento_data.data_valuta Then
+                    Crea_scalare_periodo_valuta(l_scalare, l_sub_movimenti, saldo_iniziale, data_iniziale, data_finale)
+                ElseIf m_parametri.ordinamento_data = tipo_ordinamento_data.data_disponibilità Then
+                    Crea_scalare_periodo_disponibilità(l_scalare, l_sub_movimenti, saldo_iniziale, data_iniziale, data_finale)
+                Else
+                    Crea_scalare_periodo_operazione(l_scalare, l_sub_movimenti, saldo_iniziale, data_iniziale, data_finale)
+                End If
+                If k < 0 Then
+                    m_scalare_complessivo = l_scalare
+                    m_postergati_complessivi = postergati
+                Else
+                    m_scalare_trimestre(lista_trimestri(k).anno - 1900, lista_trimestri(k).quarto - 1) = l_scalare
+                    m_postergati_trimestre(lista_trimestri(k).anno - 1900, lista_trimestri(k).quarto - 1) = postergati
+                    m_saldo_finale_trimestre(lista_trimestri(k).anno - 1900, lista_trimestri(k).quarto - 1) = l_scalare(l_scalare.Count - 1).saldi
+                End If
+            Next
+
+            '----- avvisi -----
+            If Not m_silent_mode Then
+                If forzati Then MsgBox(MSG0x9F06, MsgBoxStyle.Exclamation, MSG0x0000)
+                If orfani_cred Or orfani_deb Then MsgBox(MSG0x9F0C, MsgBoxStyle.Exclamation, MSG0x0000)
+                If orfani_CMS Then MsgBox(MSG0x9F0D, MsgBoxStyle.Exclamation, MSG0x0000)
+            End If
+
+            m_calcolato = True
+            Return True
+
+        Catch ex As OverflowException
+            If Not m_silent_mode Then MsgBox(MSG0x9F04, MsgBoxStyle.Critical, MSG0x0000)
+            Return False
+        Catch ex As Exception
+            If Not m_silent_mode Then MsgBox(MSG0x9F05, MsgBoxStyle.Critical, MSG0x0000)
+            Return False
+        End Try
     End Function
 
     Public Sub Aggiorna_Griglia_Competenze(ByVal l_DataGrid As DataGridView, ByVal l_trimestre As dati_trimestre, Optional ByVal l_tipo As tipo_competenza = -1)
