@@ -946,8 +946,194 @@ Partial Public Class ricalcolatore
         End Try
     End Function
 
+    ''' <summary>
+    ''' Competenze ricalcolate del trimestre: un tipo (5 colonne) o il riassunto di tutti (-1, 8 colonne).
+    ''' </summary>
     Public Sub Aggiorna_Griglia_Competenze(ByVal l_DataGrid As DataGridView, ByVal l_trimestre As dati_trimestre, Optional ByVal l_tipo As tipo_competenza = -1)
-        Throw New NotImplementedException()
+
+        ' Both conditions are evaluated, because Or does not short-circuit.
+        If IsNothing(l_DataGrid) Or l_trimestre.competenze_ricalcolo_valide = False Then
+            Exit Sub
+        End If
+        If IsNothing(l_trimestre.lista_competenze_ricalcolo) = True Then
+            Exit Sub
+        End If
+        ' These exits happen before Pulisci_Griglia, so on a rejected call the grid keeps whatever
+        ' it showed before.
+        If l_tipo <> tipo_competenza.tasso_debito And l_tipo <> tipo_competenza.tasso_credito And _
+           l_tipo <> tipo_competenza.CMS And l_tipo <> -1 Then
+            Exit Sub
+        End If
+        Me.m_DataGrid = l_DataGrid
+
+        ' The currency comes from the quarter itself, not from a parameter.
+        Me.m_tipo_valuta = l_trimestre.tipo_valuta
+
+        Me.Pulisci_Griglia(l_DataGrid)
+
+        ' svuoto la griglia e disattivo tutte le impostazioni utente
+        With l_DataGrid
+            .ReadOnly = True
+            .AllowDrop = True
+            .AllowUserToAddRows = False ' impongo che l'utente non possa aggiungere righe o colonne direttamente
+            .AllowUserToDeleteRows = False
+            .AllowUserToOrderColumns = False
+            .AllowUserToResizeColumns = True
+            .AllowUserToResizeRows = False
+            .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+            .ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText
+            .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize
+            .RowHeadersVisible = False ' oscuro le intestazioni delle righe
+            .EditMode = DataGridViewEditMode.EditProgrammatically  ' permetto la modifica solo al programma, non all'utente
+            .RowHeadersWidthSizeMode = DataGridViewRowHeadersWidthSizeMode.DisableResizing
+            .SelectionMode = DataGridViewSelectionMode.RowHeaderSelect
+            .AutoGenerateColumns = False
+            .ShowCellErrors = True
+            .ShowCellToolTips = ABILITA_TOOLTIP_INSERIMENTO  ' faccio si che le tooltip della cella mi visualizzino l'errore
+            ' faccio si che i testi vengano visualizzati in maniera ottimale sulla griglia
+            .DefaultCellStyle.WrapMode = DataGridViewTriState.True
+        End With
+
+
+        ' ora aggiungo le colonne
+        Dim i As Integer
+        Dim num_colonne As Integer
+        ' The summary uses 8 columns and a single type uses 5. Only in the summary are columns 1
+        ' and 4 fixed at 180.
+        If l_tipo = -1 Then
+            num_colonne = 8 ' (totale 8 colonne)
+        Else
+            num_colonne = 5 ' (totale 5 colonne)
+        End If
+        For i = 1 To num_colonne Step 1
+            Dim dtgc_tmp As DataGridViewTextBoxColumn
+            dtgc_tmp = New DataGridViewTextBoxColumn
+            dtgc_tmp.SortMode = DataGridViewColumnSortMode.NotSortable
+            If l_tipo = -1 And (i = 1 Or i = 4) Then
+                dtgc_tmp.Width = 180
+                dtgc_tmp.MinimumWidth = 180
+            End If
+            Me.m_DataGrid.Columns.Add(dtgc_tmp)
+            dtgc_tmp = Nothing
+        Next
+
+        ' ora aggiungo le righe: inizio intestazione
+        Dim l_testo As String
+        Dim conta_competenze_int As Integer
+        Dim riga, contatore_pos As Integer
+        conta_competenze_int = 0
+        contatore_pos = 0
+        ' First pass: count the competences that carry the requested type and keep the index of
+        ' the last one. That index is used only when exactly one matches.
+        If l_tipo <> -1 Then
+            ' verifico quali sono quelle valide per semplicità
+            For riga = 0 To l_trimestre.lista_competenze_ricalcolo.Count - 1 Step 1
+                ' carico la riga
+                Dim competenza As dati_competenze = l_trimestre.lista_competenze_ricalcolo.Item(riga)
+                If (l_tipo = tipo_competenza.tasso_debito AndAlso _
+                    IsNothing(competenza.interessi_debitori) = False) Or _
+                    (l_tipo = tipo_competenza.tasso_credito AndAlso _
+                    IsNothing(competenza.interessi_creditori) = False) Or _
+                    (l_tipo = tipo_competenza.CMS AndAlso _
+                    IsNothing(competenza.CMS) = False) Then
+                    conta_competenze_int = conta_competenze_int + 1
+                    contatore_pos = riga
+                End If
+            Next riga
+            ' The period label goes into this row. With several matches, every match gets its own
+            ' row followed by a new one, so "RIEPILOGO" ends up on the last added row.
+            Me.Aggiungi_riga()
+            If conta_competenze_int > 1 Then
+                For Each competenza As dati_competenze In l_trimestre.lista_competenze_ricalcolo
+                    ' carico la riga
+                    If (l_tipo = tipo_competenza.tasso_debito AndAlso _
+                        IsNothing(competenza.interessi_debitori) = False) Or _
+                        (l_tipo = tipo_competenza.tasso_credito AndAlso _
+                        IsNothing(competenza.interessi_creditori) = False) Or _
+                        (l_tipo = tipo_competenza.CMS AndAlso _
+                        IsNothing(competenza.CMS) = False) Then
+                        ' scrivo il periodo, se supero il valore trimestrale dell'anno corrente ci aggiungo 
+                        ' la scrtta antergato
+                        If competenza.anno_finale <> competenza.anno_iniziale Or _
+                        competenza.quarto_finale <> competenza.quarto_iniziale Then
+                            ' "PERIODO" is used when the competence spans more than one quarter,
+                            ' "TRIMESTRE" when it covers a single one.
+                            l_testo = "PERIODO "
+                            ' And binds tighter than Or, so this reads: ends in an earlier year,
+                            ' or in an earlier quarter of the same year. Against 3-2004, a
+                            ' competence ending 2-2004 or 4-2003 is marked "(antergato)".
+                            If competenza.anno_finale < l_trimestre.anno Or _
+                            competenza.quarto_finale < l_trimestre.quarto And competenza.anno_finale = l_trimestre.anno Then
+                                l_testo = l_testo & "(antergato) "
+                            End If
+                            l_testo = l_testo & "da " & competenza.quarto_iniziale.ToString & "-" & _
+                                competenza.anno_iniziale.ToString & " a " & _
+                                competenza.quarto_finale.ToString & "-" & competenza.anno_finale.ToString
+                        Else
+                            l_testo = "TRIMESTRE "
+                            If competenza.anno_finale < l_trimestre.anno Or _
+                            competenza.quarto_finale < l_trimestre.quarto And competenza.anno_finale = l_trimestre.anno Then
+                                l_testo = l_testo & "(antergato) "
+                            End If
+                            l_testo = l_testo & competenza.quarto_finale.ToString & "-" & competenza.anno_finale.ToString
+                        End If
+                        Me.Scrivi_cella(l_testo, tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+                        ' False and Nothing here. The global row below passes True instead.
+                        Me.scrivi_competenza(competenza, l_tipo, False, Nothing)
+                        Me.Aggiungi_riga()
+                    End If
+                Next
+                ' inserisco il riepilogo
+                Call Me.Scrivi_cella("RIEPILOGO", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+            ElseIf conta_competenze_int = 1 Then
+                ' inserisco il periodo
+                If l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).anno_finale <> l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).anno_iniziale Or _
+                 l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).quarto_finale <> l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).quarto_iniziale Then
+                    ' With a single match the label carries no "(antergato)" marker, even when the
+                    ' period lies before the current quarter.
+                    l_testo = "PERIODO da "
+                    l_testo = l_testo & _
+                        l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).quarto_iniziale.ToString & "-" & _
+                        l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).anno_iniziale.ToString & " a " & _
+                        l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).quarto_finale.ToString & "-" & _
+                        l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).anno_finale.ToString
+                Else
+                    l_testo = "TRIMESTRE "
+                    l_testo = l_testo & _
+                        l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).quarto_finale.ToString & "-" & _
+                        l_trimestre.lista_competenze_ricalcolo.Item(contatore_pos).anno_finale.ToString
+                End If
+                Me.Scrivi_cella(l_testo, tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+            Else
+                ' inserisco il periodo
+                ' In questo caso scrivo il trimestre attuale
+                l_testo = "TRIMESTRE "
+                ' With no matching competence, the label falls back to the quarter being shown.
+                l_testo = l_testo & l_trimestre.quarto.ToString & "-" & l_trimestre.anno.ToString
+                Me.Scrivi_cella(l_testo, tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+            End If
+
+            ' ora aggiungo le righe: inizio competenze
+            ' Nel ricalcolo debitori e CMS hanno competenze globali distinte.
+            If l_tipo = tipo_competenza.tasso_debito Then
+                Call Me.scrivi_competenza(l_trimestre.competenza_globale_Deb_ricalcolo, l_tipo, True, Nothing)
+            ElseIf l_tipo = tipo_competenza.CMS Then
+                Call Me.scrivi_competenza(l_trimestre.competenza_globale_CMS_ricalcolo, l_tipo, True, Nothing)
+            Else
+                Call Me.scrivi_competenza(l_trimestre.competenza_globale_Cred_ricalcolo, l_tipo, _
+                    True, CObj(Me.m_dettagli_creditori(l_trimestre.anno - 1900, l_trimestre.quarto - 1)))
+            End If
+        Else
+            ' Summary mode: the quarter label goes in the first row and all types go through
+            ' scrivi_riassunto_competenza.
+            l_testo = "TRIMESTRE "
+            l_testo = l_testo & l_trimestre.quarto.ToString & "-" & l_trimestre.anno.ToString
+            Call Me.Scrivi_cella(l_testo, tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+
+            ' inserisco il riassunto
+            Call Me.scrivi_riassunto_competenza(l_trimestre)
+        End If
+
     End Sub
 
     Public Sub Aggiorna_Griglia_Confronto_Creditori(ByVal l_DataGrid As DataGridView, ByVal l_tipo_valuta As Byte, ByVal l_dettagli_banca(,) As dati_creditori, _
