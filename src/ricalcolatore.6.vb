@@ -1139,6 +1139,146 @@ Partial Public Class ricalcolatore
     Public Sub Aggiorna_Griglia_Confronto_Creditori(ByVal l_DataGrid As DataGridView, ByVal l_tipo_valuta As Byte, ByVal l_dettagli_banca(,) As dati_creditori, _
                                                     ByVal l_credito_imposta_banca As Integer, ByVal ANNO As Integer, ByVal QUARTO As Byte, _
                                                     ByVal ANNO_END As Integer, ByVal QUARTO_END As Byte)
-        Throw New NotImplementedException()
+        If IsNothing(l_DataGrid) OrElse Not m_calcolato Then Exit Sub
+
+        m_DataGrid = l_DataGrid
+        Pulisci_Griglia(l_DataGrid)
+        With l_DataGrid
+            .ReadOnly = True
+            .AllowUserToAddRows = False
+            .AllowUserToDeleteRows = False
+            .AllowUserToOrderColumns = False
+            .AllowUserToResizeColumns = True
+            .AllowUserToResizeRows = False
+            .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+            .ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText
+            .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize
+            .RowHeadersVisible = False
+            .EditMode = DataGridViewEditMode.EditProgrammatically
+            .SelectionMode = DataGridViewSelectionMode.RowHeaderSelect
+            .AutoGenerateColumns = False
+            .ShowCellToolTips = ABILITA_TOOLTIP_INSERIMENTO
+            .DefaultCellStyle.WrapMode = DataGridViewTriState.True
+        End With
+        ' colonne 0-5 banca, 7-12 ricalcolo (periodo, capitalizzazione, lordi, aliquota, ritenuta, netti), 6 e 13 separatori, 14-15 scostamento
+        For indice_colonna As Integer = 0 To 15
+            Dim colonna As New DataGridViewTextBoxColumn
+            colonna.SortMode = DataGridViewColumnSortMode.NotSortable
+            If indice_colonna = 6 Or indice_colonna = 13 Then
+                colonna.AutoSizeMode = DataGridViewAutoSizeColumnMode.None
+                colonna.Width = 20
+            End If
+            m_DataGrid.Columns.Add(colonna)
+        Next
+
+        Aggiungi_riga()
+        Scrivi_cella("INTERESSI CREDITORI (da Banca)", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+        m_col_index = 7
+        Scrivi_cella("INTERESSI CREDITORI (da Ricalcolo)", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+        Aggiungi_riga()
+        For lato As Integer = 0 To 1
+            m_col_index = lato * 7
+            For Each intestazione As String In New String() {"PERIODO", "CAPITAL.", "LORDI", "ALIQUOTA", "RITENUTA", "NETTI"}
+                Scrivi_cella(intestazione, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+            Next
+        Next
+        m_col_index = 14
+        Scrivi_cella("SCOSTAM.", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+        Scrivi_cella("SCOSTAM. (%)", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+
+        Dim totali(1, 2) As Long   ' (lato, lordi/ritenuta/netti)
+        Dim trovato As Boolean = False
+        Dim l_anno As Integer = ANNO
+        Dim l_quarto As Byte = QUARTO
+        Do While comparatore.ComparaPeriodi(l_anno, l_quarto, ANNO_END, QUARTO_END) <= 0 AndAlso l_anno <= 2100
+            Dim dettagli() As dati_creditori = {New dati_creditori, New dati_creditori}
+            If Not IsNothing(l_dettagli_banca) Then dettagli(0) = l_dettagli_banca(l_anno - 1900, l_quarto - 1)
+            dettagli(1) = m_dettagli_creditori(l_anno - 1900, l_quarto - 1)
+            If dettagli(0).interessi_lordi <> 0 OrElse dettagli(0).ritenuta_fiscale <> 0 OrElse dettagli(0).data_capital <> Nothing OrElse _
+               dettagli(1).interessi_lordi <> 0 OrElse dettagli(1).ritenuta_fiscale <> 0 OrElse dettagli(1).data_capital <> Nothing Then
+                trovato = True
+                Aggiungi_riga()
+                Dim netti(1) As Long
+                For lato As Integer = 0 To 1
+                    m_col_index = lato * 7
+                    With dettagli(lato)
+                        If l_tipo_valuta = 0 Then
+                            riga_valori_competenza.Converti_Euro2Lira(.interessi_lordi)
+                            riga_valori_competenza.Converti_Euro2Lira(.ritenuta_fiscale)
+                        End If
+                        netti(lato) = .interessi_lordi - .ritenuta_fiscale
+                        If .data_capital = Nothing Then
+                            Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)
+                            Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)
+                        Else
+                            Scrivi_cella(.quarto_iniziale.ToString & "-" & .anno_iniziale.ToString & " / " & .quarto_finale.ToString & "-" & .anno_finale.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+                            Scrivi_cella(.data_capital, tipo_formato.data, DataGridViewContentAlignment.MiddleCenter)
+                        End If
+                        Scrivi_cella(.interessi_lordi, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
+                        If .data_aliquota = Nothing Then
+                            Scrivi_cella(.aliquota_fiscale, tipo_formato.tasso, DataGridViewContentAlignment.MiddleRight)
+                        Else
+                            Scrivi_cella(FormatNumber(.aliquota_fiscale * 100, 3) & "% al " & .data_aliquota.ToString(DTFI.ShortDatePattern), tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
+                        End If
+                        Scrivi_cella(.ritenuta_fiscale, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
+                        Scrivi_cella(netti(lato), tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
+                        totali(lato, 0) += .interessi_lordi
+                        totali(lato, 1) += .ritenuta_fiscale
+                        totali(lato, 2) += netti(lato)
+                    End With
+                Next
+                Scrivi_scostamento_creditori(netti(1) - netti(0), netti(0))
+            End If
+            l_quarto = CByte(l_quarto + 1)
+            If l_quarto > 4 Then
+                l_quarto = 1
+                l_anno += 1
+            End If
+        Loop
+
+        Aggiungi_riga()
+        If Not trovato Then
+            Scrivi_cella("Nessun dato di pertinenza", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+            Exit Sub
+        End If
+        'totali
+        Aggiungi_riga()
+        For lato As Integer = 0 To 1
+            m_col_index = lato * 7
+            Scrivi_cella("TOTALE", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+            Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)
+            Scrivi_cella(totali(lato, 0), tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
+            Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)
+            Scrivi_cella(totali(lato, 1), tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
+            Scrivi_cella(totali(lato, 2), tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
+        Next
+        Scrivi_scostamento_creditori(totali(1, 2) - totali(0, 2), totali(0, 2))
+        'crediti d'imposta (storni in dare per minori interessi creditori)
+        Aggiungi_riga()
+        Scrivi_cella("CREDITI D'IMPOSTA", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+        m_col_index = 5
+        Scrivi_cella(l_credito_imposta_banca.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
+        m_col_index = 7
+        Scrivi_cella("CREDITI D'IMPOSTA", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
+        m_col_index = 12
+        Scrivi_cella(m_credito_imposta.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
+        m_col_index = 14
+        Scrivi_cella((m_credito_imposta - l_credito_imposta_banca).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
+    End Sub
+
+    ''' <summary>
+    ''' Scostamento ricalcolo - banca nelle colonne 14-15, con la percentuale come nelle altre griglie di confronto.
+    ''' </summary>
+    Private Sub Scrivi_scostamento_creditori(ByVal differenziale As Double, ByVal riferimento As Double)
+        m_col_index = 14
+        Scrivi_cella(differenziale, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
+        differenziale = System.Math.Abs(differenziale) / (System.Math.Abs(riferimento) + 1.0E-12)
+        If differenziale = 0 Then
+            Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
+        ElseIf differenziale <= 1 Then
+            Scrivi_cella(differenziale, tipo_formato.tasso, DataGridViewContentAlignment.MiddleRight)
+        Else
+            Scrivi_cella(">100", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
+        End If
     End Sub
 End Class
