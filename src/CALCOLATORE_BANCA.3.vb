@@ -569,6 +569,68 @@ Partial Public Class calcolatore_banca
                                                           ByVal anno_capital As Integer, ByVal quarto_capital As Byte, _
                                                           ByVal data_capital As Date, ByVal data_capital_effettiva As Date, _
                                                           ByVal mantieni_creditori As Boolean)
-        Throw New NotImplementedException()
+        ' Same booking as the debit one, for credit interest: a positive amount is credited net of
+        ' the withholding tax (aliquota_fiscale is a fraction), a negative one is reversed in dare.
+        ' The gross, the tax and the rate are kept in dettagli_creditori for the final quarter.
+        ' mantieni_creditori only tells that the amount is the bank's own gross interest.
+        Dim riga As riga_movimenti
+        Dim INTESTAZIONE As String
+        Dim DARE As Int64, AVERE As Int64, RITENUTA As Int64
+        DARE = 0 : AVERE = 0 : RITENUTA = 0 : INTESTAZIONE = ""
+        'Per evitare problemi di precisione nel calcolo
+        Dim l_flag_ordine As Int64 = 0L
+
+        Dim rimessa As tipo_rimessa
+        Dim tipo_operazione As tipo_operazione
+        If interessi_competenza >= 0 Then
+            RITENUTA = CLng(CLng(interessi_competenza) * aliquota_fiscale)
+            AVERE = CLng(interessi_competenza) - RITENUTA
+            DARE = 0
+            INTESTAZIONE = "Capital. creditori "
+            tipo_operazione = riga_condizioni_competenza.competenza2tipo_operazione(tipo_competenza.tasso_credito)
+            rimessa = RIMESSA_AVERE
+        Else
+            DARE = CLng(-interessi_competenza)
+            AVERE = 0
+            INTESTAZIONE = "Storno capital. creditori "
+            tipo_operazione = tipo_operazione.storno_dare
+            rimessa = tipo_rimessa.mai
+            l_flag_ordine = 1L
+        End If
+        riga = New riga_movimenti
+        'Se i periodi sono diversi assegno l'intestazione ..., se sono uguali assegno l'intestazione con solo un periodo
+        If (anno_iniziale = anno_finale) And (quarto_iniziale = quarto_finale) Then
+            INTESTAZIONE = INTESTAZIONE & quarto_iniziale.ToString & "-" & anno_iniziale.ToString
+        Else
+            INTESTAZIONE = INTESTAZIONE & "da " & quarto_iniziale.ToString & "-" & anno_iniziale.ToString & " a " & _
+                         quarto_finale.ToString & "-" & anno_finale.ToString
+        End If
+
+        l_flag_ordine += 1L * variabili_globali.FATTORE_ORDINE_OPERAZIONE_LUT + _
+                        variabili_globali.FATTORE_ORDINE_FINALE_LUT(anno_finale - 1900, quarto_finale - 1) + _
+                        variabili_globali.FATTORE_ORDINE_INIZIALE_LUT(anno_iniziale - 1900, quarto_iniziale - 1)
+
+        riga.SetAllData(data_capital, data_capital, DARE, AVERE, tipo_operazione, rimessa, 0, 0, riga_movimenti.CalcolaDataDisponibilità(data_capital, data_capital, tipo_operazione), INTESTAZIONE, "")
+
+        riga.flag_ordine = l_flag_ordine
+        If IsNothing(lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1)) Then
+            lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1) = New List(Of riga_movimenti)
+        End If
+        lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1).Add(riga)
+
+        'dettagli dei creditori del periodo
+        With dettagli_creditori(anno_finale - 1900, quarto_finale - 1)
+            .interessi_lordi = CLng(interessi_competenza)
+            .ritenuta_fiscale = RITENUTA
+            .aliquota_fiscale = aliquota_fiscale
+            .data_aliquota = data_capital_effettiva
+            .anno_iniziale = anno_iniziale
+            .quarto_iniziale = quarto_iniziale
+            .anno_finale = anno_finale
+            .quarto_finale = quarto_finale
+            .data_capital = data_capital
+        End With
+        riga = Nothing
+        INTESTAZIONE = Nothing
     End Sub
 End Class

@@ -877,10 +877,10 @@ Partial Public Class calcolatore_banca
         ' The cell is cloned before its amounts are overwritten, so the object stored there
         ' before, and any other reference to it, keeps its old values. A positive amount goes to
         ' dare and a negative one to avere as its magnitude: -1250 gives dare 0, avere 1250.
-        If Not IsNothing(m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.tasso_debito)) Then
-          m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.tasso_debito) = _
-            m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.tasso_debito).Clone()
-          With m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.tasso_debito)
+        If Not IsNothing(m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori)) Then
+          m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori) = _
+            m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori).Clone()
+          With m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori)
             If importo_intra_finale >= 0 Then
               .dare = importo_intra_finale
               .avere = 0
@@ -891,10 +891,10 @@ Partial Public Class calcolatore_banca
           End With
         End If
 
-        If Not IsNothing(m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.tasso_debito)) Then
-          m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.tasso_debito) = _
-            m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.tasso_debito).Clone()
-          With m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.tasso_debito)
+        If Not IsNothing(m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori)) Then
+          m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori) = _
+            m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori).Clone()
+          With m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori)
             If importo_extra_finale >= 0 Then
               .dare = importo_extra_finale
               .avere = 0
@@ -931,10 +931,10 @@ Partial Public Class calcolatore_banca
                              competenza_globale_DebCMS.dettagli_CMS_extra.interessi_competenza, _
                            importo_intra_finale, importo_extra_finale, True)
 
-        If Not IsNothing(m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.CMS)) Then
-          m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.CMS) = _
-            m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.CMS).Clone()
-          With m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.CMS)
+        If Not IsNothing(m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS)) Then
+          m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS) = _
+            m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS).Clone()
+          With m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS)
             If importo_intra_finale >= 0 Then
               .dare = importo_intra_finale
               .avere = 0
@@ -945,10 +945,10 @@ Partial Public Class calcolatore_banca
           End With
         End If
 
-        If Not IsNothing(m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.CMS)) Then
-          m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.CMS) = _
-            m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.CMS).Clone()
-          With m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, tipo_competenza.CMS)
+        If Not IsNothing(m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS)) Then
+          m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS) = _
+            m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS).Clone()
+          With m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS)
             If importo_extra_finale >= 0 Then
               .dare = importo_extra_finale
               .avere = 0
@@ -1046,7 +1046,244 @@ Partial Public Class calcolatore_banca
 #End Region
 
 
-  Public Function calcolo_bancario(ByVal controlla_licenza As Boolean, ByVal enucleato As Boolean, ByVal lista_associazioni As List(Of riga_condizioni_competenza)) As Boolean
-    Throw New NotImplementedException()
+  ''' <summary>
+  ''' Calcolo bancario delle competenze (interessi debitori e creditori, CMS, spese) su tutti i
+  ''' trimestri consistenti del conto. controlla_licenza chiede la licenza (le chiamate interne
+  ''' passano False); l_enucleato toglie dal conto le competenze a debito addebitate dalla banca;
+  ''' l_lista_fidi, se non vuota, separa le competenze entro ed extra fido.
+  ''' </summary>
+  Public Function calcolo_bancario(ByVal controlla_licenza As Boolean, ByVal l_enucleato As Boolean, ByVal l_lista_fidi As List(Of riga_condizioni_competenza)) As Boolean
+    Dim lista_trimestri As List(Of dati_trimestre)
+    Dim index_periodo_DebCMSSpese As Integer = 0
+    Dim index_periodo_Creditori As Integer = 0
+    Dim l_credito_imposta As Integer = 0
+    Dim credito_imposta_precedente As Integer
+    Dim orfani_cred As Boolean = False
+    Dim orfani_deb As Boolean = False
+    Dim orfani_CMS As Boolean = False
+    Dim trimestri_forzati As Boolean = False
+
+    m_calcolato = False
+    m_calcolato_enucleato = False
+    m_fidi_calcolati = False
+    Try
+      If IsNothing(m_conto) Then
+        If Not m_silent_mode Then MsgBox(stringhe_messaggi.MSG0x3A01, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+        Return False
+      End If
+      If Not m_conto.IsConsistente Then
+        If Not m_silent_mode Then MsgBox(stringhe_messaggi.MSG0x3A02, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+        Return False
+      End If
+      If IsNothing(m_conto.lista_trimestri_consistenti) Then
+        If Not m_silent_mode Then MsgBox(stringhe_messaggi.MSG0x3A03, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+        Return False
+      End If
+      If controlla_licenza Then
+        Dim credito As Long = 0
+        Dim tipo As Byte = 0
+        Dim aggiornamenti As Integer = 0
+        Dim scadenza As Date = Nothing
+        Dim messaggio As String = ""
+        Dim customer_info As String = ""
+        If Not CGSecurity.Registry.OnValidate(0, 0, 0, False, credito, tipo, aggiornamenti, scadenza, messaggio, customer_info) Then
+          If Not m_silent_mode Then MsgBox(stringhe_messaggi.MSG0x3A21 & messaggio, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+          Return False
+        End If
+      End If
+
+      'azzera i risultati del calcolo precedente
+      m_calcola_extra = Not IsNothing(l_lista_fidi) AndAlso l_lista_fidi.Count > 0
+      ReDim m_capitalizzazioni_creditori(200, 3)
+      ReDim m_capitalizzazioni_debitori(200, 3)
+      ReDim m_capitalizzazioni_CMS(200, 3)
+      ReDim m_capitalizzazioni_spese(200, 3)
+      ReDim m_capitalizzazioni_valuta(200, 3)
+      ReDim m_competenze(200, 3, 2)
+      ReDim m_competenze_extra(200, 3, 2)
+      ReDim m_dettagli_creditori(200, 3)
+      ReDim creditori_precedenti_LUT(200, 3)
+      ReDim debitori_precedenti_LUT(200, 3)
+      ReDim CMS_precedenti_LUT(200, 3)
+      ReDim debitori_precedenti_extra_LUT(200, 3)
+      ReDim CMS_precedenti_extra_LUT(200, 3)
+      ReDim m_competenze_enucleate(200, 3)
+      ReDim m_scalare_trimestre(200, 3)
+      ReDim m_postergati_trimestre(200, 3)
+      ReDim m_saldo_finale_trimestre(200, 3)
+      m_competenze_enucleate_totali = 0
+      m_credito_imposta = 0
+      'le capitalizzazioni sono calcolate in euro
+      For i As Integer = 0 To 200
+        For j As Integer = 0 To 3
+          m_capitalizzazioni_valuta(i, j) = 1
+        Next
+      Next
+
+      'movimenti enucleanti: annullano le competenze a debito associate ai movimenti del conto
+      m_movimenti_enucleanti = New List(Of riga_movimenti)
+      If l_enucleato Then
+        Dim conto_aggiornato As Boolean
+        If Not m_conto.Associa_competenze(conto_aggiornato, m_silent_mode, True) Then
+          If Not m_silent_mode AndAlso MsgBox(stringhe_messaggi.MSG0x3A07, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, stringhe_messaggi.MSG0x0000) = MsgBoxResult.No Then
+            Return False
+          End If
+        End If
+        For Each movimento As riga_movimenti In m_conto.lista_movimenti
+          If movimento.rettifica_ricalcolo <> 0 Then
+            Dim riga As New riga_movimenti
+            Dim anno_enucleato As Integer
+            Dim quarto_enucleato As Byte
+            If movimento.rettifica_ricalcolo > 0 Then
+              riga.SetAllData(movimento.data, movimento.valuta, 0, movimento.rettifica_ricalcolo, tipo_operazione.storno_avere, tipo_rimessa.mai, 0, 0, movimento.data_disponibilità, "Enucleazione competenze", "")
+            Else
+              riga.SetAllData(movimento.data, movimento.valuta, -movimento.rettifica_ricalcolo, 0, tipo_operazione.storno_dare, tipo_rimessa.mai, 0, 0, movimento.data_disponibilità, "Enucleazione competenze", "")
+            End If
+            m_movimenti_enucleanti.Add(riga)
+            dati_trimestre.trova_trimestre_solare(movimento.valuta, anno_enucleato, quarto_enucleato)
+            m_competenze_enucleate(anno_enucleato - 1900, quarto_enucleato - 1) += movimento.rettifica_ricalcolo
+            m_competenze_enucleate_totali += movimento.rettifica_ricalcolo
+          End If
+        Next
+      End If
+      'l'associazione può aver riaggiornato il conto
+      lista_trimestri = m_conto.lista_trimestri_consistenti
+
+      'tassi master e periodi di capitalizzazione
+      Genera_master_tassi(m_master_tassi_debito, m_conto.lista_tassi_debito, m_silent_mode, l_lista_fidi)
+      Genera_master_tassi(m_master_tassi_credito, m_conto.lista_tassi_credito, m_silent_mode, l_lista_fidi)
+      Genera_master_tassi(m_master_CMS, m_conto.lista_CMS, m_silent_mode, l_lista_fidi)
+      dati_calcolo_banca.Definisci_periodi(m_conto.ultima_data_possibile, m_lista_periodi_Creditori, m_lista_periodi_DebCMSSpese, _
+                                           m_parametri.soglia_passaggio_creditori, m_parametri.capital_variazione_creditori)
+
+      'azzera le competenze dei trimestri e imposta le rettifiche della banca
+      For Each trimestre As dati_trimestre In lista_trimestri
+        Dim rettifica_interessi As Long = 0
+        Dim rettifica_CMS As Long = 0
+        trimestre.Reset_competenze_calcolo_banca()
+        For pp As Integer = 3 To trimestre.lista_competenze_cartacee.Count - 1
+          If trimestre.lista_competenze_cartacee(pp).descrizione = tipo_operazione.rettifica_interessi_banca Then
+            rettifica_interessi += trimestre.lista_competenze_cartacee(pp).dare - trimestre.lista_competenze_cartacee(pp).avere
+          ElseIf trimestre.lista_competenze_cartacee(pp).descrizione = tipo_operazione.rettifica_CMS_banca Then
+            rettifica_CMS += trimestre.lista_competenze_cartacee(pp).dare - trimestre.lista_competenze_cartacee(pp).avere
+          End If
+        Next
+        If trimestre.tipo_valuta = tipo_valuta.lira Then
+          riga_valori_competenza.Converti_Lira2Euro(rettifica_interessi)
+          riga_valori_competenza.Converti_Lira2Euro(rettifica_CMS)
+        End If
+        trimestre.Imposta_dati_usura_calcolo_banca_rettifica_banca_interessi(rettifica_interessi, 1)
+        trimestre.Imposta_dati_usura_calcolo_banca_rettifica_banca_CMS(rettifica_CMS, 1)
+        trimestre.spese_intra_calcolo_banca = 0
+        trimestre.spese_extra_calcolo_banca = 0
+      Next
+
+      'contabilizza i periodi trimestre per trimestre
+      For index_trimestre As Integer = 0 To lista_trimestri.Count - 1
+        Dim trimestre As dati_trimestre = lista_trimestri(index_trimestre)
+        'competenze cartacee della banca (avere - dare): righe posizionali e spese
+        Dim saldo_globale_debitori As Long = trimestre.lista_competenze_cartacee(tipo_competenza.tasso_debito).avere - trimestre.lista_competenze_cartacee(tipo_competenza.tasso_debito).dare
+        Dim saldo_globale_CMS As Long = trimestre.lista_competenze_cartacee(tipo_competenza.CMS).avere - trimestre.lista_competenze_cartacee(tipo_competenza.CMS).dare
+        Dim saldo_globale_spese As Long = 0
+        For pp As Integer = 3 To trimestre.lista_competenze_cartacee.Count - 1
+          If trimestre.lista_competenze_cartacee(pp).descrizione <> tipo_operazione.rettifica_interessi_banca AndAlso trimestre.lista_competenze_cartacee(pp).descrizione <> tipo_operazione.rettifica_CMS_banca Then
+            saldo_globale_spese += trimestre.lista_competenze_cartacee(pp).avere - trimestre.lista_competenze_cartacee(pp).dare
+          End If
+        Next
+        If trimestre.tipo_valuta = tipo_valuta.lira Then
+          riga_valori_competenza.Converti_Lira2Euro(saldo_globale_debitori)
+          riga_valori_competenza.Converti_Lira2Euro(saldo_globale_CMS)
+          riga_valori_competenza.Converti_Lira2Euro(saldo_globale_spese)
+        End If
+
+        'debitori, CMS e spese
+        allinea_primo_periodo_utile(index_periodo_DebCMSSpese, m_lista_periodi_DebCMSSpese, trimestre)
+        If Not forza_trimestre_successivo(m_lista_periodi_DebCMSSpese(index_periodo_DebCMSSpese), lista_trimestri, index_trimestre, trimestri_forzati) Then
+          contabilizza_periodo(m_lista_periodi_DebCMSSpese, index_periodo_DebCMSSpese, lista_trimestri, index_trimestre, m_conto.ultima_data_possibile, _
+                               True, False, l_credito_imposta, orfani_cred, orfani_deb, orfani_CMS, _
+                               l_lista_fidi, saldo_globale_debitori, saldo_globale_CMS, saldo_globale_spese)
+        End If
+
+        'creditori
+        credito_imposta_precedente = l_credito_imposta
+        allinea_primo_periodo_utile(index_periodo_Creditori, m_lista_periodi_Creditori, trimestre)
+        If Not forza_trimestre_successivo(m_lista_periodi_Creditori(index_periodo_Creditori), lista_trimestri, index_trimestre, trimestri_forzati) Then
+          contabilizza_periodo(m_lista_periodi_Creditori, index_periodo_Creditori, lista_trimestri, index_trimestre, m_conto.ultima_data_possibile, _
+                               False, True, l_credito_imposta, orfani_cred, orfani_deb, orfani_CMS, l_lista_fidi)
+        End If
+        If l_credito_imposta > credito_imposta_precedente AndAlso Not m_silent_mode Then
+          MsgBox(stringhe_messaggi.MSG0x3A09_a & trimestre.quarto.ToString & "-" & trimestre.anno.ToString & stringhe_messaggi.MSG0x3A09_b, MsgBoxStyle.Exclamation, stringhe_messaggi.MSG0x0000)
+        End If
+      Next
+
+      'movimenti complessivi del calcolo: quelli del conto e quelli enucleanti
+      m_movimenti_complessivi = New List(Of riga_movimenti)
+      m_movimenti_complessivi.AddRange(m_conto.lista_movimenti)
+      m_movimenti_complessivi.AddRange(m_movimenti_enucleanti)
+      m_movimenti_complessivi.Sort(AddressOf comparatore.ComparaMovimentiByDataOperazioneValuta)
+
+      ' Scalare of each quarter and, on the last pass, of the whole account: the movements booked
+      ' by the end are ordered by valuta; those before the accounting start give the opening
+      ' balance, those after the end the postponed amount.
+      For index_trimestre As Integer = 0 To lista_trimestri.Count
+        Dim data_iniziale As Date
+        Dim data_finale As Date
+        Dim scalare As List(Of riga_scalare) = Nothing
+        Dim postergati As Long = 0
+        Dim saldo_iniziale As Long = 0
+        Dim movimenti As New List(Of riga_movimenti)
+        Dim movimenti_periodo As New List(Of riga_movimenti)
+        If index_trimestre < lista_trimestri.Count Then
+          data_iniziale = dati_trimestre.data_inizio_contabile(lista_trimestri(index_trimestre).anno, lista_trimestri(index_trimestre).quarto)
+          data_finale = dati_trimestre.data_fine_solare(lista_trimestri(index_trimestre).anno, lista_trimestri(index_trimestre).quarto)
+        Else
+          data_iniziale = dati_trimestre.data_inizio_contabile(lista_trimestri(0).anno, lista_trimestri(0).quarto)
+          data_finale = dati_trimestre.data_fine_solare(lista_trimestri(index_trimestre - 1).anno, lista_trimestri(index_trimestre - 1).quarto)
+        End If
+        If Date.Compare(data_finale, m_conto.ultima_data_possibile) > 0 Then data_finale = m_conto.ultima_data_possibile
+
+        comparatore.data_confronto = data_finale
+        movimenti.AddRange(m_movimenti_complessivi.GetRange(0, m_movimenti_complessivi.FindLastIndex(AddressOf comparatore.OperazioneMovimentiNonSuccessiva) + 1))
+        movimenti.Sort(AddressOf comparatore.ComparaMovimentiByDataValuta)
+        For Each movimento As riga_movimenti In movimenti
+          If Date.Compare(movimento.valuta, data_iniziale) < 0 Then
+            saldo_iniziale += movimento.avere - movimento.dare + movimento.rettifica_banca
+          ElseIf Date.Compare(movimento.valuta, data_finale) <= 0 Then
+            movimenti_periodo.Add(movimento)
+          End If
+        Next
+        Crea_scalare_periodo(scalare, movimenti_periodo, saldo_iniziale, data_iniziale, data_finale)
+        dati_trimestre.Inserisci_riprese_trimestrali(scalare, data_finale)
+        dati_trimestre.Finalizza_conto(movimenti, scalare, postergati, data_finale, 1)
+
+        If index_trimestre < lista_trimestri.Count Then
+          m_scalare_trimestre(lista_trimestri(index_trimestre).anno - 1900, lista_trimestri(index_trimestre).quarto - 1) = scalare
+          m_postergati_trimestre(lista_trimestri(index_trimestre).anno - 1900, lista_trimestri(index_trimestre).quarto - 1) = postergati
+          m_saldo_finale_trimestre(lista_trimestri(index_trimestre).anno - 1900, lista_trimestri(index_trimestre).quarto - 1) = scalare(scalare.Count - 1).saldi
+        Else
+          m_scalare_complessivo = scalare
+          m_postergati_complessivi = postergati
+        End If
+      Next
+
+      'avvisi
+      If Not m_silent_mode Then
+        If trimestri_forzati Then MsgBox(stringhe_messaggi.MSG0x3A06, MsgBoxStyle.Information, stringhe_messaggi.MSG0x0000)
+        If orfani_deb Or orfani_cred Then MsgBox(stringhe_messaggi.MSG0x3A0A, MsgBoxStyle.Exclamation, stringhe_messaggi.MSG0x0000)
+        If orfani_CMS Then MsgBox(stringhe_messaggi.MSG0x3A0B, MsgBoxStyle.Exclamation, stringhe_messaggi.MSG0x0000)
+      End If
+
+      m_credito_imposta = l_credito_imposta
+      m_fidi_calcolati = m_calcola_extra
+      m_calcolato_enucleato = l_enucleato
+      m_calcolato = True
+      Return True
+    Catch exc_overflow As System.OverflowException
+      If Not m_silent_mode Then MsgBox(stringhe_messaggi.MSG0x3A04, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+    Catch exc As Exception
+      If Not m_silent_mode Then MsgBox(stringhe_messaggi.MSG0x3A05, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+    End Try
+    m_calcolato = False
+    Return False
   End Function
 End Class
