@@ -18,15 +18,16 @@ Public Class BankTests
         For Each m In movimenti : bl.Add(m) : Next
         Dim tassi = {New Object() {tipo_competenza.tasso_debito, 0.1}, New Object() {tipo_competenza.tasso_credito, tasso_credito}, New Object() {tipo_competenza.CMS, 0.005}}
         For Each x In tassi
+            Dim bl_tassi = t.GetCostiBindingList(CType(x(0), tipo_competenza))
             Dim c As New riga_condizioni_competenza
             c.SetAllData(New Date(2000, 1, 1), CDbl(x(1)), Long.MaxValue, CType(x(0), tipo_competenza), "", "")
-            t.GetCostiBindingList(CType(x(0), tipo_competenza)).Add(c)
+            bl_tassi.Add(c)
+            If tasso_debito_marzo <> 0 And CType(x(0), tipo_competenza) = tipo_competenza.tasso_debito Then
+                c = New riga_condizioni_competenza
+                c.SetAllData(New Date(2021, 3, 1), tasso_debito_marzo, Long.MaxValue, tipo_competenza.tasso_debito, "", "")
+                bl_tassi.Add(c)
+            End If
         Next
-        If tasso_debito_marzo <> 0 Then
-            Dim c As New riga_condizioni_competenza
-            c.SetAllData(New Date(2021, 3, 1), tasso_debito_marzo, Long.MaxValue, tipo_competenza.tasso_debito, "", "")
-            t.GetCostiBindingList(tipo_competenza.tasso_debito).Add(c)
-        End If
         Dim cc = t.GetCompetenzeCartaceeBindingList()
         cc.Clear()
         cc.Add(Movimento(fine, 0, 0, tipo_operazione.accredito_competenze))
@@ -52,7 +53,7 @@ Public Class BankTests
                                                          Movimento(#2/15/2021#, 3000 * E, 0, tipo_operazione.bonifico_uscita)}
         If addebito Then movimenti.Add(Movimento(#3/31/2021#, 27 * E, 0, tipo_operazione.addebito_competenze))
         Trimestre(conto, 1, movimenti.ToArray(), 10 * E, tasso_debito_marzo, tasso_credito, If(addebito, 12 * E, 0), If(addebito, 5 * E, 0))
-        Trimestre(conto, 2, {Movimento(#4/1/2021#, 0, 3000 * E, tipo_operazione.bonifico_entrata)}, 0, 0, tasso_credito)
+        Trimestre(conto, 2, {Movimento(#4/1/2021#, 0, 3000 * E, tipo_operazione.bonifico_entrata)}, 0, tasso_debito_marzo, tasso_credito)
         Assert.True(conto.AggiornaConto(2021, 2, False, True))
         calc.parametri.CommittData(soglia_creditori, False, 0)
         calc.esegui_silente = True
