@@ -40,7 +40,7 @@ Public Class BankTests
 
     ' Builds the account as Form_principale_Load and the quarter form do, updates it and returns
     ' the bank calculator on it.
-    Private Shared Function Calcolatore(ByRef conto As dati_conto, Optional tasso_debito_marzo As Double = 0,
+    Friend Shared Function Calcolatore(ByRef conto As dati_conto, Optional tasso_debito_marzo As Double = 0,
                                         Optional tasso_credito As Double = 0.01, Optional soglia_creditori As Date = #12/31/2020#, Optional addebito As Boolean = False) As calcolatore_banca
         conto = New dati_conto()
         Dim calc As New calcolatore_banca(conto)

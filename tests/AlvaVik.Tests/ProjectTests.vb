@@ -9,12 +9,12 @@ Public Class ProjectTests
         Inizializza_PARAMETRI_DATA_DISPONIBILE()
     End Sub
 
-    Private Shared Function Movimento(d As Date, dare As Long, avere As Long) As riga_movimenti
+    Friend Shared Function Movimento(d As Date, dare As Long, avere As Long) As riga_movimenti
         Movimento = New riga_movimenti
         Movimento.SetEditableData(d, d, dare, avere, tipo_operazione.generica_data_valuta, tipo_rimessa.mai, "")
     End Function
 
-    Private Shared Function Scalare(v As Date, saldo As Long) As riga_scalare
+    Friend Shared Function Scalare(v As Date, saldo As Long) As riga_scalare
         Scalare = New riga_scalare
         Scalare.SetEditableData(v, saldo, 0, 0, "")
     End Function
@@ -23,7 +23,7 @@ Public Class ProjectTests
     ''' A quarter committed as Form_inser_trimestre does: all its grids bound, then the commit of the
     ''' entry mode.
     ''' </summary>
-    Private Shared Function Trimestre(conto As dati_conto, anno As Integer, quarto As Byte, movimenti() As riga_movimenti,
+    Friend Shared Function Trimestre(conto As dati_conto, anno As Integer, quarto As Byte, movimenti() As riga_movimenti,
                                       righe_scalare() As riga_scalare, Optional postergati As Long = 0) As dati_trimestre
         Dim t As dati_trimestre = conto.new_trimestre(anno, quarto)
         Dim bl_mov = t.GetMovimentiBindingList(), bl_scal = t.GetScalareBindingList()

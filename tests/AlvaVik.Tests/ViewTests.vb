@@ -1,0 +1,59 @@
+''' <summary>
+''' The views that Form_principale opens, owned by it, on an account updated and calculated by the bank: each
+''' tab shown in turn fills its grids.
+''' </summary>
+Public Class ViewTests
+
+    ''' <summary>
+    ''' Shows the form owned by Form_principale and each of its tabs in turn; a covering label
+    ''' ("griglia_..._Label") is clicked and its question answered OK, as the user does.
+    ''' </summary>
+    Private Shared Function Righe(form As Form, ParamArray griglie() As DataGridView) As Integer()
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale()
+            form.Show(principale)
+            Dim tabs = form.Controls.Find("TabControl", True).OfType(Of TabControl).Single()
+            For Each page As TabPage In tabs.TabPages
+                tabs.SelectedTab = page
+                For Each l In page.Controls.OfType(Of Label).Where(Function(x) x.Name.StartsWith("griglia_")).ToList()
+                    GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l, {EventArgs.Empty})
+                Next
+                Application.DoEvents()
+            Next
+            Assert.All(catcher.Texts, Sub(t) Assert.StartsWith("L'aggiornamento della tabella potrebbe richiedere", t))
+        End Using
+        Return griglie.Select(Function(g) g.Rows.Count).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Trimestre_e_conto_storico_mostrano_movimenti_e_scalare()
+        Dim conto As dati_conto = Nothing
+        BankTests.Calcolatore(conto)
+        Using f As New Form_visual_trimestre(conto, 2021, 1)
+            Assert.DoesNotContain(0, Righe(f, f.movimenti_DataGrid, f.scalare_DataGrid, f.tassi_debito_DataGrid, f.cartacee_DataGrid))
+        End Using
+        Using f As New Form_visual_conto(conto)
+            Assert.DoesNotContain(0, Righe(f, f.movimenti_DataGrid, f.scalare_DataGrid))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Calcolo_banca_di_trimestre_e_conto_mostra_le_griglie()
+        Dim conto As dati_conto = Nothing
+        Dim calc = BankTests.Calcolatore(conto)
+        Assert.True(calc.calcolo_bancario(False, False, Nothing))
+        Using f As New Form_banca_trimestre(calc, conto, 2021, 1)
+            Assert.DoesNotContain(0, Righe(f, f.interessi_creditori_DataGridView, f.interessi_debitori_DataGridView, f.CMS_DataGridView,
+                                           f.competenze_DataGridView, f.capitalizzazioni_DataGridView, f.movimenti_DataGrid, f.scalare_DataGrid))
+        End Using
+        ' the movements, scalare and capitalisation tabs are shown with the advanced options only
+        variabili_globali.ABILITA_OPZIONI_AVANZATE = True
+        Try
+            Using f As New Form_banca_conto(calc, conto)
+                Assert.DoesNotContain(0, Righe(f, f.scalare_DataGrid, f.movimenti_DataGrid, f.capitalizzazioni_DataGrid, f.capital_sintesi_DataGrid))
+            End Using
+        Finally
+            variabili_globali.ABILITA_OPZIONI_AVANZATE = False
+        End Try
+    End Sub
+
+End Class
