@@ -1,4 +1,83 @@
 Public Class RecalculationTests
+    Private Const E As Long = 1000000L
+
+    Private Shared Function Movimento(d As Date, dare As Long, avere As Long, Optional tipo As tipo_operazione = tipo_operazione.bonifico_entrata,
+                                      Optional rimessa As tipo_rimessa = tipo_rimessa.mai) As riga_movimenti
+        Movimento = New riga_movimenti
+        Movimento.SetAllData(d, d, dare, avere, tipo, rimessa, 0, 0, d, "", "")
+    End Function
+
+    Private Shared Sub Tassi(bl As MyBindingList(Of riga_condizioni_competenza), tipo As tipo_competenza, tasso As Double)
+        Dim c As New riga_condizioni_competenza
+        c.SetAllData(#1/1/2000#, tasso, Long.MaxValue, tipo, "", "")
+        bl.Add(c)
+    End Sub
+
+    ' Account of 2021 as Form_inser_trimestre commits it, bank rates debit 10%, credit 0, CMS 0; balance
+    ' -1000 from 15/2 (44 days in Q1, 1 in Q2), the bank charges its 12,054794 of Q1 on 31/3.
+    ' The recalculation has debit rate tasso capitalised as given; ex sentenza with a credit line of fido.
+    Private Shared Function Ricalcolatore(ByRef conto As dati_conto, tasso As Double, capital As tipo_capitalizzazione,
+                                          Optional ex_sentenza As Boolean = False, Optional fido As Long = 0,
+                                          Optional movimenti_Q2 As riga_movimenti() = Nothing) As ricalcolatore
+        conto = New dati_conto()
+        funzioni_generali.Inizializza_LUT_ORDINE_CAPITALIZZAZIONI()
+        funzioni_generali.Inizializza_PARAMETRI_DATA_DISPONIBILE(conto)
+        variabili_globali.NOME_DIRECTORY_CORRENTE = IO.Path.GetTempPath().TrimEnd(IO.Path.DirectorySeparatorChar)
+        variabili_globali.NOME_FILE_CORRENTE = "ricalcolo_test"
+        Dim calc As New calcolatore_banca(conto)
+        Dim ric As New ricalcolatore(conto, calc)
+        Dim q1 = {Movimento(#1/1/2021#, 0, 2000 * E), Movimento(#2/15/2021#, 3000 * E, 0, tipo_operazione.bonifico_uscita),
+                  Movimento(#3/31/2021#, 12054794, 0, tipo_operazione.addebito_competenze)}
+        For q As Byte = 1 To 2
+            Dim t = conto.new_trimestre(2021, q)
+            Dim bl = t.GetMovimentiBindingList()
+            For Each m In If(q = 1, q1, If(movimenti_Q2, {Movimento(#4/1/2021#, 0, 3000 * E)})) : bl.Add(m) : Next
+            For Each c As tipo_competenza In [Enum].GetValues(GetType(tipo_competenza))
+                Tassi(t.GetCostiBindingList(c), c, If(c = tipo_competenza.tasso_debito, 0.1, 0))
+            Next
+            Dim cc = t.GetCompetenzeCartaceeBindingList()
+            cc.Clear()
+            cc.Add(Movimento(t.data_fine_solare(2021, q), 0, 0, tipo_operazione.accredito_competenze))
+            cc.Add(Movimento(t.data_fine_solare(2021, q), If(q = 1, 12054794, 0), 0, tipo_operazione.addebito_competenze))
+            cc.Add(Movimento(t.data_fine_solare(2021, q), 0, 0, tipo_operazione.CMS))
+            Assert.True(t.CommittDaMovimentiInserimento(1, 0, 0.26, 0, 0, False, tipo_liquidazione_antergata.saldo_precedenti,
+                        tipo_liquidazione_antergata.saldo_precedenti, tipo_liquidazione_antergata.saldo_precedenti, tipo_saldi_CMS.valuta_scalare))
+        Next
+        Assert.True(conto.AggiornaConto(2100, 4, False, True))
+        calc.esegui_silente = True
+        Assert.True(calc.calcolo_bancario(False, False, Nothing))
+        Dim p = ric.parametri
+        For Each c As tipo_competenza In [Enum].GetValues(GetType(tipo_competenza))
+            Tassi(p.GetCostiBindingList(c), c, If(c = tipo_competenza.tasso_debito, tasso, 0))
+        Next
+        If fido > 0 Then
+            Dim f As New riga_condizioni_competenza
+            f.SetAllData(#1/1/2000#, 0, fido, -1, "", "")
+            p.GetFidiBindingList().Add(f)
+        End If
+        p.CommittData(1, p.ordinamento_data, p.ordinamento_disponibili, p.liquidazione_creditori, p.liquidazione_debitori, p.liquidazione_CMS, p.saldi_CMS,
+                      capital, capital, capital, capital, #1/1/2000#, #1/1/2000#, #1/1/2000#, #1/1/2000#, capital, capital, capital, capital,
+                      tipo_capitalizzazione.trimestrale, tipo_capitalizzazione.trimestrale, False, False, False, False, p.calcolo_creditori, False,
+                      p.tipo_rimessa_creditori, p.rimessa_prescritto, p.rimessa_decennio, True, True, True, False, False, False, ex_sentenza,
+                      #1/1/2000#, p.utilizza_saldo, p.scansione_competenze, False, True, p.pos_extrafido_rettificato)
+        ric.esegui_silente = True
+        Assert.True(ric.ricalcolo(False))
+        Return ric
+    End Function
+
+    <Fact>
+    Public Sub Ricalcolo_lower_debit_rate_gives_less_interest_than_the_bank()
+        Dim conto As dati_conto = Nothing
+        Dim ric = Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale)
+        Dim t = conto.get_trimestre(2021, 1)
+        Dim banca = t.competenza_globale_DebCMS_calcolo_banca.dettagli_debitori.interessi_competenza
+        Dim ricalcolo = t.competenza_globale_Deb_ricalcolo.dettagli_debitori.interessi_competenza
+        Assert.Equal(44000 * E * 0.1 / 365, banca, 0)
+        Assert.Equal(44000 * E * 0.05 / 365, banca - ricalcolo, 0)
+        Dim griglia As New DataGridView()
+        ric.Aggiorna_Griglia_Competenze(griglia, t, tipo_competenza.tasso_debito)
+        Assert.True(griglia.Rows.Count > 1)
+    End Sub
 
     ' Periodi (inizio, fine, capitalizzazione) come "q-aaaa q-aaaa q-aaaa"
     Private Shared Function Descrivi(ByVal p As dati_periodo) As String
