@@ -768,6 +768,9 @@ Partial Public Class ricalcolatore
                 Dim trimestre As dati_trimestre = lista_trimestri(k)
                 Dim credito_imposta_prec As Integer = m_credito_imposta
 
+                'ex sentenza: le rimesse solutorie del trimestre pagano le competenze residue dei trimestri precedenti
+                If m_calcola_extra Then Gestisci_rimesse_solutorie(trimestre, l_lista_fidi)
+
                 'spese del trimestre (le annullate in ricalcolo sono tolte) e creditori originari della banca
                 Dim spese_trimestre As Long = trimestre.spese_no_ricalcolo
                 Dim creditori_trimestre As Long = 0
@@ -843,6 +846,12 @@ Partial Public Class ricalcolatore
                     MsgBox(MSG0x9F0B_a & trimestre.quarto.ToString & "-" & trimestre.anno.ToString & MSG0x9F0B_b, MsgBoxStyle.Exclamation, MSG0x0000)
                 End If
             Next
+
+            'ex sentenza: conti disponibili della banca e rettificato
+            If m_calcola_extra Then
+                m_disponibile_banca_complessivo = Crea_disponibile(m_conto.lista_movimenti, True)
+                m_disponibile_rettificato_complessivo = Crea_disponibile(m_movimenti_complessivi, False)
+            End If
 
             '----- rettifiche di usura per trimestre -----
             For Each trimestre As dati_trimestre In lista_trimestri
@@ -945,6 +954,150 @@ Partial Public Class ricalcolatore
             Return False
         End Try
     End Function
+
+    ''' <summary>
+    ''' Saldo disponibile (avere - dare, con la rettifica del ricalcolo se non banca) dei movimenti disponibili prima di l_data.
+    ''' </summary>
+    Private Shared Function Saldo_disponibile(ByVal l_movimenti As List(Of riga_movimenti), ByVal l_data As Date, ByVal l_banca As Boolean) As Long
+        Saldo_disponibile = 0
+        For Each movimento As riga_movimenti In l_movimenti
+            If movimento.data_disponibilità < l_data Then Saldo_disponibile += movimento.avere - movimento.dare + If(l_banca, 0, movimento.rettifica_ricalcolo)
+        Next
+    End Function
+
+    ''' <summary>
+    ''' Conto disponibile: per ogni movimento in ordine di data disponibilita' una riga con il saldo progressivo,
+    ''' l'operazione come nota e l'importo nella rettifica banca o ricalcolo.
+    ''' </summary>
+    Private Shared Function Crea_disponibile(ByVal l_movimenti As List(Of riga_movimenti), ByVal l_banca As Boolean) As List(Of riga_scalare)
+        Dim l_ordinati As New List(Of riga_movimenti)(l_movimenti)
+        Dim saldo As Long = 0
+        Crea_disponibile = New List(Of riga_scalare)
+        l_ordinati.Sort(AddressOf comparatore.ComparaMovimentiByDataDisponibilità)
+        For Each movimento As riga_movimenti In l_ordinati
+            Dim importo As Long = movimento.avere - movimento.dare + If(l_banca, 0, movimento.rettifica_ricalcolo)
+            saldo += importo
+            Dim riga As New riga_scalare
+            riga.SetEditableData(movimento.data_disponibilità, saldo, If(l_banca, importo, 0), If(l_banca, 0, importo), riga_movimenti.descrizione2stringa(movimento.descrizione))
+            Crea_disponibile.Add(riga)
+        Next
+    End Function
+
+    ''' <summary>
+    ''' Ex sentenza: ogni rimessa del trimestre che soddisfa la sua condizione rispetto al fido diventa solutoria e paga
+    ''' le competenze residue dei trimestri precedenti (della banca o ricalcolate secondo la prescrizione),
+    ''' con scansione orizzontale (per trimestre) o verticale (per competenza, con la riserva del legittimo extrafido).
+    ''' Le rimesse sono copie: il conto ricalcolato non cambia, cambiano le competenze residue.
+    ''' </summary>
+    Private Sub Gestisci_rimesse_solutorie(ByVal l_trimestre As dati_trimestre, ByVal l_lista_fidi As List(Of riga_condizioni_competenza))
+        Dim currI As Integer = l_trimestre.anno - 1900
+        Dim currJ As Byte = CByte(l_trimestre.quarto - 1)
+        Dim pagabili() As Boolean = {m_parametri.paga_debitori, m_parametri.paga_CMS, m_parametri.paga_spese}
+        For Each originale As riga_movimenti In m_movimenti_complessivi.ToArray
+            If originale.data < dati_trimestre.data_inizio_solare(l_trimestre.anno, l_trimestre.quarto) OrElse _
+               originale.data > dati_trimestre.data_fine_solare(l_trimestre.anno, l_trimestre.quarto) Then Continue For
+            Dim importo As Long = originale.avere - originale.dare + originale.rettifica_ricalcolo
+            If importo <= 0 OrElse originale.rimessa = tipo_rimessa.mai Then Continue For
+
+            'condizione della rimessa rispetto al saldo (banca o rettificato) e al fido
+            Dim saldo_banca As Long = Saldo_disponibile(m_conto.lista_movimenti, originale.data_disponibilità, True)
+            Dim saldo_rettificato As Long = Saldo_disponibile(m_movimenti_complessivi, originale.data_disponibilità, False)
+            Dim saldo As Long = If(m_parametri.utilizza_saldo = tipo_utilizza_saldo.banca, saldo_banca, saldo_rettificato)
+            Dim fido As Long = Long.MaxValue
+            Dim extra As Boolean = dati_ricalcolo.IsExtraFido(l_lista_fidi, originale.data_disponibilità, -saldo, fido)
+            Dim pagabile As Long
+            Select Case originale.rimessa
+                Case tipo_rimessa.saldo_neg_extra
+                    If Not extra Then Continue For
+                Case tipo_rimessa.saldo_neg_intra_extra
+                    If saldo >= 0 Then Continue For
+                Case tipo_rimessa.saldo_pos_saldo_neg_extra
+                    If saldo < 0 AndAlso Not extra Then Continue For
+            End Select
+            'la parte solutoria copre lo scoperto oltre il fido, o tutto lo scoperto
+            If extra Then
+                pagabile = Math.Min(importo, -saldo - fido)
+            ElseIf saldo < 0 Then
+                pagabile = Math.Min(importo, -saldo)
+            Else
+                pagabile = importo
+            End If
+
+            'competenze pagabili: della banca o ricalcolate, solo extra fido o tutte
+            Dim banca As Boolean, solo_extra As Boolean
+            If originale.data < m_parametri.data_prescrizione Then
+                banca = m_parametri.rimessa_prescritto = tipo_rimessa_pagata_prescritto.banca_extra Or m_parametri.rimessa_prescritto = tipo_rimessa_pagata_prescritto.banca_tutto
+                solo_extra = m_parametri.rimessa_prescritto = tipo_rimessa_pagata_prescritto.banca_extra Or m_parametri.rimessa_prescritto = tipo_rimessa_pagata_prescritto.ricalcolo_extra
+            Else
+                If m_parametri.rimessa_decennio = tipo_rimessa_pagata_decennio.niente Then Continue For
+                banca = False
+                solo_extra = m_parametri.rimessa_decennio = tipo_rimessa_pagata_decennio.ricalcolo_extra
+            End If
+
+            Dim rimessa As New rimessa_solutoria(originale, l_trimestre.anno, l_trimestre.quarto, m_parametri.scansione_competenze, saldo_banca, saldo_rettificato, If(fido = Long.MaxValue, 0, fido))
+            Dim movimento As riga_movimenti = originale.Clone
+            Dim lati_banca()(,,) As riga_movimenti = If(solo_extra, {m_competenze_banca_extra}, {m_competenze_banca_extra, m_competenze_banca})
+            Dim lati_ricalcolo()(,,) As riga_movimenti = If(solo_extra, {m_competenze_extra}, {m_competenze_extra, m_competenze})
+            Dim lati_iniziale()(,,) As Long = If(solo_extra, {m_competenze_extra_iniziale}, {m_competenze_extra_iniziale, m_competenze_iniziale})
+            Dim extrafido_rettificato As Long = If(fido = Long.MaxValue, 0, Math.Max(-saldo_rettificato - fido, 0))
+
+            If m_parametri.scansione_competenze = tipo_scansione_competenze.orizzontale Then
+                For i As Integer = 0 To currI
+                    For j As Byte = 0 To 3
+                        If comparatore.ComparaPeriodi(i, j, currI, currJ) >= 0 Then Exit For
+                        For l As Integer = 0 To lati_ricalcolo.Length - 1
+                            For q As Integer = 0 To 2
+                                If Not pagabili(q) Then Continue For
+                                If banca Then
+                                    GestisciSolutoriaBanca_1(rimessa, movimento, lati_banca(l)(i, j, q), lati_ricalcolo(l)(i, j, q), pagabile)
+                                Else
+                                    GestisciSolutoriaRicalcolo(rimessa, movimento, lati_ricalcolo(l)(i, j, q), pagabile)
+                                End If
+                            Next
+                        Next
+                    Next
+                Next
+            Else
+                'verticale: per competenza le legittime (ricalcolate) poi le illegittime (eccedenza della banca)
+                For q As Integer = 0 To 3
+                    If (q = 0 And m_parametri.pos_extrafido_rettificato = tipo_posizione_extra_rettificato.inizio) Or _
+                       (q = 1 And m_parametri.pos_extrafido_rettificato = tipo_posizione_extra_rettificato.prima_CMS_legittime) Or _
+                       (q = 3 And m_parametri.pos_extrafido_rettificato = tipo_posizione_extra_rettificato.fine) Then
+                        Riserva_extrafido(rimessa, movimento, extrafido_rettificato, pagabile)
+                    End If
+                    If q = 3 OrElse Not pagabili(q) Then Continue For
+                    For illegittime As Integer = 0 To If(banca, 1, 0)
+                        If illegittime = 1 And q = 1 And m_parametri.pos_extrafido_rettificato = tipo_posizione_extra_rettificato.prima_CMS_illegittime Then
+                            Riserva_extrafido(rimessa, movimento, extrafido_rettificato, pagabile)
+                        End If
+                        For i As Integer = 0 To currI
+                            For j As Byte = 0 To 3
+                                If comparatore.ComparaPeriodi(i, j, currI, currJ) >= 0 Then Exit For
+                                For l As Integer = 0 To lati_ricalcolo.Length - 1
+                                    If illegittime = 0 Then
+                                        GestisciSolutoriaRicalcolo(rimessa, movimento, lati_ricalcolo(l)(i, j, q), pagabile)
+                                    Else
+                                        GestisciSolutoriaBanca_2(rimessa, movimento, lati_banca(l)(i, j, q), lati_iniziale(l)(i, j, q), pagabile)
+                                    End If
+                                Next
+                            Next
+                        Next
+                    Next
+                Next
+            End If
+            m_rimesse_solutorie.Add(rimessa)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Riserva_legittimo sulla rimessa: la parte che rientra l'extrafido rettificato e' capitale legittimo restituito.
+    ''' </summary>
+    Private Sub Riserva_extrafido(ByVal rimessa As rimessa_solutoria, ByVal movimento As riga_movimenti, ByRef extrafido_rettificato As Long, ByRef pagabile As Long)
+        Dim legittimo_pagato As Long
+        Riserva_legittimo(movimento, extrafido_rettificato, legittimo_pagato, pagabile)
+        extrafido_rettificato -= legittimo_pagato
+        rimessa.capitale_legittimo_extra_pagato += legittimo_pagato
+    End Sub
 
     ''' <summary>
     ''' Competenze ricalcolate del trimestre: un tipo (5 colonne) o il riassunto di tutti (-1, 8 colonne).

@@ -59,7 +59,7 @@ Public Class RecalculationTests
                       capital, capital, capital, capital, #1/1/2000#, #1/1/2000#, #1/1/2000#, #1/1/2000#, capital, capital, capital, capital,
                       tipo_capitalizzazione.trimestrale, tipo_capitalizzazione.trimestrale, False, False, False, False, p.calcolo_creditori, False,
                       p.tipo_rimessa_creditori, p.rimessa_prescritto, p.rimessa_decennio, True, True, True, False, False, False, ex_sentenza,
-                      #1/1/2000#, p.utilizza_saldo, p.scansione_competenze, False, True, p.pos_extrafido_rettificato)
+                      If(ex_sentenza, #12/31/2021#, #1/1/2000#), p.utilizza_saldo, p.scansione_competenze, False, True, p.pos_extrafido_rettificato)
         ric.esegui_silente = True
         Assert.True(ric.ricalcolo(False))
         Return ric
@@ -134,6 +134,25 @@ Public Class RecalculationTests
         Assert.Equal("1-2017 4-2017 4-2017", Descrivi(deb(i + 12)))
         Assert.Equal(#3/1/2018#, deb(i + 12).forced_date)
         Assert.Equal(i + 13, deb.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Ex_sentenza_remittance_over_the_credit_line_pays_the_earlier_bank_interest()
+        ' fido 500: on 1/4 the bank balance is -1012,054794, so 3000 is solutory for 512,054794 and, before the
+        ' prescription date, pays the bank's Q1 interest (extra then intra fido, 6,027397 each on 500 x 44 days)
+        Dim conto As dati_conto = Nothing
+        Dim ric = Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, True, 500 * E,
+                                {Movimento(#4/1/2021#, 0, 3000 * E, rimessa:=tipo_rimessa.saldo_neg_extra)})
+        Dim griglia As New DataGridView(), indici As List(Of Integer) = Nothing
+        ric.Aggiorna_Griglia_Rimesse_Solutorie(griglia, 1, indici)
+        Assert.Equal({0}, indici)
+        Dim riga = griglia.Rows.Cast(Of DataGridViewRow).First(Function(r) TypeOf r.Cells(0).Value Is Date)
+        Assert.Equal(3000 * E, CLng(riga.Cells(4).Value))
+        Assert.Equal(12054794L, CLng(riga.Cells(8).Value))
+        ric.Aggiorna_Griglia_Dettagli_Rimesse(griglia, 1, 0)
+        Assert.True(griglia.Rows.Count > 3)
+        ric.Aggiorna_Griglia_Disponibile_Complessivo(griglia, 1)
+        Assert.Equal(-1012054794L, CLng(griglia.Rows(4).Cells(1).Value))
     End Sub
 
     <Fact>
