@@ -137,6 +137,19 @@ Public Class RecalculationTests
     End Sub
 
     <Fact>
+    Public Sub Quarterly_capitalisation_charges_interest_on_interest_annual_does_not()
+        ' quarterly: the Q1 interest of 6,027397 is booked on 31/3 and the day of Q2 runs on 1006,027397;
+        ' annual: one period to the end of the account, 45 days on 1000, booked in Q2
+        Dim conto As dati_conto = Nothing
+        Dim ric = Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale)
+        Assert.True(ric.trimestre_capitalizzato(2021, 1))
+        Assert.Equal(1006027397 * 0.05 / 365, conto.get_trimestre(2021, 2).competenza_globale_Deb_ricalcolo.dettagli_debitori.interessi_competenza, 0)
+        ric = Ricalcolatore(conto, 0.05, tipo_capitalizzazione.annuale)
+        Assert.False(ric.trimestre_capitalizzato(2021, 1))
+        Assert.Equal(45000 * E * 0.05 / 365, conto.get_trimestre(2021, 2).competenza_globale_Deb_ricalcolo.dettagli_debitori.interessi_competenza, 0)
+    End Sub
+
+    <Fact>
     Public Sub Ex_sentenza_remittance_over_the_credit_line_pays_the_earlier_bank_interest()
         ' fido 500: on 1/4 the bank balance is -1012,054794, so 3000 is solutory for 512,054794 and, before the
         ' prescription date, pays the bank's Q1 interest (extra then intra fido, 6,027397 each on 500 x 44 days)
