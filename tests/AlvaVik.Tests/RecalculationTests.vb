@@ -1,3 +1,6 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+' the program's start-up globals (LUTs, availability parameters, current file) are shared: test classes run one at a time
+
 Public Class RecalculationTests
     Private Const E As Long = 1000000L
 
@@ -166,6 +169,39 @@ Public Class RecalculationTests
         Assert.True(griglia.Rows.Count > 3)
         ric.Aggiorna_Griglia_Disponibile_Complessivo(griglia, 1)
         Assert.Equal(-1012054794L, CLng(griglia.Rows(4).Cells(1).Value))
+    End Sub
+
+    <Fact>
+    Public Sub Full_corrected_statement_written_to_a_text_file()
+        ' the sections of Form_principale.Salva_Riepilogo, after an ex sentenza recalculation
+        Dim conto As dati_conto = Nothing
+        Dim ric = Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, True, 500 * E,
+                                {Movimento(#4/1/2021#, 0, 3000 * E, rimessa:=tipo_rimessa.saldo_neg_extra)})
+        Dim nome_file As String = IO.Path.GetTempFileName()
+        IO.File.Delete(nome_file)
+        Dim indici As List(Of Integer) = Nothing
+        For Each t In conto.get_trimestri_allocati()
+            Dim griglie As New List(Of DataGridView)
+            For i = 0 To 6 : griglie.Add(New DataGridView()) : Next
+            ric.Aggiorna_Griglia_Movimenti_Complessivi(griglie(0), t.tipo_valuta, t.anno, t.quarto, t.anno, t.quarto)
+            ric.Aggiorna_Griglia_Scalare_Trimestre(griglie(1), t.tipo_valuta, t)
+            ric.Aggiorna_Griglia_Competenze(griglie(2), t, tipo_competenza.tasso_credito)
+            ric.Aggiorna_Griglia_Competenze(griglie(3), t, tipo_competenza.tasso_debito)
+            ric.Aggiorna_Griglia_Competenze(griglie(4), t, tipo_competenza.CMS)
+            ric.Aggiorna_Griglia_Competenze(griglie(5), t, -1)
+            ric.Aggiorna_Griglia_Rimesse_Solutorie(griglie(6), t.tipo_valuta, indici, t.anno, t.quarto)
+            For Each g In griglie
+                Assert.True(funzioni_generali.AppendDatagridToFile(nome_file, g, False, "Sezione " & t.quarto))
+            Next
+        Next
+        Dim sintesi As New DataGridView()
+        ric.Aggiorna_Griglia_Sintesi_Capitalizzazioni(sintesi, 1, 1900, 1, 2100, 4)
+        Assert.True(funzioni_generali.AppendDatagridToFile(nome_file, sintesi, False, "Riepilogo capitalizzazioni (sintesi)"))
+        Dim testo As String = IO.File.ReadAllText(nome_file)
+        IO.File.Delete(nome_file)
+        Assert.Contains("Riepilogo capitalizzazioni", testo)
+        ' the remittance row of Q2: 3000 in avere, 2 payments for 12,054794
+        Assert.Contains(vbTab & "3000000000" & vbTab & "Bonifico in entrata" & vbTab & vbTab & "2" & vbTab & "12054794", testo)
     End Sub
 
     <Fact>
