@@ -207,7 +207,7 @@ Partial Public Class gestore_usura_datagrid
             .Name = "Tipologia conto"
             .Width = 150
             .MinimumWidth = 150
-            .Width = .DropDownWidth
+            .Width = Math.Max(.DropDownWidth, .MinimumWidth)
             .FlatStyle = FlatStyle.Flat
             .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 
@@ -235,7 +235,7 @@ Partial Public Class gestore_usura_datagrid
             .Name = "Criterio riduzione competenze"
             .Width = 150
             .MinimumWidth = 150
-            .Width = .DropDownWidth
+            .Width = Math.Max(.DropDownWidth, .MinimumWidth)
             .FlatStyle = FlatStyle.Flat
             .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 
