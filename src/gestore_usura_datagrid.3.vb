@@ -199,6 +199,7 @@ salta:
 
         For i_riga = Me.m_ROW_OFFSET To m_usura_DataGrid.Rows.Count - 1
 
+            If Not (IsRowEuro(i_riga) Or IsRowLire(i_riga)) Then Exit For
             Me.Aggiorna_Riga(i_riga, False, False, False, True)
 
         Next
