@@ -35,4 +35,58 @@ Public Class UsuryTests
         Assert.Equal(0.0001, TABELLA_TASSI_LEGALI.Find(Function(r) r.data = #12/31/2021#).aliquota, 10)
     End Sub
 
+    ' One quarter of 2021 in euro (millionths): 10000 owed from 1/1 to 31/3 (89 days) at 30%, no CMS
+    ' or fees, so the TEG of BdI 2002 (interest x 365 / numbers) is 30%, above the sample 12.12%.
+    <Fact>
+    Public Sub Usura_flag_stima_debordi_e_azzera()
+        Const E As Long = 1000000L
+        Prepara_tabelle()
+        Dim conto As New dati_conto()
+        Dim calc As New calcolatore_banca(conto)
+        Dim ric As New ricalcolatore(conto, calc)
+        funzioni_generali.Inizializza_LUT_ORDINE_CAPITALIZZAZIONI()
+        funzioni_generali.Inizializza_PARAMETRI_DATA_DISPONIBILE(conto)
+        Dim t As dati_trimestre = conto.new_trimestre(2021, 1)
+        Dim m As New riga_movimenti
+        m.SetAllData(#1/1/2021#, #1/1/2021#, 10000 * E, 0, tipo_operazione.bonifico_uscita, tipo_rimessa.mai, 0, 0, #1/1/2021#, "", "")
+        t.GetMovimentiBindingList().Add(m)
+        Dim c As New riga_condizioni_competenza
+        c.SetAllData(#1/1/2000#, 0.3, Long.MaxValue, tipo_competenza.tasso_debito, "", "")
+        t.GetCostiBindingList(tipo_competenza.tasso_debito).Add(c)
+        Dim cc = t.GetCompetenzeCartaceeBindingList()
+        cc.Clear()
+        For Each tipo In {tipo_operazione.accredito_competenze, tipo_operazione.addebito_competenze, tipo_operazione.CMS, tipo_operazione.spese_trimestrali}
+            Dim r As New riga_movimenti
+            r.SetAllData(#3/31/2021#, #3/31/2021#, 0, 0, tipo, tipo_rimessa.mai, 0, 0, #3/31/2021#, "", "")
+            cc.Add(r)
+        Next
+        Assert.True(t.CommittDaMovimentiInserimento(1, 0, 0.26, 0, 0, False, tipo_liquidazione_antergata.saldo_precedenti,
+                    tipo_liquidazione_antergata.saldo_precedenti, tipo_liquidazione_antergata.saldo_precedenti, tipo_saldi_CMS.valuta_scalare))
+        Assert.True(conto.AggiornaConto(2021, 1, False, True))
+        calc.esegui_silente = True
+        Assert.True(calc.calcolo_bancario(False, False, Nothing))
+
+        Using f As New Form_banca_usura(conto, ric, calc, True, False)
+            f.Show()
+            ' Each of the eight criteria tabs shows the quarter and the totals row.
+            For Each g In {f.usura1int_DataGrid, f.usura1one_DataGrid, f.usura2_DataGrid, f.usura3_DataGrid,
+                           f.usura4_DataGrid, f.usura5_DataGrid, f.usura6_DataGrid, f.usura7_DataGrid}
+                Assert.Equal(2, g.Rows.Count)
+            Next
+            Dim riga = f.usura1int_DataGrid.Rows(0)
+            Assert.StartsWith("NO", CStr(riga.Cells("Rispetto soglia").Value))
+            ' Stima debordi as Rettifica_diretta_usura runs it, existing corrections kept.
+            Dim gestore = CType(GetType(Form_banca_usura).GetField("m_gestore_usura1int", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), gestore_usura_datagrid)
+            gestore.Rettifica_diretta(f.Label_rettifica, False, False)
+            ' Interest above the threshold: 10000 x 89 / 365 x (30% - 12.12%).
+            Assert.Equal(10000 * E * 89 / 365 * (0.3 - 0.1212), CDbl(riga.Cells("Rettifica interessi").Value), 1.0)
+            Assert.Equal(0.1212, CDbl(riga.Cells("T.E.G.").Value), 6)
+            Assert.Equal("SI", CStr(riga.Cells("Rispetto soglia").Value))
+            ' Azzera rettifiche, as Reset_rettifiche_usura runs it.
+            gestore.Rettifica_diretta(f.Label_rettifica, True, False)
+            Assert.Equal(0L, CLng(riga.Cells("Rettifica interessi").Value))
+            Assert.StartsWith("NO", CStr(riga.Cells("Rispetto soglia").Value))
+        End Using
+    End Sub
+
 End Class
