@@ -5,8 +5,6 @@ Public Class UsuryTests
     ' The tables are read from "Dati storici" beside the running exe; under the test runner that
     ' is the runner's folder, so the files the build ships beside AlvaVik.exe are put there first.
     Friend Shared Sub Prepara_tabelle()
-        If IsNothing(STILE_CULTURA) Then STILE_CULTURA = New Globalization.CultureInfo("it-IT")
-        If IsNothing(DTFI) Then DTFI = STILE_CULTURA.DateTimeFormat
         Dim l_origine As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Dati storici")
         Dim l_destinazione As String = Path.Combine(Application.StartupPath, "Dati storici")
         Directory.CreateDirectory(l_destinazione)
