@@ -600,7 +600,7 @@ Module funzioni_generali
 
         Ripristina_cursore()
 
-        If (viewDialog And DialogResult.OK = l_printer.DisplayPrintDialog()) OrElse Not viewDialog Then
+        If (viewDialog AndAlso DialogResult.OK = l_printer.DisplayPrintDialog()) OrElse Not viewDialog Then
             'printdialog ok
             If viewDialog Then
                 l_printer.PrintPreviewNoDisplay(l_datagrid)

@@ -1,0 +1,63 @@
+Imports System.Drawing.Printing
+Imports System.IO
+Imports CGPrinter
+
+' PrintDataGrid prints to the CUPS printer whose name holds "PDF": these tests need cupsd running
+' with the cups-pdf queue (see the README); the PDF lands in ~/PDF.
+Public Class PrintTests
+
+    Private Shared Function Griglia(colonne As Integer, larghezza As Integer) As DataGridView
+        Dim l_grid As New DataGridView()
+        For c As Integer = 1 To colonne
+            l_grid.Columns.Add("c" & c, "Colonna " & c)
+            l_grid.Columns(c - 1).Width = larghezza
+        Next
+        l_grid.Columns(0).DefaultCellStyle.Format = "N2"
+        l_grid.Rows.Add(1234.5, "alfa")
+        l_grid.Rows.Add(-7, "beta")
+        Return l_grid
+    End Function
+
+    <Fact>
+    Public Sub PrintDataGrid_stampa_titolo_e_celle_in_pdf()
+        Dim l_dir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim l_start As Date = Date.Now.AddSeconds(-1)
+        PrintDataGrid(Griglia(2, 100), "Prova stampa tabella", "sottotitolo", viewDialog:=False)
+
+        Dim l_pdf As String = Nothing
+        For l_i As Integer = 1 To 60
+            If Directory.Exists(l_dir) Then
+                l_pdf = Directory.GetFiles(l_dir, "*.pdf").Where(Function(f) File.GetLastWriteTime(f) >= l_start).FirstOrDefault()
+            End If
+            If l_pdf IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.NotNull(l_pdf)
+        Threading.Thread.Sleep(500)
+        Dim l_text As String = Process.Start(New ProcessStartInfo("pdftotext", """" & l_pdf & """ -") With {
+                                                 .UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd()
+        For Each l_atteso As String In {"Prova stampa tabella", "sottotitolo", "Colonna 2", (1234.5).ToString("N2"), "beta", "Pagina 1"}
+            Assert.Contains(l_atteso, l_text)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Griglia_piu_larga_della_pagina_va_su_piu_pagine()
+        Dim l_grid As DataGridView = Griglia(12, 200)
+        Dim l_printer As New DGVPrinter With {.PrintMargins = New Margins(50, 50, 75, 50), .MaxCellWidth = 250}
+        Dim l_multiline As Boolean
+        Dim l_preview As New PreviewPrintController()
+        Assert.Equal(2400, l_printer.GetTotalColumnsWidth(l_grid, l_multiline))
+        Assert.True(l_multiline)
+
+        l_printer.printDocument.PrintController = l_preview
+        l_printer.PrintPreviewNoDisplay(l_grid)
+        Assert.True(l_preview.GetPreviewPageInfo().Length > 1)
+
+        ' Paper as wide as the table clears the flag (PrintDataGrid's enlarging loop ends there).
+        l_printer.printDocument.DefaultPageSettings.PaperSize = New PaperSize("Custom", 2510, 3500)
+        l_printer.GetTotalColumnsWidth(l_grid, l_multiline)
+        Assert.False(l_multiline)
+    End Sub
+
+End Class
