@@ -134,23 +134,27 @@ Namespace CGPrinter
             Return m_fonts(l_font)
         End Function
 
-        Private Shared Function Format(align As StringAlignment, Optional flags As StringFormatFlags = 0) As StringFormat
+        Private Shared Function TextFormat(align As StringAlignment, Optional flags As StringFormatFlags = 0) As StringFormat
             Dim l_format As New StringFormat(flags)
             l_format.Alignment = align
             l_format.LineAlignment = StringAlignment.Center
-            l_format.Trimming = StringTrimming.EllipsisCharacter
             Return l_format
         End Function
 
         Private Shared Function CellFormat(style As DataGridViewCellStyle) As StringFormat
             Select Case style.Alignment
                 Case DataGridViewContentAlignment.TopCenter, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.BottomCenter
-                    Return Format(StringAlignment.Center)
+                    Return TextFormat(StringAlignment.Center)
                 Case DataGridViewContentAlignment.TopRight, DataGridViewContentAlignment.MiddleRight, DataGridViewContentAlignment.BottomRight
-                    Return Format(StringAlignment.Far)
+                    Return TextFormat(StringAlignment.Far)
                 Case Else
-                    Return Format(StringAlignment.Near)
+                    Return TextFormat(StringAlignment.Near)
             End Select
+        End Function
+
+        ' Text stands 3 hundredths of an inch inside the cell's borders.
+        Private Shared Function Inset(l_cell As RectangleF) As RectangleF
+            Return New RectangleF(l_cell.X + 3, l_cell.Y, l_cell.Width - 6, l_cell.Height)
         End Function
 
         ' Draws a line of text across the printable width at l_y and returns the height used.
@@ -185,24 +189,25 @@ Namespace CGPrinter
 
             ' Drawing is in hundredths of an inch through a page in points scaled by 0.72 (Mono's printer
             ' graphics place text in points whatever the page unit). Margins are measured from the paper's
-            ' edge, the graphics start at the hard margin.
+            ' edge, the graphics start at the hard margin. Mono keeps one graphics for all pages: reset it.
             g.PageUnit = GraphicsUnit.Point
+            g.ResetTransform()
             g.ScaleTransform(0.72F, 0.72F)
             g.TranslateTransform(-e.PageSettings.HardMarginX, -e.PageSettings.HardMarginY)
 
             ' testata: numero di pagina, titolo, sottotitolo
-            If PageNumberInHeader Then l_y += DrawLine(g, l_page_text, l_font, l_area, l_y, Format(PageNumberAlignment))
-            l_y += DrawLine(g, Title, PrintFont(TitleFont, l_font), l_area, l_y, Format(TitleAlignment)) + TitleSpacing
-            l_y += DrawLine(g, SubTitle, PrintFont(SubTitleFont, l_font), l_area, l_y, Format(SubTitleAlignment, SubTitleFormatFlags)) + SubTitleSpacing
+            If PageNumberInHeader Then l_y += DrawLine(g, l_page_text, l_font, l_area, l_y, TextFormat(PageNumberAlignment))
+            l_y += DrawLine(g, Title, PrintFont(TitleFont, l_font), l_area, l_y, TextFormat(TitleAlignment)) + TitleSpacing
+            l_y += DrawLine(g, SubTitle, PrintFont(SubTitleFont, l_font), l_area, l_y, TextFormat(SubTitleAlignment, SubTitleFormatFlags)) + SubTitleSpacing
 
             ' piede: footer e, sotto, il numero di pagina
             If Not PageNumberInHeader AndAlso PageNumbers Then
                 l_bottom -= g.MeasureString(l_page_text, l_font).Height
-                DrawLine(g, l_page_text, l_font, l_area, l_bottom, Format(PageNumberAlignment))
+                DrawLine(g, l_page_text, l_font, l_area, l_bottom, TextFormat(PageNumberAlignment))
             End If
             If Not String.IsNullOrEmpty(Footer) Then
                 l_bottom -= g.MeasureString(Footer, PrintFont(FooterFont, l_font), l_area.Width).Height + FooterSpacing
-                DrawLine(g, Footer, PrintFont(FooterFont, l_font), l_area, l_bottom, Format(FooterAlignment))
+                DrawLine(g, Footer, PrintFont(FooterFont, l_font), l_area, l_bottom, TextFormat(FooterAlignment))
             End If
 
             ' fascia di colonne che entra nella larghezza stampabile (almeno una)
@@ -221,14 +226,14 @@ Namespace CGPrinter
             Dim l_header_h As Single = m_grid.ColumnHeadersHeight
             For c As Integer = m_first_column To l_last
                 l_header_h = Math.Max(l_header_h, g.MeasureString(m_columns(c).HeaderText, l_header_font,
-                                                                  CellWidth(m_columns(c)), Format(HeaderCellAlignment, HeaderCellFormatFlags)).Height)
+                                                                  CellWidth(m_columns(c)) - 6, TextFormat(HeaderCellAlignment, HeaderCellFormatFlags)).Height)
             Next
             Dim l_x As Single = l_x0
             For c As Integer = m_first_column To l_last
                 Dim l_cell As New RectangleF(l_x, l_y, CellWidth(m_columns(c)), l_header_h)
                 g.FillRectangle(Brushes.LightGray, l_cell)
                 g.DrawRectangle(Pens.Black, l_cell.X, l_cell.Y, l_cell.Width, l_cell.Height)
-                g.DrawString(m_columns(c).HeaderText, l_header_font, Brushes.Black, l_cell, Format(HeaderCellAlignment, HeaderCellFormatFlags))
+                g.DrawString(m_columns(c).HeaderText, l_header_font, Brushes.Black, Inset(l_cell), TextFormat(HeaderCellAlignment, HeaderCellFormatFlags))
                 l_x += l_cell.Width
             Next
             l_y += l_header_h
@@ -243,7 +248,7 @@ Namespace CGPrinter
                     Dim l_c As DataGridViewCell = l_row.Cells(m_columns(c).Index)
                     Dim l_cell As New RectangleF(l_x, l_y, CellWidth(m_columns(c)), l_row.Height)
                     g.DrawRectangle(Pens.Black, l_cell.X, l_cell.Y, l_cell.Width, l_cell.Height)
-                    g.DrawString(Convert.ToString(l_c.FormattedValue), PrintFont(l_c.InheritedStyle.Font, l_font), Brushes.Black, l_cell, CellFormat(l_c.InheritedStyle))
+                    g.DrawString(Convert.ToString(l_c.FormattedValue), PrintFont(l_c.InheritedStyle.Font, l_font), Brushes.Black, Inset(l_cell), CellFormat(l_c.InheritedStyle))
                     l_x += l_cell.Width
                 Next
                 l_y += l_row.Height
