@@ -24,18 +24,17 @@ Public Class PrintTests
         Dim l_start As Date = Date.Now.AddSeconds(-1)
         PrintDataGrid(Griglia(2, 100), "Prova stampa tabella", "sottotitolo", viewDialog:=False)
 
-        Dim l_pdf As String = Nothing
+        ' cups-pdf writes the file while it converts: wait until the text can be read back.
+        Dim l_text As String = ""
         For l_i As Integer = 1 To 60
-            If Directory.Exists(l_dir) Then
-                l_pdf = Directory.GetFiles(l_dir, "*.pdf").Where(Function(f) File.GetLastWriteTime(f) >= l_start).FirstOrDefault()
-            End If
-            If l_pdf IsNot Nothing Then Exit For
             Threading.Thread.Sleep(500)
+            Dim l_pdf As String = If(Directory.Exists(l_dir), Directory.GetFiles(l_dir, "*.pdf").
+                                        FirstOrDefault(Function(f) File.GetLastWriteTime(f) >= l_start), Nothing)
+            If l_pdf Is Nothing Then Continue For
+            l_text = Process.Start(New ProcessStartInfo("pdftotext", """" & l_pdf & """ -") With {
+                                       .UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd()
+            If l_text.Contains("Pagina 1") Then Exit For
         Next
-        Assert.NotNull(l_pdf)
-        Threading.Thread.Sleep(500)
-        Dim l_text As String = Process.Start(New ProcessStartInfo("pdftotext", """" & l_pdf & """ -") With {
-                                                 .UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd()
         For Each l_atteso As String In {"Prova stampa tabella", "sottotitolo", "Colonna 2", (1234.5).ToString("N2"), "beta", "Pagina 1"}
             Assert.Contains(l_atteso, l_text)
         Next
@@ -52,7 +51,7 @@ Public Class PrintTests
 
         l_printer.printDocument.PrintController = l_preview
         l_printer.PrintPreviewNoDisplay(l_grid)
-        Assert.True(l_preview.GetPreviewPageInfo().Length > 1)
+        Assert.Equal(4, l_preview.GetPreviewPageInfo().Length) ' 2 righe, fasce di 3 colonne
 
         ' Paper as wide as the table clears the flag (PrintDataGrid's enlarging loop ends there).
         l_printer.printDocument.DefaultPageSettings.PaperSize = New PaperSize("Custom", 2510, 3500)
