@@ -4,7 +4,7 @@
 Public Class RecalculationTests
     Private Const E As Long = 1000000L
 
-    Private Shared Function Movimento(d As Date, dare As Long, avere As Long, Optional tipo As tipo_operazione = tipo_operazione.bonifico_entrata,
+    Friend Shared Function Movimento(d As Date, dare As Long, avere As Long, Optional tipo As tipo_operazione = tipo_operazione.bonifico_entrata,
                                       Optional rimessa As tipo_rimessa = tipo_rimessa.mai) As riga_movimenti
         Movimento = New riga_movimenti
         Movimento.SetAllData(d, d, dare, avere, tipo, rimessa, 0, 0, d, "", "")
@@ -19,7 +19,7 @@ Public Class RecalculationTests
     ' Account of 2021 as Form_inser_trimestre commits it, bank rates debit 10%, credit 0, CMS 0; balance
     ' -1000 from 15/2 (44 days in Q1, 1 in Q2), the bank charges its 12,054794 of Q1 on 31/3.
     ' The recalculation has debit rate tasso capitalised as given; ex sentenza with a credit line of fido.
-    Private Shared Function Ricalcolatore(ByRef conto As dati_conto, tasso As Double, capital As tipo_capitalizzazione,
+    Friend Shared Function Ricalcolatore(ByRef conto As dati_conto, tasso As Double, capital As tipo_capitalizzazione,
                                           Optional ex_sentenza As Boolean = False, Optional fido As Long = 0,
                                           Optional movimenti_Q2 As riga_movimenti() = Nothing) As ricalcolatore
         conto = New dati_conto()
