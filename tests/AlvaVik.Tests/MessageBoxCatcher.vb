@@ -2,7 +2,7 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Answers the message boxes that a test's path shows on this thread, with the given button,
-''' and keeps their texts.
+''' confirms its common dialogs, and keeps their texts.
 ''' </summary>
 Public Class MessageBoxCatcher
     Implements IDisposable
@@ -18,9 +18,14 @@ Public Class MessageBoxCatcher
 
     Private Sub m_timer_Tick(sender As Object, e As EventArgs) Handles m_timer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.GetType.Name <> "MessageBoxForm" Then Continue For
-            Texts.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-            f.DialogResult = m_answer
+            If f.GetType.Name = "MessageBoxForm" Then
+                Texts.Add(CStr(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                f.DialogResult = m_answer
+            ElseIf f.GetType.Name = "DialogForm" AndAlso f.AcceptButton IsNot Nothing Then
+                ' a common dialog, such as the print dialog: confirmed with its own button
+                Texts.Add(f.Text)
+                f.AcceptButton.PerformClick()
+            End If
         Next
     End Sub
 
