@@ -762,6 +762,8 @@ Partial Public Class ricalcolatore
             Dim num_tipi As Integer = [Enum].GetValues(GetType(tipo_competenza)).Length
             'righe di capitalizzazione gia' riportate nei movimenti, per lista (creditori, debitori, CMS, spese)
             Dim riportate(200, 3, 3) As Integer
+            'copia nel conto ricalcolato di ogni capitalizzazione: i pagamenti delle rimesse solutorie vi si riportano
+            Dim in_conto As New Dictionary(Of riga_movimenti, riga_movimenti)
             Dim capitalizzazioni()(,) As List(Of riga_movimenti) = {m_capitalizzazioni_creditori, m_capitalizzazioni_debitori, m_capitalizzazioni_CMS, m_capitalizzazioni_spese}
 
             For k As Integer = 0 To lista_trimestri.Count - 1
@@ -769,7 +771,7 @@ Partial Public Class ricalcolatore
                 Dim credito_imposta_prec As Integer = m_credito_imposta
 
                 'ex sentenza: le rimesse solutorie del trimestre pagano le competenze residue dei trimestri precedenti
-                If m_calcola_extra Then Gestisci_rimesse_solutorie(trimestre, l_lista_fidi)
+                If m_calcola_extra Then Gestisci_rimesse_solutorie(trimestre, l_lista_fidi, in_conto)
 
                 'spese del trimestre (le annullate in ricalcolo sono tolte) e creditori originari della banca
                 Dim spese_trimestre As Long = trimestre.spese_no_ricalcolo
@@ -825,6 +827,17 @@ Partial Public Class ricalcolatore
                             m_competenze_extra_iniziale(trimestre.anno - 1900, trimestre.quarto - 1, q) = m_competenze_extra(trimestre.anno - 1900, trimestre.quarto - 1, q).dare - m_competenze_extra(trimestre.anno - 1900, trimestre.quarto - 1, q).avere
                         End If
                     Next
+                    'competenze negative (rettifiche): la parte oltre il residuo dei trimestri precedenti va subito in conto
+                    If m_parametri.abilita_controllo_rettifiche Then
+                        For Each lato As riga_movimenti(,,) In {m_competenze_extra, m_competenze}
+                            For q As Integer = 0 To 2
+                                Dim c As riga_movimenti = lato(trimestre.anno - 1900, trimestre.quarto - 1, q)
+                                If IsNothing(c) OrElse c.avere - c.dare <= 0 Then Continue For
+                                Dim avere_in_conto As Long = c.avere - c.dare - Math.Max(Calcola_Residuo_Rettifica(lato, trimestre.anno - 1900, CByte(trimestre.quarto - 1), q), 0)
+                                If avere_in_conto > 0 Then m_movimenti_complessivi.Add(Paga_Residuo_Rettifica(c, avere_in_conto, trimestre.anno - 1900, CByte(trimestre.quarto - 1)))
+                            Next
+                        Next
+                    End If
                 End If
 
                 'le nuove capitalizzazioni entrano nel conto ricalcolato
@@ -833,7 +846,8 @@ Partial Public Class ricalcolatore
                         For j As Integer = 0 To 3
                             If Not IsNothing(capitalizzazioni(c)(i, j)) Then
                                 For r As Integer = riportate(i, j, c) To capitalizzazioni(c)(i, j).Count - 1
-                                    m_movimenti_complessivi.Add(capitalizzazioni(c)(i, j)(r).Clone)
+                                    in_conto(capitalizzazioni(c)(i, j)(r)) = capitalizzazioni(c)(i, j)(r).Clone
+                                    m_movimenti_complessivi.Add(in_conto(capitalizzazioni(c)(i, j)(r)))
                                 Next
                                 riportate(i, j, c) = capitalizzazioni(c)(i, j).Count
                             End If
@@ -987,9 +1001,9 @@ Partial Public Class ricalcolatore
     ''' Ex sentenza: ogni rimessa del trimestre che soddisfa la sua condizione rispetto al fido diventa solutoria e paga
     ''' le competenze residue dei trimestri precedenti (della banca o ricalcolate secondo la prescrizione),
     ''' con scansione orizzontale (per trimestre) o verticale (per competenza, con la riserva del legittimo extrafido).
-    ''' Le rimesse sono copie: il conto ricalcolato non cambia, cambiano le competenze residue.
+    ''' La rimessa pagante e' quella del conto ricalcolato, e le competenze ridotte si riportano nelle loro copie in conto (l_in_conto).
     ''' </summary>
-    Private Sub Gestisci_rimesse_solutorie(ByVal l_trimestre As dati_trimestre, ByVal l_lista_fidi As List(Of riga_condizioni_competenza))
+    Private Sub Gestisci_rimesse_solutorie(ByVal l_trimestre As dati_trimestre, ByVal l_lista_fidi As List(Of riga_condizioni_competenza), ByVal l_in_conto As Dictionary(Of riga_movimenti, riga_movimenti))
         Dim currI As Integer = l_trimestre.anno - 1900
         Dim currJ As Byte = CByte(l_trimestre.quarto - 1)
         Dim pagabili() As Boolean = {m_parametri.paga_debitori, m_parametri.paga_CMS, m_parametri.paga_spese}
@@ -1035,7 +1049,7 @@ Partial Public Class ricalcolatore
             End If
 
             Dim rimessa As New rimessa_solutoria(originale, l_trimestre.anno, l_trimestre.quarto, m_parametri.scansione_competenze, saldo_banca, saldo_rettificato, If(fido = Long.MaxValue, 0, fido))
-            Dim movimento As riga_movimenti = originale.Clone
+            Dim movimento As riga_movimenti = originale
             Dim lati_banca()(,,) As riga_movimenti = If(solo_extra, {m_competenze_banca_extra}, {m_competenze_banca_extra, m_competenze_banca})
             Dim lati_ricalcolo()(,,) As riga_movimenti = If(solo_extra, {m_competenze_extra}, {m_competenze_extra, m_competenze})
             Dim lati_iniziale()(,,) As Long = If(solo_extra, {m_competenze_extra_iniziale}, {m_competenze_extra_iniziale, m_competenze_iniziale})
@@ -1086,6 +1100,11 @@ Partial Public Class ricalcolatore
                 Next
             End If
             m_rimesse_solutorie.Add(rimessa)
+            For Each competenza As KeyValuePair(Of riga_movimenti, riga_movimenti) In l_in_conto
+                competenza.Value.dare = competenza.Key.dare
+                competenza.Value.avere = competenza.Key.avere
+                competenza.Value.nota = competenza.Key.nota
+            Next
         Next
     End Sub
 

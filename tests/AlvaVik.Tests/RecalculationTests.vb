@@ -172,6 +172,35 @@ Public Class RecalculationTests
     End Sub
 
     <Fact>
+    Public Sub Ex_sentenza_payments_reach_the_recalculated_account()
+        ' the same remittance pays the bank's 12,054794 and reduces the recalculated Q1 interest (5%: 3,013699 intra
+        ' + 3,013699 extra) to 0, in the capitalisations and in the account alike; the remittance keeps 2987,945206,
+        ' so (less 1 day of Q2 on -1000 at 5%, 0,136986) the account ends at 2000 - 3000 + 2987,945206 - 0,136986:
+        ' the bank's excess paid before prescription is lost
+        Dim conto As dati_conto = Nothing
+        Dim ric = Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, True, 500 * E,
+                                {Movimento(#4/1/2021#, 0, 3000 * E, rimessa:=tipo_rimessa.saldo_neg_extra)})
+        Dim ridotte = ric.movimenti_complessivi.Where(Function(r) r.nota.StartsWith("Rid. (pag. banca)")).ToList()
+        Assert.Equal(2, ridotte.Count)
+        Assert.Equal(0L, ridotte.Sum(Function(r) r.dare - r.avere))
+        Assert.Equal(3000 * E - 12054794L, ric.movimenti_complessivi.Single(Function(r) r.data = #4/1/2021#).avere)
+        Assert.Equal(1987945206L - 136986L, ric.scalare_complessivo.Last.saldi)
+    End Sub
+
+    <Fact>
+    Public Sub Negative_competence_with_no_earlier_residue_goes_into_the_account_at_once()
+        ' a debit rate of -5% gives Q1 competences of -3,013699 intra and extra: nothing is owed before, so both go
+        ' into the account on 31/3 as correcting entries and the competences keep 0; the balance is unchanged:
+        ' 2000 + 6,027398, then Q2 (1 day on -993,972602 at -5%, 0,067667 + 0,068493) the same way
+        Dim conto As dati_conto = Nothing
+        Dim ric = Ricalcolatore(conto, -0.05, tipo_capitalizzazione.trimestrale, True, 500 * E)
+        Dim q1 = ric.movimenti_complessivi.Where(Function(r) r.data = #3/31/2021# AndAlso r.descrizione = tipo_operazione.storno_avere).ToList()
+        Assert.Equal({3013699L, 3013699L}, q1.Where(Function(r) r.nota = "Rettif. da comp. neg.").Select(Function(r) r.avere))
+        Assert.Equal(2, q1.Where(Function(r) r.nota.StartsWith("Subito in conto") AndAlso r.avere = 0).Count)
+        Assert.Equal(2000 * E + 2 * 3013699L + 67667L + 68493L, ric.scalare_complessivo.Last.saldi)
+    End Sub
+
+    <Fact>
     Public Sub Full_corrected_statement_written_to_a_text_file()
         ' the sections of Form_principale.Salva_Riepilogo, after an ex sentenza recalculation
         Dim conto As dati_conto = Nothing
