@@ -188,7 +188,7 @@ Public Class gestore_competenze_cartacee_datagrid
                 .Width = 190
                 .MinimumWidth = 190
                 ' This overrides the width of 190 set above.
-                .Width = .DropDownWidth
+                .Width = Math.Max(.DropDownWidth, .MinimumWidth)
                 .FlatStyle = FlatStyle.Flat
                 .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 .AutoComplete = True

@@ -320,7 +320,7 @@ Public Class gestore_movimenti_datagrid
                 .Name = "Descrizione"
                 .Width = 190
                 .MinimumWidth = 190
-                .Width = .DropDownWidth
+                .Width = Math.Max(.DropDownWidth, .MinimumWidth)
                 .FlatStyle = FlatStyle.Flat
                 .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 .AutoComplete = True
@@ -360,7 +360,7 @@ Public Class gestore_movimenti_datagrid
                 .Name = "Condizione rimessa"
                 .Width = 140
                 .MinimumWidth = 140
-                .Width = .DropDownWidth
+                .Width = Math.Max(.DropDownWidth, .MinimumWidth)
                 .FlatStyle = FlatStyle.Flat
                 .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 .AutoComplete = True
