@@ -231,7 +231,7 @@ Public Class gestore_storni_datagrid
             newComboColumn.MinimumWidth = 190
             ' The final width comes from the drop-down width, which replaces the 190 set just
             ' above.
-            newComboColumn.Width = newComboColumn.DropDownWidth
+            newComboColumn.Width = Math.Max(newComboColumn.DropDownWidth, newComboColumn.MinimumWidth)
             newComboColumn.FlatStyle = FlatStyle.Flat
             newComboColumn.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 
@@ -275,7 +275,7 @@ Public Class gestore_storni_datagrid
             newComboColumn.MinimumWidth = 140
             ' As for the description column, the final width is the drop-down width, not the
             ' 140 set above.
-            newComboColumn.Width = newComboColumn.DropDownWidth
+            newComboColumn.Width = Math.Max(newComboColumn.DropDownWidth, newComboColumn.MinimumWidth)
             newComboColumn.FlatStyle = FlatStyle.Flat
             newComboColumn.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 

@@ -8,18 +8,26 @@ Public Class ViewTests
     ''' Shows the form owned by Form_principale and each of its tabs in turn; a covering label
     ''' ("griglia_..._Label") is clicked and its question answered OK, as the user does.
     ''' </summary>
+    Private Shared Function Controlli(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Controlli(x)))
+    End Function
+
     Private Shared Function Righe(form As Form, ParamArray griglie() As DataGridView) As Integer()
+        Return Righe(form, "L'aggiornamento della tabella potrebbe richiedere", griglie)
+    End Function
+
+    Private Shared Function Righe(form As Form, messaggio As String, ParamArray griglie() As DataGridView) As Integer()
         Using catcher As New MessageBoxCatcher(), principale As New Form_principale()
             form.Show(principale)
             Dim tabs = form.Controls.Find("TabControl", True).OfType(Of TabControl).Single()
             For Each page As TabPage In tabs.TabPages
                 tabs.SelectedTab = page
-                For Each l In page.Controls.OfType(Of Label).Where(Function(x) x.Name.StartsWith("griglia_")).ToList()
+                For Each l In Controlli(page).OfType(Of Label).Where(Function(x) x.Name.StartsWith("griglia_")).ToList()
                     GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l, {EventArgs.Empty})
                 Next
                 Application.DoEvents()
             Next
-            Assert.All(catcher.Texts, Sub(t) Assert.StartsWith("L'aggiornamento della tabella potrebbe richiedere", t))
+            Assert.All(catcher.Texts, Sub(t) Assert.StartsWith(messaggio, t))
         End Using
         Return griglie.Select(Function(g) g.Rows.Count).ToArray()
     End Function
@@ -78,6 +86,25 @@ Public Class ViewTests
         Using f As New Form_dettagli_rimesse(ric, New List(Of Integer) From {0}, conto, 0, 0)
             f.Show()
             Assert.True(f.dettagli_DataGridView.Rows.Count > 0)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Parametri_banca_e_ricalcolo_si_aprono_con_le_griglie()
+        ' the BOT and legal rates that the rate grids check, loaded at start as Form_principale_Load does
+        UsuryTests.Prepara_tabelle()
+        variabili_globali.TASSI_BOT_LEGALI_ABILITATI = True
+        Dim conto As dati_conto = Nothing
+        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale)
+        Dim calc = CType(GetType(ricalcolatore).GetField("m_calcolatore_banca", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ric), calcolatore_banca)
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_calcolo_banca(calc, conto, ric)
+            f.Show(principale)
+            Assert.Empty(catcher.Texts)
+        End Using
+        Using f As New Form_parametri_ricalcolo(ric, calc, conto)
+            ' quarterly creditor capitalisation before the bank's threshold is turned into annual, with a warning
+            Assert.DoesNotContain(0, Righe(f, "E' stata rilevata una capitalizzazione", f.periodicità_DataGridView, f.tassi_debito_DataGrid, f.tassi_credito_DataGrid, f.CMS_DataGrid))
+            Assert.Equal(0, f.storni_DataGrid.Rows.Count - If(f.storni_DataGrid.AllowUserToAddRows, 1, 0))
         End Using
     End Sub
 
