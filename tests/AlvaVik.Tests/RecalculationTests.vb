@@ -16,18 +16,19 @@ Public Class RecalculationTests
         bl.Add(c)
     End Sub
 
-    ' Account of 2021 as Form_inser_trimestre commits it, bank rates debit 10%, credit 0, CMS 0; balance
+    ' Account of 2021 as Form_inser_trimestre commits it, bank rates debit tasso_banca (10%), credit 0, CMS 0; balance
     ' -1000 from 15/2 (44 days in Q1, 1 in Q2), the bank charges its 12,054794 of Q1 on 31/3.
     ' The recalculation has debit rate tasso capitalised as given; ex sentenza with a credit line of fido.
-    Private Shared Function Ricalcolatore(ByRef conto As dati_conto, tasso As Double, capital As tipo_capitalizzazione,
+    Friend Shared Function Ricalcolatore(ByRef conto As dati_conto, tasso As Double, capital As tipo_capitalizzazione,
                                           Optional ex_sentenza As Boolean = False, Optional fido As Long = 0,
-                                          Optional movimenti_Q2 As riga_movimenti() = Nothing) As ricalcolatore
+                                          Optional movimenti_Q2 As riga_movimenti() = Nothing,
+                                          Optional ByRef calc As calcolatore_banca = Nothing, Optional tasso_banca As Double = 0.1) As ricalcolatore
         conto = New dati_conto()
         funzioni_generali.Inizializza_LUT_ORDINE_CAPITALIZZAZIONI()
         funzioni_generali.Inizializza_PARAMETRI_DATA_DISPONIBILE(conto)
         variabili_globali.NOME_DIRECTORY_CORRENTE = IO.Path.GetTempPath().TrimEnd(IO.Path.DirectorySeparatorChar)
         variabili_globali.NOME_FILE_CORRENTE = "ricalcolo_test"
-        Dim calc As New calcolatore_banca(conto)
+        calc = New calcolatore_banca(conto)
         Dim ric As New ricalcolatore(conto, calc)
         Dim q1 = {Movimento(#1/1/2021#, 0, 2000 * E), Movimento(#2/15/2021#, 3000 * E, 0, tipo_operazione.bonifico_uscita),
                   Movimento(#3/31/2021#, 12054794, 0, tipo_operazione.addebito_competenze)}
@@ -36,7 +37,7 @@ Public Class RecalculationTests
             Dim bl = t.GetMovimentiBindingList()
             For Each m In If(q = 1, q1, If(movimenti_Q2, {Movimento(#4/1/2021#, 0, 3000 * E)})) : bl.Add(m) : Next
             For Each c As tipo_competenza In [Enum].GetValues(GetType(tipo_competenza))
-                Tassi(t.GetCostiBindingList(c), c, If(c = tipo_competenza.tasso_debito, 0.1, 0))
+                Tassi(t.GetCostiBindingList(c), c, If(c = tipo_competenza.tasso_debito, tasso_banca, 0))
             Next
             Dim cc = t.GetCompetenzeCartaceeBindingList()
             cc.Clear()

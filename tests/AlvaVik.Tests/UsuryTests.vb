@@ -73,18 +73,58 @@ Public Class UsuryTests
             Next
             Dim riga = f.usura1int_DataGrid.Rows(0)
             Assert.StartsWith("NO", CStr(riga.Cells("Rispetto soglia").Value))
-            ' Stima debordi as Rettifica_diretta_usura runs it, existing corrections kept.
-            Dim gestore = CType(GetType(Form_banca_usura).GetField("m_gestore_usura1int", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), gestore_usura_datagrid)
-            gestore.Rettifica_diretta(f.Label_rettifica, False, False)
+            ' Stima debordi, existing corrections kept (No).
+            Using catcher As New MessageBoxCatcher(DialogResult.No)
+                f.rettifica_diretta_Button.PerformClick()
+            End Using
+            f.TabControl.SelectedTab = f.usura1int_TabPage
             ' Interest above the threshold: 10000 x 89 / 365 x (30% - 12.12%).
             Assert.Equal(10000 * E * 89 / 365 * (0.3 - 0.1212), CDbl(riga.Cells("Rettifica interessi").Value), 1.0)
             Assert.Equal(0.1212, CDbl(riga.Cells("T.E.G.").Value), 6)
             Assert.Equal("SI", CStr(riga.Cells("Rispetto soglia").Value))
-            ' Azzera rettifiche, as Reset_rettifiche_usura runs it.
-            gestore.Rettifica_diretta(f.Label_rettifica, True, False)
+            ' Azzera rettifiche (OK), the correction movements of the recalculation left alone.
+            Using catcher As New MessageBoxCatcher(DialogResult.OK)
+                f.rettifica_reset_Button.PerformClick()
+            End Using
+            f.TabControl.SelectedTab = f.usura1int_TabPage
             Assert.Equal(0L, CLng(riga.Cells("Rettifica interessi").Value))
             Assert.StartsWith("NO", CStr(riga.Cells("Rispetto soglia").Value))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Riga_errata_contata_e_saltata()
+        Prepara_tabelle()
+        File.AppendAllText(Path.Combine(Application.StartupPath, "Dati storici", "tassi_LEGALI.txt"), "31/12/2027" & vbTab & "x" & vbCrLf)
+        Using catcher As New MessageBoxCatcher()
+            Assert.True(funzioni_tabelle.Carica_tassi_bot_legali())
+            Assert.Equal({"Il caricamento dei tassi legali è terminato con 1 righe saltate a causa di errori nei dati contenuti"}, catcher.Texts)
+        End Using
+        Assert.Equal(#12/31/2026#, TABELLA_TASSI_LEGALI.Last().data)
+        Prepara_tabelle()
+    End Sub
+
+    ' The bank and the recalculation charge 30% on the account of RecalculationTests.
+    <Fact>
+    Public Sub Rettifica_ricalcolo_riconduce_gli_interessi_a_soglia()
+        Const E As Long = 1000000L
+        Prepara_tabelle()
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.3, tipo_capitalizzazione.trimestrale, calc:=calc, tasso_banca:=0.3)
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale(),
+              f As New Form_banca_usura(conto, ric, calc, True, False)
+            f.Show(principale)
+            f.formula_rettifiche_ComboBox.SelectedIndex = tipo_formula_rettifiche_usura.BdI_2002_CMS_Int
+            ' The button is kept hidden by the form: clicked as the user's click would run it.
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.rettifica_ricalcolo_Button, {EventArgs.Empty})
+            ' The storni are added to the existing recalculation; running it again needs licence 3 or 4.
+            Assert.Equal("Il ricalcolo non è disponibile con questa licenza del software.", catcher.Texts.Last())
+        End Using
+        ' Cancelled by default (annulla competenze): the recalculated 30% on 1000 for 44 days in Q1, and in Q2
+        ' on 1036,164384 for 1 day, both quarters above the threshold.
+        Dim storni = ric.parametri.lista_storni.Where(Function(m) m.IsRettificaUsuraInteressi).ToList()
+        Assert.Equal({#3/31/2021#, #6/30/2021#}, storni.Select(Function(m) m.data))
+        Assert.Equal({CLng(44000 * E * 0.3 / 365), CLng(1036164384 * 0.3 / 365)}, storni.Select(Function(m) m.avere))
     End Sub
 
 End Class
