@@ -106,7 +106,7 @@ Public Class UsuryTests
 
     ' The bank and the recalculation charge 30% on the account of RecalculationTests.
     <Fact>
-    Public Sub Rettifica_ricalcolo_riconduce_gli_interessi_a_soglia()
+    Public Sub Rettifica_ricalcolo_annulla_gli_interessi_oltre_soglia()
         Const E As Long = 1000000L
         Prepara_tabelle()
         Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
