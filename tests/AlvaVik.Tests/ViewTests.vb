@@ -67,15 +67,15 @@ Public Class ViewTests
     <Fact>
     Public Sub Ricalcolo_di_trimestre_e_conto_e_dettagli_rimesse_mostrano_le_griglie()
         Dim conto As dati_conto = Nothing
+        Dim calc As calcolatore_banca = Nothing
         Dim ric = RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, True, 500 * 1000000L,
-                                                   {RecalculationTests.Movimento(#4/1/2021#, 0, 3000 * 1000000L, rimessa:=tipo_rimessa.saldo_neg_extra)})
+                                                   {RecalculationTests.Movimento(#4/1/2021#, 0, 3000 * 1000000L, rimessa:=tipo_rimessa.saldo_neg_extra)}, calc)
         Using f As New Form_ricalcolo_trimestre(ric, conto, 2021, 1)
             Assert.DoesNotContain(0, Righe(f, f.interessi_debitori_DataGridView, f.competenze_DataGridView, f.capitalizzazioni_DataGridView,
                                            f.movimenti_DataGrid, f.scalare_DataGrid))
         End Using
         variabili_globali.ABILITA_OPZIONI_AVANZATE = True
         Try
-            Dim calc = CType(GetType(ricalcolatore).GetField("m_calcolatore_banca", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ric), calcolatore_banca)
             Using principale As New Form_principale(), f As New Form_ricalcolo_conto(ric, calc, conto, principale)
                 Assert.DoesNotContain(0, Righe(f, f.scalare_DataGrid, f.movimenti_DataGrid, f.capitalizzazioni_DataGrid, f.capital_sintesi_DataGrid,
                                                f.rimesse_DataGrid, f.disponibile_DataGrid, f.creditori_DataGrid))
@@ -95,8 +95,8 @@ Public Class ViewTests
         UsuryTests.Prepara_tabelle()
         variabili_globali.TASSI_BOT_LEGALI_ABILITATI = True
         Dim conto As dati_conto = Nothing
-        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale)
-        Dim calc = CType(GetType(ricalcolatore).GetField("m_calcolatore_banca", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ric), calcolatore_banca)
+        Dim calc As calcolatore_banca = Nothing
+        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, calc:=calc)
         Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_calcolo_banca(calc, conto, ric)
             f.Show(principale)
             Assert.Empty(catcher.Texts)
