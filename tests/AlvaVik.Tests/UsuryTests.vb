@@ -89,6 +89,13 @@ Public Class UsuryTests
             f.TabControl.SelectedTab = f.usura1int_TabPage
             Assert.Equal(0L, CLng(riga.Cells("Rettifica interessi").Value))
             Assert.StartsWith("NO", CStr(riga.Cells("Rispetto soglia").Value))
+            ' the tab saved as text
+            Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
+            Using catcher As New MessageBoxCatcher() With {.FileName = nome}
+                f.Salva_Button.PerformClick()
+            End Using
+            Assert.Contains("T.E.G.", File.ReadAllText(nome))
+            File.Delete(nome)
         End Using
     End Sub
 

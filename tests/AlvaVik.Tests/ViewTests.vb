@@ -1,3 +1,5 @@
+Imports System.IO
+
 ''' <summary>
 ''' The views that Form_principale opens, owned by it, on an account updated and calculated by the bank: each
 ''' tab shown in turn fills its grids.
@@ -52,6 +54,14 @@ Public Class ViewTests
         Using f As New Form_banca_trimestre(calc, conto, 2021, 1)
             Assert.DoesNotContain(0, Righe(f, f.interessi_creditori_DataGridView, f.interessi_debitori_DataGridView, f.CMS_DataGridView,
                                            f.competenze_DataGridView, f.capitalizzazioni_DataGridView, f.movimenti_DataGrid, f.scalare_DataGrid))
+            ' the debit interest tab saved as text
+            Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
+            f.TabControl.SelectedTab = f.TabControl.TabPages("interessi_debitori_TabPage")
+            Using catcher As New MessageBoxCatcher() With {.FileName = nome}
+                f.Salva_Button.PerformClick()
+            End Using
+            Assert.Equal(f.interessi_debitori_DataGridView.Rows.Count, File.ReadAllLines(nome).Length - 1)
+            File.Delete(nome)
         End Using
         ' the movements, scalare and capitalisation tabs are shown with the advanced options only
         variabili_globali.ABILITA_OPZIONI_AVANZATE = True
@@ -106,6 +116,21 @@ Public Class ViewTests
             Assert.DoesNotContain(0, Righe(f, "E' stata rilevata una capitalizzazione", f.periodicità_DataGridView, f.tassi_debito_DataGrid, f.tassi_credito_DataGrid, f.CMS_DataGrid))
             Assert.Equal(0, f.storni_DataGrid.Rows.Count - If(f.storni_DataGrid.AllowUserToAddRows, 1, 0))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Conto_storico_salva_i_movimenti_in_un_file_di_testo()
+        Dim conto As dati_conto = Nothing
+        BankTests.Calcolatore(conto)
+        Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
+        Using catcher As New MessageBoxCatcher(DialogResult.Yes) With {.FileName = nome}, principale As New Form_principale(), f As New Form_visual_conto(conto)
+            f.Show(principale)
+            f.TabControl.SelectedTab = f.TabControl.TabPages("movimenti_TabPage")
+            f.Salva_Button.PerformClick()
+        End Using
+        Dim righe = File.ReadAllLines(nome)
+        File.Delete(nome)
+        Assert.Contains("15/02/2021" & vbTab & "15/02/2021" & vbTab & "15/02/2021" & vbTab & "3.000,00" & vbTab, righe(2))
     End Sub
 
 End Class
