@@ -136,4 +136,31 @@ Public Class QuarterFormTests
         End Using
         Assert.Equal(tipo_data_disponibilità.data_valuta, PARAMETRI_DATA_DISPONIBILE(tipo_operazione.generica_data_valuta))
     End Sub
+
+    <Fact>
+    Public Sub Uscita_offre_il_salvataggio_che_scrive_il_progetto_e_nuovo_progetto_azzera()
+        Dim conto As New dati_conto()
+        ProjectTests.Trimestre(conto, 2001, 4, {ProjectTests.Movimento(#10/5/2001#, 0, 1000000)}, Nothing)
+        Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".prj")
+        Using principale As Form_principale = Finestra_principale(conto)
+            Form_principale.FILE_SAVED = False
+            ' Annulla stays on the project; Si saves it through the save dialog, then exits
+            Using catcher As New MessageBoxCatcher(DialogResult.Cancel)
+                Assert.False(CBool(principale.GetType.GetMethod("inner_exit", PRIVATO).Invoke(principale, Nothing)))
+                Assert.StartsWith("Salvare le modifiche al progetto corrente", Assert.Single(catcher.Texts))
+            End Using
+            Using catcher As New MessageBoxCatcher(DialogResult.Yes) With {.FileName = nome}
+                Assert.True(CBool(principale.GetType.GetMethod("inner_exit", PRIVATO).Invoke(principale, Nothing)))
+            End Using
+            Assert.Equal("VERSIONE 6.0", File.ReadLines(nome).First)
+            Assert.True(Form_principale.FILE_SAVED)
+            ' Nuovo progetto: a new empty account in place of the old one
+            principale.GetType.GetMethod("inner_reset", PRIVATO).Invoke(principale, Nothing)
+            Dim nuovo = CType(GetType(Form_principale).GetField("m_conto_banca", PRIVATO).GetValue(principale), dati_conto)
+            Assert.NotSame(conto, nuovo)
+            Assert.Empty(nuovo.get_trimestri_allocati)
+        End Using
+        File.Delete(nome)
+    End Sub
+
 End Class
