@@ -1080,13 +1080,8 @@ Partial Public Class calcolatore_banca
         Return False
       End If
       If controlla_licenza Then
-        Dim credito As Long = 0
-        Dim tipo As Byte = 0
-        Dim aggiornamenti As Integer = 0
-        Dim scadenza As Date = Nothing
         Dim messaggio As String = ""
-        Dim customer_info As String = ""
-        If Not CGSecurity.Registry.OnValidate(0, 0, 0, False, credito, tipo, aggiornamenti, scadenza, messaggio, customer_info) Then
+        If Not funzioni_generali.Licenza_valida(messaggio) Then
           If Not m_silent_mode Then MsgBox(stringhe_messaggi.MSG0x3A21 & messaggio, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
           Return False
         End If

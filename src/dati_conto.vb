@@ -2818,13 +2818,8 @@ non_multiline_nota_conto:
 
         'verifica della licenza prima di toccare qualsiasi dato
         If controlla_licenza Then
-            Dim l_credito As Long = 0
-            Dim l_tipo As Byte = 0
-            Dim l_aggiornamenti As Integer = 0
-            Dim l_scadenza As DateTime = Nothing
             Dim l_messaggio As String = ""
-            Dim l_cliente As String = ""
-            If Not CGSecurity.Registry.OnValidate(0, 0, 0, False, l_credito, l_tipo, l_aggiornamenti, l_scadenza, l_messaggio, l_cliente) Then
+            If Not funzioni_generali.Licenza_valida(l_messaggio) Then
                 If Not silent Then MsgBox(MSG0x0A0C & l_messaggio, MsgBoxStyle.Critical, MSG0x0000)
                 Return False
             End If

@@ -1019,4 +1019,14 @@ Module funzioni_generali
         l_data = l_risultato
         Return True
     End Function
+
+
+    ''' <summary>
+    ''' Asks the licence library, as the licence status item does; messaggio and tipo hold its
+    ''' answer (error text, licence type).
+    ''' </summary>
+    Public Function Licenza_valida(ByRef messaggio As String, Optional ByRef tipo As Byte = 0) As Boolean
+        Dim credito As Long, aggiornamenti As Integer, scadenza As Date, customer_info As String = ""
+        Return CGSecurity.Registry.OnValidate(0, 0, 0, False, credito, tipo, aggiornamenti, scadenza, messaggio, customer_info)
+    End Function
 End Module

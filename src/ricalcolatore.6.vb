@@ -647,9 +647,8 @@ Partial Public Class ricalcolatore
 
         'licenza: il ricalcolo e' concesso ai tipi 3 e 4
         If controlla_licenza Then
-            Dim credito As Long = 0, tipo As Byte = 0, aggiornamenti As Integer = 0, scadenza As Date = Nothing
-            Dim messaggio As String = "", customer_info As String = ""
-            If Not CGSecurity.Registry.OnValidate(0, 0, 0, False, credito, tipo, aggiornamenti, scadenza, messaggio, customer_info) OrElse tipo < 3 Then
+            Dim messaggio As String = "", tipo As Byte = 0
+            If Not funzioni_generali.Licenza_valida(messaggio, tipo) OrElse tipo < 3 Then
                 If Not m_silent_mode Then MsgBox(MSG0x9F08 & messaggio, MsgBoxStyle.Critical, MSG0x0000)
                 Return False
             End If
