@@ -1211,6 +1211,17 @@ Partial Public Class calcolatore_banca
         End If
       Next
 
+      'i trimestri in lire tengono le competenze calcolate nella propria valuta
+      For Each trimestre As dati_trimestre In lista_trimestri
+        If trimestre.tipo_valuta = tipo_valuta.lira Then
+          dati_competenze.Converti_Euro2Lira(trimestre.lista_competenze_calcolo_banca)
+          If Not IsNothing(trimestre.competenza_globale_DebCMS_calcolo_banca) Then dati_competenze.Converti_Euro2Lira(trimestre.competenza_globale_DebCMS_calcolo_banca)
+          If Not IsNothing(trimestre.competenza_globale_Cred_calcolo_banca) Then dati_competenze.Converti_Euro2Lira(trimestre.competenza_globale_Cred_calcolo_banca)
+          trimestre.Aggiorna_valuta_dati_usura_calcolo_banca(tipo_valuta.lira)
+          riga_valori_competenza.Converti_Euro2Lira(m_competenze_enucleate(trimestre.anno - 1900, trimestre.quarto - 1))
+        End If
+      Next
+
       'movimenti complessivi del calcolo: quelli del conto e quelli enucleanti
       m_movimenti_complessivi = New List(Of riga_movimenti)
       m_movimenti_complessivi.AddRange(m_conto.lista_movimenti)
