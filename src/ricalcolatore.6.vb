@@ -885,6 +885,23 @@ Partial Public Class ricalcolatore
                 trimestre.Imposta_dati_usura_ricalcolo_rettifica_interessi(rett_interessi, VALUTA_EURO)
                 trimestre.Imposta_dati_usura_ricalcolo_rettifica_CMS(rett_CMS, VALUTA_EURO)
                 trimestre.Imposta_dati_usura_ricalcolo_rettifica_spese(rett_spese, VALUTA_EURO)
+
+                'i trimestri in lire tengono competenze e capitalizzazioni ricalcolate nella propria valuta
+                If trimestre.tipo_valuta = tipo_valuta.lira Then
+                    dati_competenze.Converti_Euro2Lira(trimestre.lista_competenze_ricalcolo)
+                    For Each globale As dati_competenze In {trimestre.competenza_globale_Deb_ricalcolo, trimestre.competenza_globale_CMS_ricalcolo, trimestre.competenza_globale_Cred_ricalcolo}
+                        If Not IsNothing(globale) Then dati_competenze.Converti_Euro2Lira(globale)
+                    Next
+                    trimestre.Aggiorna_valuta_dati_usura_ricalcolo(VALUTA_LIRE)
+                    For c As Integer = 0 To 3
+                        If Not IsNothing(capitalizzazioni(c)(trimestre.anno - 1900, trimestre.quarto - 1)) Then
+                            'copie: le stesse righe restano in euro nelle competenze (ex sentenza)
+                            capitalizzazioni(c)(trimestre.anno - 1900, trimestre.quarto - 1) = capitalizzazioni(c)(trimestre.anno - 1900, trimestre.quarto - 1).ConvertAll(Function(r) r.Clone)
+                            riga_movimenti.Converti_Euro2Lira(capitalizzazioni(c)(trimestre.anno - 1900, trimestre.quarto - 1))
+                        End If
+                    Next
+                    m_capitalizzazioni_valuta(trimestre.anno - 1900, trimestre.quarto - 1) = VALUTA_LIRE
+                End If
             Next
 
             '----- scalare complessivo (k = -1) e scalari trimestrali dai movimenti ricalcolati -----
