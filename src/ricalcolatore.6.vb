@@ -901,19 +901,16 @@ Partial Public Class ricalcolatore
                 data_ordinamento = Function(m As riga_movimenti) m.data
             End If
             For k As Integer = -1 To lista_trimestri.Count - 1
-                Dim data_iniziale, data_finale, data_taglio As Date
+                Dim data_iniziale, data_finale As Date
                 If k < 0 Then
                     data_iniziale = dati_trimestre.data_inizio_contabile(lista_trimestri(0).anno, lista_trimestri(0).quarto)
                     If l_ordinati.Count > 0 AndAlso data_ordinamento(l_ordinati(0)) < data_iniziale Then data_iniziale = data_ordinamento(l_ordinati(0))
                     data_finale = ultima_data
-                    data_taglio = ultima_data
                 Else
                     data_iniziale = dati_trimestre.data_inizio_contabile(lista_trimestri(k).anno, lista_trimestri(k).quarto)
                     data_finale = dati_trimestre.data_fine_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto)
-                    data_taglio = dati_trimestre.data_fine_contabile(lista_trimestri(k).anno, lista_trimestri(k).quarto)
                     If data_finale > ultima_data Then
                         data_finale = ultima_data
-                        data_taglio = ultima_data
                     End If
                 End If
                 Dim saldo_iniziale As Long = 0
@@ -923,7 +920,7 @@ Partial Public Class ricalcolatore
                     Dim data_mov As Date = data_ordinamento(movimento)
                     If data_mov < data_iniziale Then
                         saldo_iniziale += movimento.avere - movimento.dare + movimento.rettifica_ricalcolo
-                    ElseIf data_mov <= data_taglio Then
+                    ElseIf data_mov <= data_finale Then
                         l_sub_movimenti.Add(movimento)
                     ElseIf data_mov > data_finale AndAlso (k < 0 OrElse (movimento.data >= dati_trimestre.data_inizio_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto) _
                                                                         AndAlso movimento.data <= dati_trimestre.data_fine_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto))) Then
