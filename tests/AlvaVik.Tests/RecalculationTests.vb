@@ -243,4 +243,18 @@ Public Class RecalculationTests
         Assert.False(ric.ricalcolo(False))
         Assert.False(ric.IsCalcolato)
     End Sub
+#Region "Issue 13: the quarter's last balance, the bank's figures after a second recalculation"
+    <Fact>
+    Public Sub Quarter_scalare_ends_with_the_capitalisation_of_the_quarters_last_day()
+        ' the recalculated Q1 interest (5%: 6,027397) is booked on 31/3, where the bank's charge is annulled:
+        ' the quarter view ends on 31/3 at -1006,027397, as the account view
+        Dim conto As dati_conto = Nothing
+        Dim ric = Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale)
+        Dim griglia As New DataGridView()
+        ric.Aggiorna_Griglia_Scalare_Trimestre(griglia, 1, conto.get_trimestre(2021, 1))
+        Dim ultima = griglia.Rows(griglia.Rows.Count - 1)
+        Assert.Equal(#3/31/2021#, CDate(ultima.Cells(7).Value))
+        Assert.Equal(-1006027397L, CLng(ultima.Cells(8).Value))
+    End Sub
+#End Region
 End Class
