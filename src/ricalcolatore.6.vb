@@ -719,6 +719,13 @@ Partial Public Class ricalcolatore
             If Not m_conto.Associa_competenze(l_conto_aggiornato, m_silent_mode, m_parametri.calcolo_creditori = tipo_calcolo_creditori.banca_mantenuti) Then
                 If Not m_silent_mode AndAlso MsgBox(MSG0x3A07, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MSG0x0000) = MsgBoxResult.No Then Return False
             End If
+            'il conto riaggiornato dall'associazione ha perso i dati del calcolo bancario: se fatto, e' rifatto (come in setup_tassi_fidi)
+            If l_conto_aggiornato AndAlso m_calcolatore_banca.IsCalcolato Then
+                m_calcolatore_banca.esegui_silente = m_silent_mode
+                Dim l_banca_rifatta As Boolean = m_calcolatore_banca.calcolo_bancario(False, False, l_lista_fidi)
+                m_calcolatore_banca.esegui_silente = False
+                If Not l_banca_rifatta Then Return False
+            End If
             lista_trimestri = m_conto.lista_trimestri_consistenti
             m_movimenti_complessivi = New List(Of riga_movimenti)
             For Each movimento As riga_movimenti In m_conto.lista_movimenti
