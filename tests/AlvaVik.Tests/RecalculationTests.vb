@@ -256,5 +256,22 @@ Public Class RecalculationTests
         Assert.Equal(#3/31/2021#, CDate(ultima.Cells(7).Value))
         Assert.Equal(-1006027397L, CLng(ultima.Cells(8).Value))
     End Sub
+    <Fact>
+    Public Sub Second_recalculation_keeps_the_bank_figures_of_the_usury_window()
+        ' the enucleated bank calculation (then the usual one again) associates the competences with another
+        ' option, so the second recalculation rebuilds the account to redo its association, and the rebuild clears
+        ' the bank's data of each quarter: the bank calculation, done before, is done again, so the usury window
+        ' shows the bank's Q1 interest (10% on 1000 for 44 days) as after the first
+        UsuryTests.Prepara_tabelle()
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, calc:=calc)
+        Assert.True(calc.calcolo_bancario(False, True, Nothing))
+        Assert.True(calc.calcolo_bancario(False, False, Nothing))
+        Assert.True(ric.ricalcolo(False))
+        Using principale As New Form_principale(), f As New Form_banca_usura(conto, ric, calc, True, False)
+            f.Show(principale)
+            Assert.Equal(44000 * E * 0.1 / 365, CDbl(f.usura1int_DataGrid.Rows(0).Cells("Interessi debitori").Value), 0)
+        End Using
+    End Sub
 #End Region
 End Class
