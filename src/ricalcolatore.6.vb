@@ -719,6 +719,13 @@ Partial Public Class ricalcolatore
             If Not m_conto.Associa_competenze(l_conto_aggiornato, m_silent_mode, m_parametri.calcolo_creditori = tipo_calcolo_creditori.banca_mantenuti) Then
                 If Not m_silent_mode AndAlso MsgBox(MSG0x3A07, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MSG0x0000) = MsgBoxResult.No Then Return False
             End If
+            'il conto riaggiornato dall'associazione ha perso i dati del calcolo bancario: se fatto, e' rifatto (come in setup_tassi_fidi)
+            If l_conto_aggiornato AndAlso m_calcolatore_banca.IsCalcolato Then
+                m_calcolatore_banca.esegui_silente = m_silent_mode
+                Dim l_banca_rifatta As Boolean = m_calcolatore_banca.calcolo_bancario(False, False, l_lista_fidi)
+                m_calcolatore_banca.esegui_silente = False
+                If Not l_banca_rifatta Then Return False
+            End If
             lista_trimestri = m_conto.lista_trimestri_consistenti
             m_movimenti_complessivi = New List(Of riga_movimenti)
             For Each movimento As riga_movimenti In m_conto.lista_movimenti
@@ -918,19 +925,16 @@ Partial Public Class ricalcolatore
                 data_ordinamento = Function(m As riga_movimenti) m.data
             End If
             For k As Integer = -1 To lista_trimestri.Count - 1
-                Dim data_iniziale, data_finale, data_taglio As Date
+                Dim data_iniziale, data_finale As Date
                 If k < 0 Then
                     data_iniziale = dati_trimestre.data_inizio_contabile(lista_trimestri(0).anno, lista_trimestri(0).quarto)
                     If l_ordinati.Count > 0 AndAlso data_ordinamento(l_ordinati(0)) < data_iniziale Then data_iniziale = data_ordinamento(l_ordinati(0))
                     data_finale = ultima_data
-                    data_taglio = ultima_data
                 Else
                     data_iniziale = dati_trimestre.data_inizio_contabile(lista_trimestri(k).anno, lista_trimestri(k).quarto)
                     data_finale = dati_trimestre.data_fine_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto)
-                    data_taglio = dati_trimestre.data_fine_contabile(lista_trimestri(k).anno, lista_trimestri(k).quarto)
                     If data_finale > ultima_data Then
                         data_finale = ultima_data
-                        data_taglio = ultima_data
                     End If
                 End If
                 Dim saldo_iniziale As Long = 0
@@ -940,7 +944,7 @@ Partial Public Class ricalcolatore
                     Dim data_mov As Date = data_ordinamento(movimento)
                     If data_mov < data_iniziale Then
                         saldo_iniziale += movimento.avere - movimento.dare + movimento.rettifica_ricalcolo
-                    ElseIf data_mov <= data_taglio Then
+                    ElseIf data_mov <= data_finale Then
                         l_sub_movimenti.Add(movimento)
                     ElseIf data_mov > data_finale AndAlso (k < 0 OrElse (movimento.data >= dati_trimestre.data_inizio_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto) _
                                                                         AndAlso movimento.data <= dati_trimestre.data_fine_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto))) Then
