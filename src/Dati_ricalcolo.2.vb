@@ -877,13 +877,17 @@ Partial Public Class dati_ricalcolo
 			Throw New ObjectDisposedException(Me.GetType.ToString, "dati_ricalcolo.FlushCostiBindingLists(): This object has been disposed.")
 		End If
 
+		' Mono keeps the position of a grid still bound to a cleared list and moves the grid to a
+		' row that is gone, so there the lists are only dropped (the next Use binds a new list).
+		Dim svuota As Boolean = Type.GetType("Mono.Runtime") Is Nothing
+
 		If l_tipo_competenza = tipo_competenza.tasso_debito Or l_tipo_competenza = -1 Then
 			If Not IsNothing(Me.m_tassi_debito_bindingList) Then
 				If Me.m_tassi_debito_bindingList.Count > 0 Then
 					For Each ll In Me.m_tassi_debito_bindingList
 						ll = Nothing
 					Next
-					Me.m_tassi_debito_bindingList.Clear()
+					If svuota Then Me.m_tassi_debito_bindingList.Clear()
 				End If
 			End If
 
@@ -896,7 +900,7 @@ Partial Public Class dati_ricalcolo
 					For Each ll In Me.m_tassi_credito_bindingList
 						ll = Nothing
 					Next
-					Me.m_tassi_credito_bindingList.Clear()
+					If svuota Then Me.m_tassi_credito_bindingList.Clear()
 				End If
 			End If
 
@@ -908,7 +912,7 @@ Partial Public Class dati_ricalcolo
 					For Each ll In Me.m_CMS_bindingList
 						ll = Nothing
 					Next
-					Me.m_CMS_bindingList.Clear()
+					If svuota Then Me.m_CMS_bindingList.Clear()
 				End If
 			End If
 
