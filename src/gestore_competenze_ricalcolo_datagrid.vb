@@ -630,6 +630,10 @@ Public Class gestore_competenze_ricalcolo_datagrid
 
         Dim r_competenza As riga_condizioni_competenza
 
+        ' Mono moves the grid before it adds or removes the row of an item: on the last removal it
+        ' leaves a row whose item is gone, on the first insert it lands on the new row and adds one
+        ' more item. The new row is off until the rates are in.
+        m_competenze_DataGrid.AllowUserToAddRows = False
         ' Removed from the end so the remaining indices stay valid.
         For i_competenza As Int32 = l_lista.Count - 1 To 0 Step -1
             l_lista.RemoveAt(i_competenza)
@@ -670,6 +674,7 @@ Public Class gestore_competenze_ricalcolo_datagrid
             End If
         End If
 
+        m_competenze_DataGrid.AllowUserToAddRows = Not m_read_only
         m_competenze_DataGrid.CurrentCell = m_competenze_DataGrid.Rows(0).Cells(0)
         m_competenze_DataGrid.RefreshEdit()
     End Sub

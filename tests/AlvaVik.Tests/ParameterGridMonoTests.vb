@@ -22,4 +22,23 @@ Public Class ParameterGridMonoTests
         Assert.Equal({0.1}, ric.parametri.lista_tassi_debito.Select(Function(r) r.parametro).Distinct())
     End Sub
 
+    ' "Da Legali" on the filled grid: its rows removed, then the legal rates from 2021 (0.01%) to the
+    ' year after the last quarter (2022, 1.25%) inserted.
+    <Fact>
+    Public Sub Tassi_legali_importati_e_salvati_con_OK()
+        UsuryTests.Prepara_tabelle()
+        variabili_globali.TASSI_BOT_LEGALI_ABILITATI = True
+        Dim conto As dati_conto = Nothing
+        Dim calc As calcolatore_banca = Nothing
+        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, calc:=calc)
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_ricalcolo(ric, calc, conto)
+            f.Show(principale)
+            f.TabControl.SelectedTab = f.costi_TabPage
+            f.importa_debito_Legali_Button.PerformClick()
+            f.Button_OK.PerformClick()
+        End Using
+        Assert.Equal({#1/1/2021#, #1/1/2022#}, ric.parametri.lista_tassi_debito.Select(Function(r) r.decorrenza))
+        Assert.Equal({0.0001, 0.0125}, ric.parametri.lista_tassi_debito.Select(Function(r) Math.Round(r.parametro, 6)))
+    End Sub
+
 End Class
