@@ -5,6 +5,9 @@ Partial Public Class gestore_usura_datagrid
 
 #Region " private variables "
 
+    ' True while a grid forwards a change of its own to its sisters.
+    Private Shared m_inoltro_sorelle As Boolean = False
+
 #End Region
 
 #Region " eventi "
@@ -145,6 +148,11 @@ Partial Public Class gestore_usura_datagrid
                 End If
             End If
 
+            ' Mono raises CellValueChanged also when a sister writes back an equal value, so the
+            ' change went back and forth without end: a sister grid does not forward what it gets.
+            If m_inoltro_sorelle Then Exit Sub
+            m_inoltro_sorelle = True
+
             ' Read once and passed unchanged to every sister grid.
             Dim l_aggiorna_value As Object = m_usura_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
 
@@ -227,6 +235,7 @@ Partial Public Class gestore_usura_datagrid
 
                 Case m_Irettificausura_NONannualizzati
             End Select
+            m_inoltro_sorelle = False
 
             Select Case e.ColumnIndex
                 Case m_Inumeri

@@ -41,4 +41,22 @@ Public Class ParameterGridMonoTests
         Assert.Equal({0.0001, 0.0125}, ric.parametri.lista_tassi_debito.Select(Function(r) Math.Round(r.parametro, 6)))
     End Sub
 
+    ' The usury window's grids hold the same quarter: fees typed in one go to its sisters, and each
+    ' recomputes the row's total and T.E.G.
+    <Fact>
+    Public Sub Spese_di_una_griglia_usura_ricalcolano_totale_e_TEG()
+        UsuryTests.Prepara_tabelle()
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.3, tipo_capitalizzazione.trimestrale, calc:=calc, tasso_banca:=0.3)
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale(),
+              f As New Form_banca_usura(conto, ric, calc, True, False)
+            f.Show(principale)
+            Dim riga = f.usura2_DataGrid.Rows(0)
+            Dim totale = CLng(riga.Cells("Totale").Value), teg = CDbl(riga.Cells("T.E.G.").Value)
+            f.usura1int_DataGrid.Rows(0).Cells("Spese").Value = 10000000L
+            Assert.Equal(totale + 10000000L, CLng(riga.Cells("Totale").Value))
+            Assert.True(CDbl(riga.Cells("T.E.G.").Value) > teg)
+        End Using
+    End Sub
+
 End Class
