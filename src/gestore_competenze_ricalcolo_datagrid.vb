@@ -630,6 +630,10 @@ Public Class gestore_competenze_ricalcolo_datagrid
 
         Dim r_competenza As riga_condizioni_competenza
 
+        ' Mono moves the grid before it adds or removes the row of an item: on the last removal it
+        ' leaves a row whose item is gone, on the first insert it lands on the new row and adds one
+        ' more item. The new row is off until the rates are in.
+        m_competenze_DataGrid.AllowUserToAddRows = False
         ' Removed from the end so the remaining indices stay valid.
         For i_competenza As Int32 = l_lista.Count - 1 To 0 Step -1
             l_lista.RemoveAt(i_competenza)
@@ -670,6 +674,7 @@ Public Class gestore_competenze_ricalcolo_datagrid
             End If
         End If
 
+        m_competenze_DataGrid.AllowUserToAddRows = Not m_read_only
         m_competenze_DataGrid.CurrentCell = m_competenze_DataGrid.Rows(0).Cells(0)
         m_competenze_DataGrid.RefreshEdit()
     End Sub
@@ -828,6 +833,12 @@ Public Class gestore_competenze_ricalcolo_datagrid
         ' Update_check reads the cell's committed Value, which on this event still holds the state
         ' before the click, and then writes the new state itself.
         If e.RowIndex < 0 Or e.ColumnIndex < 0 Or m_read_only Then Exit Sub
+        ' Mono leaves the clicked check box in edit mode with no editing control, where RefreshEdit
+        ' throws: there the click's toggle is dropped and the edit left, as RefreshEdit does on .NET.
+        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso TypeOf m_competenze_DataGrid.CurrentCell Is DataGridViewCheckBoxCell Then
+            CType(m_competenze_DataGrid.CurrentCell, DataGridViewCheckBoxCell).EditingCellValueChanged = False
+            m_competenze_DataGrid.CancelEdit()
+        End If
         Update_check(e.RowIndex, e.ColumnIndex)
     End Sub
 
