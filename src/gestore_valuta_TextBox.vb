@@ -131,6 +131,9 @@ Public Class gestore_valuta_TextBox
 
         'se non si chiama bind prima di aver fatto gc, mi ritrovo in casini curiosi (eccezioni) durante la convalida.
         If (Not Me.m_tipo_valuta = 0) And (Not Me.m_tipo_valuta = 1) Then
+            ' Mono validates every child of a closing form, also a box that the form's mode leaves
+            ' unbound (and hidden): it holds nothing to validate.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Exit Sub
             Throw New MissingMemberException("gestore_valuta_TextBox.TextBox_Validating(): Bind method must be called before at least once.")
         End If
 
