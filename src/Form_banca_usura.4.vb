@@ -189,7 +189,20 @@ Partial Public Class Form_banca_usura
                                                           ByVal e As System.EventArgs) _
                                                           Handles conto_usura_ComboBox.SelectedIndexChanged
 
-        Call Aggiorna_stato_usura()
+        ' Mono raises this for an item picked from the open list before SelectionChangeCommitted,
+        ' whose handler compares the pick with the stored state: there the state is stored when
+        ' the list closes (Lista_DropDownClosed), after that handler, as on .NET.
+        If Not (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso conto_usura_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
+
+    End Sub
+
+    Private Sub Lista_DropDownClosed(ByVal sender As System.Object, _
+                                     ByVal e As System.EventArgs) _
+                                     Handles conto_usura_ComboBox.DropDownClosed, caricamento_numeri_ComboBox.DropDownClosed, _
+                                     caricamento_competenze_ComboBox.DropDownClosed, rettifica_competenze_ComboBox.DropDownClosed
+
+        ' Mono: the state that the SelectedIndexChanged handlers left while the list was open.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Call Aggiorna_stato_usura()
 
     End Sub
 
@@ -456,7 +469,8 @@ Partial Public Class Form_banca_usura
                                                                  ByVal e As System.EventArgs) _
                                                                  Handles caricamento_numeri_ComboBox.SelectedIndexChanged
 
-        Call Aggiorna_stato_usura()
+        ' Mono: as in conto_usura_ComboBox_SelectedIndexChanged.
+        If Not (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso caricamento_numeri_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
         Call Aggiorna_differenze_caricamento()
 
     End Sub
@@ -697,7 +711,8 @@ Partial Public Class Form_banca_usura
                                                                      ByVal e As System.EventArgs) _
                                                                      Handles caricamento_competenze_ComboBox.SelectedIndexChanged
 
-        Call Aggiorna_stato_usura()
+        ' Mono: as in conto_usura_ComboBox_SelectedIndexChanged.
+        If Not (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso caricamento_competenze_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
         Call Aggiorna_differenze_caricamento()
 
     End Sub
@@ -780,7 +795,8 @@ Partial Public Class Form_banca_usura
                                                                    ByVal e As System.EventArgs) _
                                                                    Handles rettifica_competenze_ComboBox.SelectedIndexChanged
 
-        Call Aggiorna_stato_usura()
+        ' Mono: as in conto_usura_ComboBox_SelectedIndexChanged.
+        If Not (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso rettifica_competenze_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
 
     End Sub
 
