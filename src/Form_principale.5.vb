@@ -540,7 +540,7 @@ Partial Public Class Form_principale
     Private Sub ToolStripMenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem3.Click
         ' The web address is read from the application configuration under the key
         ' AlvaVikWebAddress.
-        System.Diagnostics.Process.Start(System.Configuration.ConfigurationManager.AppSettings.Item("AlvaVikWebAddress"))
+        Visualizza_file(System.Configuration.ConfigurationManager.AppSettings.Item("AlvaVikWebAddress"), False)
     End Sub
 
     Private Sub ModificaOpzioniToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ModificaOpzioniToolStripMenuItem.Click

@@ -354,7 +354,7 @@ Partial Public Class Form_principale
 
     Private Sub VisualizzaGuidaToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles VisualizzaGuidaToolStripMenuItem.Click
         ' The guide address comes from the application configuration key, not from code.
-        Process.Start(ConfigurationManager.AppSettings("GuidaAlvaVikWebAddress"))
+        Visualizza_file(ConfigurationManager.AppSettings("GuidaAlvaVikWebAddress"), False)
     End Sub
 
 #End Region

@@ -944,6 +944,9 @@ Module funzioni_generali
             ' Shell execute opens the file with the program associated with its type.
             Info.UseShellExecute = True
             Info.FileName = file_name
+            ' Mono's shell execute fails on Linux ("Access denied", "Cannot find the specified file"):
+            ' there xdg-open is started with the file or address.
+            If Environment.OSVersion.Platform = PlatformID.Unix Then Info.UseShellExecute = False : Info.FileName = "xdg-open" : Info.Arguments = """" & file_name.Replace("\"c, "/"c) & """"
             Info.WindowStyle = ProcessWindowStyle.Normal
             If wait_closure Then
                 Using myProcess As Diagnostics.Process = Process.Start(Info)
