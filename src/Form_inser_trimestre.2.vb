@@ -322,6 +322,9 @@ Partial Public Class Form_inser_trimestre
 
                 TabControl.TabPages.Remove(m_movimenti_tab)
                 TabControl.TabPages.Insert(0, m_scalare_tab)
+                ' Mono keeps the selected index, not the selected page, and leaves the page now at
+                ' that index hidden: select the page moved to index 1 again, as .NET keeps it.
+                TabControl.SelectedIndex = 1
 
             End If
 
@@ -374,6 +377,9 @@ Partial Public Class Form_inser_trimestre
 
                 TabControl.TabPages.Remove(m_scalare_tab)
                 TabControl.TabPages.Insert(0, m_movimenti_tab)
+                ' Mono keeps the selected index, not the selected page, and leaves the page now at
+                ' that index hidden: select the page moved to index 1 again, as .NET keeps it.
+                TabControl.SelectedIndex = 1
 
             End If
 
