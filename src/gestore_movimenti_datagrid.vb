@@ -1381,6 +1381,9 @@ Public Class gestore_movimenti_datagrid
         End If
         If e.RowIndex = Me.m_movimenti_DataGrid.Rows.Count - 1 Then
             Dim conto_movimenti As MyBindingList(Of riga_movimenti) = CType(Me.m_movimenti_DataGrid.DataSource, MyBindingList(Of riga_movimenti))
+            ' Mono leaves the placeholder row current while Use has the grid unbound, and raises
+            ' this event when the list is bound again.
+            If IsNothing(conto_movimenti) Then Exit Sub
             If conto_movimenti.Count = Me.m_movimenti_DataGrid.Rows.Count Then
                 conto_movimenti.RemoveAt(conto_movimenti.Count - 1)
             End If

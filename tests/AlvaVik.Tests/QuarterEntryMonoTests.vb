@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
@@ -30,5 +31,20 @@ Public Class QuarterEntryMonoTests
             Assert.True(f.movimenti_DataGrid.Visible)
             f.Close()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Carica_movimenti_su_trimestre_vuoto()
+        Dim conto As New dati_conto()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".mvn")
+        File.WriteAllLines(nome, {"Data operazione" & vbTab & "Data valuta" & vbTab & "Dare" & vbTab & "Avere",
+                                  "10/01/2003" & vbTab & "10/01/2003" & vbTab & vbTab & "2.500,00"})
+        Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.Carica_Button.PerformClick()
+            Assert.DoesNotContain("L'aggiornamento dei dati inseriti non è andato a buon fine.", catcher.Texts)
+            f.Close()
+        End Using
+        File.Delete(nome)
     End Sub
 End Class
