@@ -315,8 +315,8 @@ Public Class gestore_competenze_cartacee_datagrid
 
         MyBase.m_movimenti_DataGrid_RowsRemoved(sender, e)
 
-        ' Ricalcolo dei totali
-        If m_movimenti_DataGrid.Rows.Count > 0 Then
+        ' Ricalcolo dei totali (not for Mono's placeholder row, see the base class)
+        If m_movimenti_DataGrid.Rows.Count > e.RowIndex Then
             ' When the grid becomes empty, the totals are not recomputed and the boxes keep their
             ' last values.
             Aggiorna_totali()
