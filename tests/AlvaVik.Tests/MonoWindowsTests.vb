@@ -67,7 +67,8 @@ Public Class MonoWindowsTests
                               End Sub, 3)
             Assert.DoesNotContain(catcher.Texts, Function(t) t.StartsWith("Errore nell'apertura del file"))
         End Using
-        Assert.Equal({Path.Combine(Application.StartupPath, "Dati storici", "tassi_LEGALI.txt"), "http://localhost/alvavik/guida/", "http://localhost/alvavik/"}, l_aperti)
+        ' the two addresses are opened without waiting, so in either order
+        Assert.Equal({Path.Combine(Application.StartupPath, "Dati storici", "tassi_LEGALI.txt"), "http://localhost/alvavik/", "http://localhost/alvavik/guida/"}, l_aperti.OrderBy(Function(s) s.StartsWith("http")).ThenBy(Function(s) s))
     End Sub
 
 End Class
