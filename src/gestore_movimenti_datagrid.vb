@@ -1790,6 +1790,9 @@ RETURN_ERROR:
                 Return True
             End If
 
+            ' Mono moves the grid onto its new row when the first item comes into the empty list,
+            ' and the new row then adds blank items: under Mono the new row is off while reading.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Me.m_movimenti_DataGrid.AllowUserToAddRows = False
             ' The list is cleared before anything is read, and m_modified_controls records the
             ' loss of the previous rows.
             conto_movimenti = CType(Me.m_movimenti_DataGrid.DataSource, MyBindingList(Of riga_movimenti))
@@ -2156,10 +2159,12 @@ NOT_VALID_LINE:
             If Not IsNothing(out_file) Then
                 out_file.Close()
             End If
+            Me.m_movimenti_DataGrid.AllowUserToAddRows = Not Me.m_read_only
             Return False
         End Try
 
 FINE_CARICAMENTO:
+        Me.m_movimenti_DataGrid.AllowUserToAddRows = Not Me.m_read_only
         If Not IsNothing(carica_testo) Then
             carica_testo.Close()
         End If

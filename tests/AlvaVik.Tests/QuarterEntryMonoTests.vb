@@ -47,4 +47,23 @@ Public Class QuarterEntryMonoTests
         End Using
         File.Delete(nome)
     End Sub
+
+    ' Under Mono the first item read into the empty list moved the grid onto its new row, which
+    ' added blank movements to the quarter.
+    <Fact>
+    Public Sub Carica_movimenti_porta_nel_trimestre_solo_i_movimenti_del_file()
+        Dim conto As New dati_conto()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".mvn")
+        File.WriteAllLines(nome, {"Data operazione" & vbTab & "Data valuta" & vbTab & "Dare" & vbTab & "Avere",
+                                  "10/01/2003" & vbTab & "10/01/2003" & vbTab & vbTab & "2.500,00",
+                                  "20/02/2003" & vbTab & "22/02/2003" & vbTab & "4.000,00"})
+        Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.Carica_Button.PerformClick()
+            Assert.Equal({#1/10/2003#, #2/20/2003#}, conto.get_trimestre(2003, 1).lista_movimenti.Select(Function(m) m.data))
+            Assert.Equal(3, f.movimenti_DataGrid.Rows.Count)
+            f.Close()
+        End Using
+        File.Delete(nome)
+    End Sub
 End Class
