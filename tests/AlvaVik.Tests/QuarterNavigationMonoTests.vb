@@ -1,0 +1,44 @@
+Imports System.Reflection
+
+''' <summary>
+''' The quarter entry form under Mono, on an account already entered: its grids bound again when
+''' the form moves between quarters, currencies, entry modes, opened by Form_principale as behind
+''' the licence.
+''' </summary>
+Public Class QuarterNavigationMonoTests
+    Private Const PRIVATO As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+
+    Shared Sub New()
+        Inizializza_LUT_ORDINE_CAPITALIZZAZIONI()
+        Inizializza_PARAMETRI_DATA_DISPONIBILE()
+    End Sub
+
+    Private Shared Function Finestra_principale(conto As dati_conto) As Form_principale
+        Finestra_principale = New Form_principale()
+        Dim calc As New calcolatore_banca(conto)
+        GetType(Form_principale).GetField("m_conto_banca", PRIVATO).SetValue(Finestra_principale, conto)
+        GetType(Form_principale).GetField("m_calcolatore_banca", PRIVATO).SetValue(Finestra_principale, calc)
+        GetType(Form_principale).GetField("m_ricalcolatore", PRIVATO).SetValue(Finestra_principale, New ricalcolatore(conto, calc))
+    End Function
+
+    Private Shared Sub Invoca(f As Form_inser_trimestre, metodo As String)
+        GetType(Form_inser_trimestre).GetMethod(metodo, PRIVATO).Invoke(f, {Nothing, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub Saldi_iniziali_dopo_il_passaggio_al_trimestre_successivo()
+        Dim conto As New dati_conto()
+        ProjectTests.Trimestre(conto, 2003, 1, {ProjectTests.Movimento(#1/5/2003#, 0, 2000000000L), ProjectTests.Movimento(#2/20/2003#, 5000000000L, 0)}, Nothing)
+        Dim t As dati_trimestre = ProjectTests.Trimestre(conto, 2003, 2, {ProjectTests.Movimento(#4/5/2003#, 1200000000L, 0)}, Nothing)
+        Assert.True(conto.AggiornaConto(2100, 4, False, True))
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.trimestre_NumericUpDown.Value = 2
+            Invoca(f, "trimestre_NumericUpDown_Click")
+            f.Saldi_Iniziali_Button.PerformClick()
+            Assert.Equal(-3000000000L, t.saldo_iniziale_movimenti)
+            Assert.StartsWith("E' stato richiesto l'aggiornamento automatico del saldo iniziale", Assert.Single(catcher.Texts))
+            f.Close()
+        End Using
+    End Sub
+End Class
