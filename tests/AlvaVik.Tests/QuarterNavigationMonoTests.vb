@@ -41,4 +41,21 @@ Public Class QuarterNavigationMonoTests
             f.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Conversione_in_lire_di_un_trimestre_con_tassi()
+        Dim conto As New dati_conto()
+        Dim t As dati_trimestre = ProjectTests.Trimestre(conto, 2003, 1, {ProjectTests.Movimento(#1/5/2003#, 0, 2000000000L)}, Nothing)
+        Dim tasso As New riga_condizioni_competenza
+        tasso.SetAllData(#1/1/2003#, 0.12, Long.MaxValue, tipo_competenza.tasso_debito, "", "")
+        t.Aggiungi_riga_competenza(tasso, t.tipo_valuta)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.Valuta_ComboBox.SelectedIndex = 0
+            Invoca(f, "Valuta_ComboBox_SelectionChangeCommitted")
+            Assert.StartsWith("E' stata richiesta una conversione di valuta da Euro a Lire", Assert.Single(catcher.Texts))
+            Assert.Single(t.lista_tassi_debito)
+            f.Close()
+        End Using
+    End Sub
 End Class
