@@ -712,8 +712,12 @@ Public Class gestore_scalare_datagrid
 
     Private Sub m_scalare_DataGrid_RowsRemoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles m_scalare_DataGrid.RowsRemoved
 
-        ' A removal that leaves the grid with no rows does not mark a change.
-        If (m_scalare_DataGrid.Rows.Count > 0) Then
+        ' A removal that leaves the grid with no rows does not mark a change. Nor, under Mono, a
+        ' clearing of the rows (setup, the list shown again or sorted), which leaves Mono's
+        ' placeholder row while the list, if any, keeps its items.
+        If (m_scalare_DataGrid.Rows.Count > 0) _
+            AndAlso Not (Type.GetType("Mono.Runtime") IsNot Nothing _
+                         AndAlso (IsNothing(m_scalare_DataGrid.DataSource) OrElse m_scalare_DataGrid.Rows.Count - 1 < DirectCast(m_scalare_DataGrid.DataSource, MyBindingList(Of riga_scalare)).Count)) Then
             m_modified_controls = True
         End If
 

@@ -58,4 +58,19 @@ Public Class QuarterNavigationMonoTests
             f.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Da_scalare_a_movimenti_su_conto_aggiornato()
+        Dim conto As New dati_conto()
+        Dim t As dati_trimestre = ProjectTests.Trimestre(conto, 2003, 1, Nothing, {ProjectTests.Scalare(#1/10/2003#, -1000000000L), ProjectTests.Scalare(#2/20/2003#, 500000000L)})
+        Assert.True(conto.AggiornaConto(2100, 4, False, True))
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.tipo_inserimento_ComboBox.SelectedIndex = 0
+            Invoca(f, "tipo_inserimento_ComboBox_SelectionChangeCommitted")
+            Assert.Empty(catcher.Texts)
+            Assert.Equal(0, t.tipo_inserimento)
+            f.Close()
+        End Using
+    End Sub
 End Class
