@@ -867,6 +867,9 @@ Public Class gestore_scalare_datagrid
         ' a prescindere dal valore può accadere che qualcuno riempia qualsiasi riga
         ' col saldo al valore nullo e la data valuta vuota! Ho risolto così!!!!
         If e.RowIndex >= 0 And e.RowIndex <= m_scalare_DataGrid.Rows.Count - 2 Then
+            ' Mono raises this also when the bound list is cleared, before it takes away the rows:
+            ' a row the list no longer holds is no row left without a date by the user.
+            If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso e.RowIndex >= DirectCast(m_scalare_DataGrid.DataSource, MyBindingList(Of riga_scalare)).Count Then Exit Sub
             ' A data row left with an empty date is removed, along with any other empty-date rows
             ' below it.
             If CType(m_scalare_DataGrid.Rows(e.RowIndex).Cells(m_Ivaluta).FormattedValue, String) = "" Then

@@ -73,4 +73,17 @@ Public Class QuarterNavigationMonoTests
             f.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Reset_di_un_trimestre_scalare()
+        Dim conto As New dati_conto()
+        ProjectTests.Trimestre(conto, 2003, 1, Nothing, {ProjectTests.Scalare(#1/10/2003#, -1000000000L)})
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.Button_Reset.PerformClick()
+            Assert.StartsWith("Continuando verranno eliminati tutti i dati del trimestre", Assert.Single(catcher.Texts))
+            Assert.True(conto.get_trimestre(2003, 1).IsEmpty)
+            f.Close()
+        End Using
+    End Sub
 End Class
