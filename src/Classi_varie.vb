@@ -156,6 +156,28 @@ Public Class MyTextBoxCell
         End Get
     End Property
 
+    ' Mono converts the typed text before CellValidating and never raises CellParsing, which here
+    ' makes the value from what CellValidating checked: under Mono the typed text goes on as it is
+    ' and CellParsing is raised when it is stored, after CellValidating as on .NET.
+    Private m_testo As Object
+    Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As TypeConverter, ByVal valueTypeConverter As TypeConverter) As Object
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            m_testo = formattedValue
+            Return formattedValue
+        End If
+        Return MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter)
+    End Function
+
+    Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+        If value IsNot Nothing AndAlso value Is m_testo Then
+            m_testo = Nothing
+            Dim e As New DataGridViewCellParsingEventArgs(rowIndex, Me.ColumnIndex, value, Me.ValueType, Me.InheritedStyle)
+            GetType(DataGridView).GetMethod("OnCellParsing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Me.DataGridView, New Object() {e})
+            value = If(e.ParsingApplied, e.Value, MyBase.ParseFormattedValue(value, Me.InheritedStyle, Nothing, Nothing))
+        End If
+        Return MyBase.SetValue(rowIndex, value)
+    End Function
+
 End Class
 Class MyTextBoxEditingControl
     Inherits DataGridViewTextBoxEditingControl
@@ -273,3 +295,52 @@ Public Class MyCheckBoxCell
     End Function
 
 End Class
+
+''' <summary>
+''' Mono's DataGridView bound to a list adds a new row's item in a state of its own: taking away
+''' its placeholder row it moves the current cell off it and cancels that state, so it adds a second
+''' item; leaving a cell of the row ends the row, adds the next one and cancels it, and the Tab then
+''' lands on rows that are gone. Under Mono the item added is at once an ordinary row with the new
+''' row below it, filled by DefaultValuesNeeded, which Mono never raises.
+''' </summary>
+Public Module riga_nuova_Mono
+    Private Const PRIVATO As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+    Private m_colonna As Integer = -1
+
+    Public Sub Aggancia(ByVal griglia As DataGridView)
+        If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
+        AddHandler griglia.UserDeletedRow, AddressOf Riga_nuova_tolta
+        AddHandler griglia.UserAddedRow, AddressOf Riga_nuova_aggiunta
+        AddHandler griglia.EditingControlShowing, AddressOf Controllo_della_cella
+    End Sub
+
+    ' Mono raises this only while it takes away its placeholder row to add the item: the row is
+    ' still being added, in the column clicked.
+    Private Sub Riga_nuova_tolta(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs)
+        m_colonna = CType(sender, DataGridView).CurrentCellAddress.X
+        GetType(DataGridView).GetField("new_row_editing", PRIVATO).SetValue(sender, True)
+    End Sub
+
+    Private Sub Riga_nuova_aggiunta(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs)
+        Dim griglia As DataGridView = CType(sender, DataGridView)
+        GetType(DataGridView).GetMethod("OnDefaultValuesNeeded", PRIVATO).Invoke(griglia, New Object() {e})
+        CType(griglia.DataSource, ICancelAddNew).EndNew(e.Row.Index)
+        GetType(DataGridView).GetField("new_row_editing", PRIVATO).SetValue(griglia, False)
+        GetType(DataGridView).GetMethod("PrepareEditingRow", PRIVATO).Invoke(griglia, New Object() {False, False})
+        If m_colonna >= 0 AndAlso griglia.CurrentCellAddress.X <> m_colonna Then griglia.CurrentCell = e.Row.Cells(m_colonna)
+        m_colonna = -1
+    End Sub
+
+    ' Mono's text box of a cell keeps the Tab, which .NET's hands to the grid: Mono moves to the
+    ' next cell only where its message loop pre-processes the key, not under DoEvents.
+    Private Sub Controllo_della_cella(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs)
+        RemoveHandler e.Control.KeyDown, AddressOf Tab_della_cella
+        AddHandler e.Control.KeyDown, AddressOf Tab_della_cella
+    End Sub
+
+    Private Sub Tab_della_cella(ByVal sender As Object, ByVal e As KeyEventArgs)
+        If e.KeyCode <> Keys.Tab Then Exit Sub
+        Dim griglia As DataGridView = CType(sender, IDataGridViewEditingControl).EditingControlDataGridView
+        e.Handled = CBool(GetType(DataGridView).GetMethod("ProcessDataGridViewKey", PRIVATO).Invoke(griglia, New Object() {e}))
+    End Sub
+End Module

@@ -48,6 +48,7 @@ Public Class gestore_competenze_datagrid
         End If
 
         m_competenze_DataGrid = l_competenze_DataGrid
+        riga_nuova_Mono.Aggancia(m_competenze_DataGrid)
 
         m_tipo = l_tipo
 

@@ -77,6 +77,7 @@ Public Class gestore_movimenti_datagrid
             Throw New MissingMemberException("gestore_movimenti_datagrid.New(): the DataGrid argument can't be Nothing.")
         End If
         Me.m_movimenti_DataGrid = l_movimenti_DataGrid
+        riga_nuova_Mono.Aggancia(Me.m_movimenti_DataGrid)
         Me.m_trimestre = Nothing
         Me.m_conto = Nothing
         ' The grid stays hidden until Use has bound data to it.
