@@ -1202,12 +1202,16 @@ Partial Public Class dati_trimestre
     'se l'oggetto è stato distrutto solleva un'eccezione
     If disposed Then Throw New ObjectDisposedException(Me.GetType().ToString, "dati_trimestre.FlushCostiBindingLists(): This object has been disposed.")
 
+    ' Mono moves a grid still bound to a cleared list off its current row before it takes the rows
+    ' away, and the rate grids then read items that are gone: there the lists are only dropped.
+    Dim svuota As Boolean = Type.GetType("Mono.Runtime") Is Nothing
+
     If l_tipo_costo = tipo_competenza.tasso_debito Or l_tipo_costo = CType(-1, tipo_competenza) Then
       If Not IsNothing(m_tassi_debito_bindingList) AndAlso m_tassi_debito_bindingList.Count > 0 Then
         For Each riga_tasso_debito In m_tassi_debito_bindingList
           riga_tasso_debito = Nothing
         Next
-        m_tassi_debito_bindingList.Clear()
+        If svuota Then m_tassi_debito_bindingList.Clear()
       End If
       m_tassi_debito_bindingList = Nothing
     End If
@@ -1218,7 +1222,7 @@ Partial Public Class dati_trimestre
         For Each riga_tasso_credito In m_tassi_credito_bindingList
           riga_tasso_credito = Nothing
         Next
-        m_tassi_credito_bindingList.Clear()
+        If svuota Then m_tassi_credito_bindingList.Clear()
       End If
       m_tassi_credito_bindingList = Nothing
     End If
@@ -1229,7 +1233,7 @@ Partial Public Class dati_trimestre
         For Each riga_CMS In m_CMS_bindingList
           riga_CMS = Nothing
         Next
-        m_CMS_bindingList.Clear()
+        If svuota Then m_CMS_bindingList.Clear()
       End If
       m_CMS_bindingList = Nothing
     End If
