@@ -66,4 +66,70 @@ Public Class QuarterEntryMonoTests
         End Using
         File.Delete(nome)
     End Sub
+
+    ' Under Mono the new row of a bound grid added two items, and a cell left in it cancelled the
+    ' row: the item is at once an ordinary row, with the defaults of DefaultValuesNeeded.
+    <Fact>
+    Public Sub Nuova_riga_aggiunge_un_solo_movimento()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(1)
+            Assert.Equal(1, CType(g.DataSource, IList).Count)
+            Assert.Equal(2, g.Rows.Count)
+            Assert.Equal(#1/1/2003#, CType(g.DataSource, IList)(0).data)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Mono's text box of a cell kept the Tab; the grid moves to the next cell.
+    <Fact>
+    Public Sub Tab_nella_cella_passa_alla_cella_seguente()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(1)
+            g.BeginEdit(True)
+            GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g.EditingControl, New Object() {New KeyEventArgs(Keys.Tab)})
+            Assert.Equal(New Drawing.Point(2, 0), g.CurrentCellAddress)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Mono converted the typed amount with the type's converter ("2500,00" is no Long) instead of
+    ' raising CellValidating and CellParsing.
+    <Fact>
+    Public Sub Importo_digitato_arriva_nel_movimento()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(4)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "2500,00"
+            Assert.True(g.EndEdit())
+            Assert.Equal(2500000000L, CType(g.DataSource, IList)(0).avere)
+            f.Close()
+        End Using
+    End Sub
+
+    ' A rate typed into the new row of "Tassi a debito" is in the quarter after OK.
+    <Fact>
+    Public Sub OK_porta_nel_trimestre_il_tasso_digitato()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.TabControl.SelectedIndex = 1
+            Dim g As DataGridView = f.tassi_debito_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(1)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "12,5"
+            Assert.True(g.EndEdit())
+            f.Button_OK.PerformClick()
+            Assert.DoesNotContain("Uno o più righe non avevano data decorrenza e quindi sono state eliminate.", catcher.Texts)
+            Assert.Equal(0.125, conto.get_trimestre(2003, 1).lista_tassi_debito.Single().parametro)
+        End Using
+    End Sub
 End Class
