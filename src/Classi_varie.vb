@@ -306,12 +306,15 @@ End Class
 Public Module riga_nuova_Mono
     Private Const PRIVATO As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
     Private m_colonna As Integer = -1
+    Private m_intatta As Object
 
     Public Sub Aggancia(ByVal griglia As DataGridView)
         If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
         AddHandler griglia.UserDeletedRow, AddressOf Riga_nuova_tolta
         AddHandler griglia.UserAddedRow, AddressOf Riga_nuova_aggiunta
         AddHandler griglia.EditingControlShowing, AddressOf Controllo_della_cella
+        AddHandler griglia.CellValueChanged, AddressOf Valore_cambiato
+        AddHandler griglia.RowLeave, AddressOf Riga_lasciata
     End Sub
 
     ' Mono raises this only while it takes away its placeholder row to add the item: the row is
@@ -329,6 +332,32 @@ Public Module riga_nuova_Mono
         GetType(DataGridView).GetMethod("PrepareEditingRow", PRIVATO).Invoke(griglia, New Object() {False, False})
         If m_colonna >= 0 AndAlso griglia.CurrentCellAddress.X <> m_colonna Then griglia.CurrentCell = e.Row.Cells(m_colonna)
         m_colonna = -1
+        m_intatta = e.Row.DataBoundItem
+    End Sub
+
+    ' .NET cancels the item of a new row left with none of its values changed: so is it dropped
+    ' here, once Mono has left the row.
+    Private Sub Valore_cambiato(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+        If e.RowIndex >= 0 AndAlso CType(sender, DataGridView).Rows(e.RowIndex).DataBoundItem Is m_intatta Then m_intatta = Nothing
+    End Sub
+
+    Private Sub Riga_lasciata(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+        Dim griglia As DataGridView = CType(sender, DataGridView)
+        Dim riga As Object = m_intatta
+        If riga Is Nothing OrElse griglia.CurrentRow.DataBoundItem IsNot riga Then Exit Sub
+        m_intatta = Nothing
+        griglia.BeginInvoke(New MethodInvoker(Sub() Togli(griglia, riga)))
+    End Sub
+
+    ' Taking away a row above the current one, Mono moves its current cell through it and leaves
+    ' the address on the old index: the current cell is set again.
+    Private Sub Togli(ByVal griglia As DataGridView, ByVal riga As Object)
+        Dim corrente As DataGridViewCell = griglia.CurrentCell
+        If corrente IsNot Nothing AndAlso corrente.OwningRow.DataBoundItem Is riga Then Exit Sub
+        Dim intatta As Object = m_intatta
+        CType(griglia.DataSource, IList).Remove(riga)
+        m_intatta = intatta
+        If corrente IsNot Nothing Then griglia.CurrentCell = corrente
     End Sub
 
     ' Mono's text box of a cell keeps the Tab, which .NET's hands to the grid: Mono moves to the

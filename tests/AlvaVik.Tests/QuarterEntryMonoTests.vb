@@ -132,4 +132,25 @@ Public Class QuarterEntryMonoTests
             Assert.Equal(0.125, conto.get_trimestre(2003, 1).lista_tassi_debito.Single().parametro)
         End Using
     End Sub
+
+    ' Under Mono the item added for the new row stayed when the user left the row untouched;
+    ' .NET cancels it.
+    <Fact>
+    Public Sub Nuova_riga_lasciata_intatta_non_aggiunge_movimenti()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(4)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "2500,00"
+            Assert.True(g.EndEdit())
+            g.CurrentCell = g.Rows(1).Cells(4)
+            g.CurrentCell = g.Rows(0).Cells(4)
+            Application.DoEvents()
+            Assert.Equal(1, CType(g.DataSource, IList).Count)
+            Assert.Equal(2, g.Rows.Count)
+            f.Close()
+        End Using
+    End Sub
 End Class
