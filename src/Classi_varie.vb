@@ -307,6 +307,7 @@ Public Module riga_nuova_Mono
     Private Const PRIVATO As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
     Private m_colonna As Integer = -1
     Private m_intatta As Object
+    Private m_invio As Boolean
 
     Public Sub Aggancia(ByVal griglia As DataGridView)
         If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
@@ -315,6 +316,7 @@ Public Module riga_nuova_Mono
         AddHandler griglia.EditingControlShowing, AddressOf Controllo_della_cella
         AddHandler griglia.CellValueChanged, AddressOf Valore_cambiato
         AddHandler griglia.RowLeave, AddressOf Riga_lasciata
+        AddHandler griglia.KeyDown, AddressOf Invio_della_griglia
     End Sub
 
     ' Mono raises this only while it takes away its placeholder row to add the item: the row is
@@ -358,6 +360,20 @@ Public Module riga_nuova_Mono
         CType(griglia.DataSource, IList).Remove(riga)
         m_intatta = intatta
         If corrente IsNot Nothing Then griglia.CurrentCell = corrente
+    End Sub
+
+    ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell. Under DoEvents
+    ' Mono raises no PreviewKeyDown, so both are raised again here; and Mono moves the current cell
+    ' down after KeyDown even when a handler took the key, so a key taken is taken from Mono.
+    Private Sub Invio_della_griglia(ByVal sender As Object, ByVal e As KeyEventArgs)
+        If e.KeyCode <> Keys.Return Then Exit Sub
+        If Not e.Handled AndAlso Not m_invio Then
+            m_invio = True
+            GetType(Control).GetMethod("OnPreviewKeyDown", PRIVATO).Invoke(sender, New Object() {New PreviewKeyDownEventArgs(e.KeyData)})
+            GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(sender, New Object() {e})
+            m_invio = False
+        End If
+        If e.Handled OrElse Not m_invio Then GetType(KeyEventArgs).GetField("key_data", PRIVATO).SetValue(e, Keys.None)
     End Sub
 
     ' Mono's text box of a cell keeps the Tab, which .NET's hands to the grid: Mono moves to the

@@ -153,4 +153,24 @@ Public Class QuarterEntryMonoTests
             f.Close()
         End Using
     End Sub
+
+    ' Under Mono Return moved the current cell down onto the new row; the project moves it to the
+    ' next cell, as on .NET.
+    <Fact>
+    Public Sub Invio_passa_alla_cella_seguente()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(4)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "2500,00"
+            Assert.True(g.EndEdit())
+            g.CurrentCell = g.Rows(0).Cells(5)
+            GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g, New Object() {New KeyEventArgs(Keys.Return)})
+            Assert.Equal(New Drawing.Point(6, 0), g.CurrentCellAddress)
+            Assert.Equal(1, CType(g.DataSource, IList).Count)
+            f.Close()
+        End Using
+    End Sub
 End Class
