@@ -1001,10 +1001,12 @@ Public Class gestore_movimenti_datagrid
     Protected Overridable Sub m_movimenti_DataGrid_RowsRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles m_movimenti_DataGrid.RowsRemoved
         ' Mono also raises this when it takes away its placeholder row, the last one, and when it
         ' clears the rows (setup, the list shown again or sorted), leaving its placeholder row
-        ' while the list, if any, keeps its items: neither is a removal of data.
+        ' while the list, if any, keeps its items: neither is a removal of data. Mono's clearing
+        ' leaves no current cell (an empty list too, when the grid is bound or its handle created);
+        ' a removed row moves it to a row left.
         If Me.m_movimenti_DataGrid.Rows.Count > e.RowIndex _
             AndAlso Not (Type.GetType("Mono.Runtime") IsNot Nothing _
-                         AndAlso (IsNothing(Me.m_movimenti_DataGrid.DataSource) OrElse Me.m_movimenti_DataGrid.Rows.Count - 1 < CType(Me.m_movimenti_DataGrid.DataSource, MyBindingList(Of riga_movimenti)).Count)) Then
+                         AndAlso (IsNothing(Me.m_movimenti_DataGrid.DataSource) OrElse IsNothing(Me.m_movimenti_DataGrid.CurrentCell) OrElse Me.m_movimenti_DataGrid.Rows.Count - 1 < CType(Me.m_movimenti_DataGrid.DataSource, MyBindingList(Of riga_movimenti)).Count)) Then
             Me.m_modified_controls = True   'Modifica di controlli: indica la presenza di dati variati non salvati
             If Me.m_Iposizione >= 0 AndAlso Not Me.m_read_only Then
                 Dim conto_movimenti As MyBindingList(Of riga_movimenti) = CType(Me.m_movimenti_DataGrid.DataSource, MyBindingList(Of riga_movimenti))

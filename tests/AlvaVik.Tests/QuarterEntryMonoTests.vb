@@ -173,4 +173,16 @@ Public Class QuarterEntryMonoTests
             f.Close()
         End Using
     End Sub
+
+    ' Under Mono the movements grid, cleared as its handle was created on the empty list, counted
+    ' as changed, and OK kept the untouched quarter in the account.
+    <Fact>
+    Public Sub OK_non_aggiunge_il_trimestre_intatto()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.Button_OK.PerformClick()
+            Assert.Null(conto.get_trimestre(2003, 1))
+        End Using
+    End Sub
 End Class
