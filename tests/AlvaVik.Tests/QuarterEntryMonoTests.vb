@@ -13,18 +13,10 @@ Public Class QuarterEntryMonoTests
         Inizializza_PARAMETRI_DATA_DISPONIBILE()
     End Sub
 
-    Private Shared Function Finestra_principale(conto As dati_conto) As Form_principale
-        Finestra_principale = New Form_principale()
-        Dim calc As New calcolatore_banca(conto)
-        GetType(Form_principale).GetField("m_conto_banca", PRIVATO).SetValue(Finestra_principale, conto)
-        GetType(Form_principale).GetField("m_calcolatore_banca", PRIVATO).SetValue(Finestra_principale, calc)
-        GetType(Form_principale).GetField("m_ricalcolatore", PRIVATO).SetValue(Finestra_principale, New ricalcolatore(conto, calc))
-    End Function
-
     <Fact>
     Public Sub Apertura_mostra_la_griglia_dei_movimenti()
         Dim conto As New dati_conto()
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             Assert.Empty(catcher.Texts)
             Assert.Same(f.movimenti_DataGrid.Parent.Parent.Parent, f.TabControl.SelectedTab)
@@ -39,7 +31,7 @@ Public Class QuarterEntryMonoTests
         Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".mvn")
         File.WriteAllLines(nome, {"Data operazione" & vbTab & "Data valuta" & vbTab & "Dare" & vbTab & "Avere",
                                   "10/01/2003" & vbTab & "10/01/2003" & vbTab & vbTab & "2.500,00"})
-        Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.Carica_Button.PerformClick()
             Assert.DoesNotContain("L'aggiornamento dei dati inseriti non è andato a buon fine.", catcher.Texts)
@@ -57,7 +49,7 @@ Public Class QuarterEntryMonoTests
         File.WriteAllLines(nome, {"Data operazione" & vbTab & "Data valuta" & vbTab & "Dare" & vbTab & "Avere",
                                   "10/01/2003" & vbTab & "10/01/2003" & vbTab & vbTab & "2.500,00",
                                   "20/02/2003" & vbTab & "22/02/2003" & vbTab & "4.000,00"})
-        Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.Carica_Button.PerformClick()
             Assert.Equal({#1/10/2003#, #2/20/2003#}, conto.get_trimestre(2003, 1).lista_movimenti.Select(Function(m) m.data))
@@ -72,7 +64,7 @@ Public Class QuarterEntryMonoTests
     <Fact>
     Public Sub Nuova_riga_aggiunge_un_solo_movimento()
         Dim conto As New dati_conto()
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             Dim g As DataGridView = f.movimenti_DataGrid
             g.CurrentCell = g.Rows(0).Cells(1)
@@ -87,7 +79,7 @@ Public Class QuarterEntryMonoTests
     <Fact>
     Public Sub Tab_nella_cella_passa_alla_cella_seguente()
         Dim conto As New dati_conto()
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             Dim g As DataGridView = f.movimenti_DataGrid
             g.CurrentCell = g.Rows(0).Cells(1)
@@ -103,7 +95,7 @@ Public Class QuarterEntryMonoTests
     <Fact>
     Public Sub Importo_digitato_arriva_nel_movimento()
         Dim conto As New dati_conto()
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             Dim g As DataGridView = f.movimenti_DataGrid
             g.CurrentCell = g.Rows(0).Cells(4)
@@ -119,7 +111,7 @@ Public Class QuarterEntryMonoTests
     <Fact>
     Public Sub OK_porta_nel_trimestre_il_tasso_digitato()
         Dim conto As New dati_conto()
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.TabControl.SelectedIndex = 1
             Dim g As DataGridView = f.tassi_debito_DataGrid
@@ -138,7 +130,7 @@ Public Class QuarterEntryMonoTests
     <Fact>
     Public Sub Nuova_riga_lasciata_intatta_non_aggiunge_movimenti()
         Dim conto As New dati_conto()
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             Dim g As DataGridView = f.movimenti_DataGrid
             g.CurrentCell = g.Rows(0).Cells(4)
@@ -159,7 +151,7 @@ Public Class QuarterEntryMonoTests
     <Fact>
     Public Sub Invio_passa_alla_cella_seguente()
         Dim conto As New dati_conto()
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             Dim g As DataGridView = f.movimenti_DataGrid
             g.CurrentCell = g.Rows(0).Cells(4)
@@ -179,7 +171,7 @@ Public Class QuarterEntryMonoTests
     <Fact>
     Public Sub OK_non_aggiunge_il_trimestre_intatto()
         Dim conto As New dati_conto()
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.Button_OK.PerformClick()
             Assert.Null(conto.get_trimestre(2003, 1))

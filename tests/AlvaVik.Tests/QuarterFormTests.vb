@@ -16,7 +16,7 @@ Public Class QuarterFormTests
     ''' <summary>
     ''' A Form_principale holding the objects its Load creates (its Load refuses behind the licence).
     ''' </summary>
-    Private Shared Function Finestra_principale(conto As dati_conto) As Form_principale
+    Friend Shared Function Finestra_principale(conto As dati_conto) As Form_principale
         Finestra_principale = New Form_principale()
         Dim calc As New calcolatore_banca(conto)
         GetType(Form_principale).GetField("m_conto_banca", PRIVATO).SetValue(Finestra_principale, conto)

@@ -13,14 +13,6 @@ Public Class QuarterNavigationMonoTests
         Inizializza_PARAMETRI_DATA_DISPONIBILE()
     End Sub
 
-    Private Shared Function Finestra_principale(conto As dati_conto) As Form_principale
-        Finestra_principale = New Form_principale()
-        Dim calc As New calcolatore_banca(conto)
-        GetType(Form_principale).GetField("m_conto_banca", PRIVATO).SetValue(Finestra_principale, conto)
-        GetType(Form_principale).GetField("m_calcolatore_banca", PRIVATO).SetValue(Finestra_principale, calc)
-        GetType(Form_principale).GetField("m_ricalcolatore", PRIVATO).SetValue(Finestra_principale, New ricalcolatore(conto, calc))
-    End Function
-
     Private Shared Sub Invoca(f As Form_inser_trimestre, metodo As String)
         GetType(Form_inser_trimestre).GetMethod(metodo, PRIVATO).Invoke(f, {Nothing, EventArgs.Empty})
     End Sub
@@ -31,7 +23,7 @@ Public Class QuarterNavigationMonoTests
         ProjectTests.Trimestre(conto, 2003, 1, {ProjectTests.Movimento(#1/5/2003#, 0, 2000000000L), ProjectTests.Movimento(#2/20/2003#, 5000000000L, 0)}, Nothing)
         Dim t As dati_trimestre = ProjectTests.Trimestre(conto, 2003, 2, {ProjectTests.Movimento(#4/5/2003#, 1200000000L, 0)}, Nothing)
         Assert.True(conto.AggiornaConto(2100, 4, False, True))
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.trimestre_NumericUpDown.Value = 2
             Invoca(f, "trimestre_NumericUpDown_Click")
@@ -49,7 +41,7 @@ Public Class QuarterNavigationMonoTests
         Dim tasso As New riga_condizioni_competenza
         tasso.SetAllData(#1/1/2003#, 0.12, Long.MaxValue, tipo_competenza.tasso_debito, "", "")
         t.Aggiungi_riga_competenza(tasso, t.tipo_valuta)
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.Valuta_ComboBox.SelectedIndex = 0
             Invoca(f, "Valuta_ComboBox_SelectionChangeCommitted")
@@ -64,7 +56,7 @@ Public Class QuarterNavigationMonoTests
         Dim conto As New dati_conto()
         Dim t As dati_trimestre = ProjectTests.Trimestre(conto, 2003, 1, Nothing, {ProjectTests.Scalare(#1/10/2003#, -1000000000L), ProjectTests.Scalare(#2/20/2003#, 500000000L)})
         Assert.True(conto.AggiornaConto(2100, 4, False, True))
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.tipo_inserimento_ComboBox.SelectedIndex = 0
             Invoca(f, "tipo_inserimento_ComboBox_SelectionChangeCommitted")
@@ -78,7 +70,7 @@ Public Class QuarterNavigationMonoTests
     Public Sub Reset_di_un_trimestre_scalare()
         Dim conto As New dati_conto()
         ProjectTests.Trimestre(conto, 2003, 1, Nothing, {ProjectTests.Scalare(#1/10/2003#, -1000000000L)})
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.Button_Reset.PerformClick()
             Assert.StartsWith("Continuando verranno eliminati tutti i dati del trimestre", Assert.Single(catcher.Texts))
