@@ -161,7 +161,7 @@ Public Class MyTextBoxCell
     ' and CellParsing is raised when it is stored, after CellValidating as on .NET.
     Private m_testo As Object
     Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As TypeConverter, ByVal valueTypeConverter As TypeConverter) As Object
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+        If SU_MONO Then
             m_testo = formattedValue
             Return formattedValue
         End If
@@ -310,7 +310,7 @@ Public Module riga_nuova_Mono
     Private m_invio As Boolean
 
     Public Sub Aggancia(ByVal griglia As DataGridView)
-        If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
+        If Not SU_MONO Then Exit Sub
         AddHandler griglia.UserDeletedRow, AddressOf Riga_nuova_tolta
         AddHandler griglia.UserAddedRow, AddressOf Riga_nuova_aggiunta
         AddHandler griglia.EditingControlShowing, AddressOf Controllo_della_cella

@@ -879,7 +879,7 @@ Partial Public Class dati_ricalcolo
 
 		' Mono keeps the position of a grid still bound to a cleared list and moves the grid to a
 		' row that is gone, so there the lists are only dropped (the next Use binds a new list).
-		Dim svuota As Boolean = Type.GetType("Mono.Runtime") Is Nothing
+		Dim svuota As Boolean = Not SU_MONO
 
 		If l_tipo_competenza = tipo_competenza.tasso_debito Or l_tipo_competenza = -1 Then
 			If Not IsNothing(Me.m_tassi_debito_bindingList) Then

@@ -192,7 +192,7 @@ Partial Public Class Form_banca_usura
         ' Mono raises this for an item picked from the open list before SelectionChangeCommitted,
         ' whose handler compares the pick with the stored state: there the state is stored when
         ' the list closes (Lista_DropDownClosed), after that handler, as on .NET.
-        If Not (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso conto_usura_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
+        If Not (SU_MONO AndAlso conto_usura_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
 
     End Sub
 
@@ -202,7 +202,7 @@ Partial Public Class Form_banca_usura
                                      caricamento_competenze_ComboBox.DropDownClosed, rettifica_competenze_ComboBox.DropDownClosed
 
         ' Mono: the state that the SelectedIndexChanged handlers left while the list was open.
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then Call Aggiorna_stato_usura()
+        If SU_MONO Then Call Aggiorna_stato_usura()
 
     End Sub
 
@@ -470,7 +470,7 @@ Partial Public Class Form_banca_usura
                                                                  Handles caricamento_numeri_ComboBox.SelectedIndexChanged
 
         ' Mono: as in conto_usura_ComboBox_SelectedIndexChanged.
-        If Not (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso caricamento_numeri_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
+        If Not (SU_MONO AndAlso caricamento_numeri_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
         Call Aggiorna_differenze_caricamento()
 
     End Sub
@@ -712,7 +712,7 @@ Partial Public Class Form_banca_usura
                                                                      Handles caricamento_competenze_ComboBox.SelectedIndexChanged
 
         ' Mono: as in conto_usura_ComboBox_SelectedIndexChanged.
-        If Not (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso caricamento_competenze_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
+        If Not (SU_MONO AndAlso caricamento_competenze_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
         Call Aggiorna_differenze_caricamento()
 
     End Sub
@@ -796,7 +796,7 @@ Partial Public Class Form_banca_usura
                                                                    Handles rettifica_competenze_ComboBox.SelectedIndexChanged
 
         ' Mono: as in conto_usura_ComboBox_SelectedIndexChanged.
-        If Not (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso rettifica_competenze_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
+        If Not (SU_MONO AndAlso rettifica_competenze_ComboBox.DroppedDown) Then Call Aggiorna_stato_usura()
 
     End Sub
 

@@ -1204,7 +1204,7 @@ Partial Public Class dati_trimestre
 
     ' Mono moves a grid still bound to a cleared list off its current row before it takes the rows
     ' away, and the rate grids then read items that are gone: there the lists are only dropped.
-    Dim svuota As Boolean = Type.GetType("Mono.Runtime") Is Nothing
+    Dim svuota As Boolean = Not SU_MONO
 
     If l_tipo_costo = tipo_competenza.tasso_debito Or l_tipo_costo = CType(-1, tipo_competenza) Then
       If Not IsNothing(m_tassi_debito_bindingList) AndAlso m_tassi_debito_bindingList.Count > 0 Then

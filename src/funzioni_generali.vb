@@ -7,6 +7,10 @@ Imports System.Reflection
 Imports CGPrinter
 Module funzioni_generali
 
+    ''' <summary>
+    ''' True under Mono, whose Windows Forms behave otherwise than .NET's where the code says so.
+    ''' </summary>
+    Public ReadOnly SU_MONO As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
     Private GLOBAL_PREV_CURSOR As Cursor
     ''' <summary>
     ''' These stay Nothing until a print has gone through the dialog.

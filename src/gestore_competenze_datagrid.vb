@@ -1382,7 +1382,7 @@ Public Class gestore_competenze_datagrid
 
             ' Mono raises this also when the bound list is cleared, before it takes away the rows:
             ' a row the list no longer holds is no row left blank by the user.
-            If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso e.RowIndex >= CType(m_competenze_DataGrid.DataSource, MyBindingList(Of riga_condizioni_competenza)).Count Then Exit Sub
+            If SU_MONO AndAlso e.RowIndex >= CType(m_competenze_DataGrid.DataSource, MyBindingList(Of riga_condizioni_competenza)).Count Then Exit Sub
 
             ' The message below is shown whenever the row being left has a blank date, even if the
             ' Count check then removes nothing.

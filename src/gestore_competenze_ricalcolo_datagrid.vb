@@ -835,7 +835,7 @@ Public Class gestore_competenze_ricalcolo_datagrid
         If e.RowIndex < 0 Or e.ColumnIndex < 0 Or m_read_only Then Exit Sub
         ' Mono leaves the clicked check box in edit mode with no editing control, where RefreshEdit
         ' throws: there the click's toggle is dropped and the edit left, as RefreshEdit does on .NET.
-        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso TypeOf m_competenze_DataGrid.CurrentCell Is DataGridViewCheckBoxCell Then
+        If SU_MONO AndAlso TypeOf m_competenze_DataGrid.CurrentCell Is DataGridViewCheckBoxCell Then
             CType(m_competenze_DataGrid.CurrentCell, DataGridViewCheckBoxCell).EditingCellValueChanged = False
             m_competenze_DataGrid.CancelEdit()
         End If

@@ -1005,7 +1005,7 @@ Public Class gestore_movimenti_datagrid
         ' leaves no current cell (an empty list too, when the grid is bound or its handle created);
         ' a removed row moves it to a row left.
         If Me.m_movimenti_DataGrid.Rows.Count > e.RowIndex _
-            AndAlso Not (Type.GetType("Mono.Runtime") IsNot Nothing _
+            AndAlso Not (SU_MONO _
                          AndAlso (IsNothing(Me.m_movimenti_DataGrid.DataSource) OrElse IsNothing(Me.m_movimenti_DataGrid.CurrentCell) OrElse Me.m_movimenti_DataGrid.Rows.Count - 1 < CType(Me.m_movimenti_DataGrid.DataSource, MyBindingList(Of riga_movimenti)).Count)) Then
             Me.m_modified_controls = True   'Modifica di controlli: indica la presenza di dati variati non salvati
             If Me.m_Iposizione >= 0 AndAlso Not Me.m_read_only Then
@@ -1798,7 +1798,7 @@ RETURN_ERROR:
 
             ' Mono moves the grid onto its new row when the first item comes into the empty list,
             ' and the new row then adds blank items: under Mono the new row is off while reading.
-            If Type.GetType("Mono.Runtime") IsNot Nothing Then Me.m_movimenti_DataGrid.AllowUserToAddRows = False
+            If SU_MONO Then Me.m_movimenti_DataGrid.AllowUserToAddRows = False
             ' The list is cleared before anything is read, and m_modified_controls records the
             ' loss of the previous rows.
             conto_movimenti = CType(Me.m_movimenti_DataGrid.DataSource, MyBindingList(Of riga_movimenti))

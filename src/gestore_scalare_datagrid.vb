@@ -716,7 +716,7 @@ Public Class gestore_scalare_datagrid
         ' clearing of the rows (setup, the list shown again or sorted), which leaves Mono's
         ' placeholder row while the list, if any, keeps its items.
         If (m_scalare_DataGrid.Rows.Count > 0) _
-            AndAlso Not (Type.GetType("Mono.Runtime") IsNot Nothing _
+            AndAlso Not (SU_MONO _
                          AndAlso (IsNothing(m_scalare_DataGrid.DataSource) OrElse m_scalare_DataGrid.Rows.Count - 1 < DirectCast(m_scalare_DataGrid.DataSource, MyBindingList(Of riga_scalare)).Count)) Then
             m_modified_controls = True
         End If
@@ -869,7 +869,7 @@ Public Class gestore_scalare_datagrid
         If e.RowIndex >= 0 And e.RowIndex <= m_scalare_DataGrid.Rows.Count - 2 Then
             ' Mono raises this also when the bound list is cleared, before it takes away the rows:
             ' a row the list no longer holds is no row left without a date by the user.
-            If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso e.RowIndex >= DirectCast(m_scalare_DataGrid.DataSource, MyBindingList(Of riga_scalare)).Count Then Exit Sub
+            If SU_MONO AndAlso e.RowIndex >= DirectCast(m_scalare_DataGrid.DataSource, MyBindingList(Of riga_scalare)).Count Then Exit Sub
             ' A data row left with an empty date is removed, along with any other empty-date rows
             ' below it.
             If CType(m_scalare_DataGrid.Rows(e.RowIndex).Cells(m_Ivaluta).FormattedValue, String) = "" Then

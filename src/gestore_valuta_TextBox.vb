@@ -133,7 +133,7 @@ Public Class gestore_valuta_TextBox
         If (Not Me.m_tipo_valuta = 0) And (Not Me.m_tipo_valuta = 1) Then
             ' Mono validates every child of a closing form, also a box that the form's mode leaves
             ' unbound (and hidden): it holds nothing to validate.
-            If Type.GetType("Mono.Runtime") IsNot Nothing Then Exit Sub
+            If SU_MONO Then Exit Sub
             Throw New MissingMemberException("gestore_valuta_TextBox.TextBox_Validating(): Bind method must be called before at least once.")
         End If
 
