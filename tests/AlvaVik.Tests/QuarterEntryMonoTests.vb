@@ -13,6 +13,14 @@ Public Class QuarterEntryMonoTests
         Inizializza_PARAMETRI_DATA_DISPONIBILE()
     End Sub
 
+    ' Text typed into a cell of the grid and committed, as the user does.
+    Private Shared Sub Digita(g As DataGridView, riga As Integer, colonna As Integer, testo As String)
+        g.CurrentCell = g.Rows(riga).Cells(colonna)
+        g.BeginEdit(True)
+        g.EditingControl.Text = testo
+        Assert.True(g.EndEdit())
+    End Sub
+
     <Fact>
     Public Sub Apertura_mostra_la_griglia_dei_movimenti()
         Dim conto As New dati_conto()
@@ -25,23 +33,8 @@ Public Class QuarterEntryMonoTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub Carica_movimenti_su_trimestre_vuoto()
-        Dim conto As New dati_conto()
-        Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".mvn")
-        File.WriteAllLines(nome, {"Data operazione" & vbTab & "Data valuta" & vbTab & "Dare" & vbTab & "Avere",
-                                  "10/01/2003" & vbTab & "10/01/2003" & vbTab & vbTab & "2.500,00"})
-        Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
-            f.Show(principale)
-            f.Carica_Button.PerformClick()
-            Assert.DoesNotContain("L'aggiornamento dei dati inseriti non è andato a buon fine.", catcher.Texts)
-            f.Close()
-        End Using
-        File.Delete(nome)
-    End Sub
-
-    ' Under Mono the first item read into the empty list moved the grid onto its new row, which
-    ' added blank movements to the quarter.
+    ' Under Mono RowLeave, raised while Use had the grid unbound, threw; and the first item read
+    ' into the empty list moved the grid onto its new row, which added blank movements.
     <Fact>
     Public Sub Carica_movimenti_porta_nel_trimestre_solo_i_movimenti_del_file()
         Dim conto As New dati_conto()
@@ -52,6 +45,7 @@ Public Class QuarterEntryMonoTests
         Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.Carica_Button.PerformClick()
+            Assert.DoesNotContain("L'aggiornamento dei dati inseriti non è andato a buon fine.", catcher.Texts)
             Assert.Equal({#1/10/2003#, #2/20/2003#}, conto.get_trimestre(2003, 1).lista_movimenti.Select(Function(m) m.data))
             Assert.Equal(3, f.movimenti_DataGrid.Rows.Count)
             f.Close()
@@ -98,10 +92,7 @@ Public Class QuarterEntryMonoTests
         Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             Dim g As DataGridView = f.movimenti_DataGrid
-            g.CurrentCell = g.Rows(0).Cells(4)
-            g.BeginEdit(True)
-            g.EditingControl.Text = "2500,00"
-            Assert.True(g.EndEdit())
+            Digita(g, 0, 4, "2500,00")
             Assert.Equal(2500000000L, CType(g.DataSource, IList)(0).avere)
             f.Close()
         End Using
@@ -115,10 +106,7 @@ Public Class QuarterEntryMonoTests
             f.Show(principale)
             f.TabControl.SelectedIndex = 1
             Dim g As DataGridView = f.tassi_debito_DataGrid
-            g.CurrentCell = g.Rows(0).Cells(1)
-            g.BeginEdit(True)
-            g.EditingControl.Text = "12,5"
-            Assert.True(g.EndEdit())
+            Digita(g, 0, 1, "12,5")
             f.Button_OK.PerformClick()
             Assert.DoesNotContain("Uno o più righe non avevano data decorrenza e quindi sono state eliminate.", catcher.Texts)
             Assert.Equal(0.125, conto.get_trimestre(2003, 1).lista_tassi_debito.Single().parametro)
@@ -133,10 +121,7 @@ Public Class QuarterEntryMonoTests
         Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             Dim g As DataGridView = f.movimenti_DataGrid
-            g.CurrentCell = g.Rows(0).Cells(4)
-            g.BeginEdit(True)
-            g.EditingControl.Text = "2500,00"
-            Assert.True(g.EndEdit())
+            Digita(g, 0, 4, "2500,00")
             g.CurrentCell = g.Rows(1).Cells(4)
             g.CurrentCell = g.Rows(0).Cells(4)
             Application.DoEvents()
@@ -154,10 +139,7 @@ Public Class QuarterEntryMonoTests
         Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             Dim g As DataGridView = f.movimenti_DataGrid
-            g.CurrentCell = g.Rows(0).Cells(4)
-            g.BeginEdit(True)
-            g.EditingControl.Text = "2500,00"
-            Assert.True(g.EndEdit())
+            Digita(g, 0, 4, "2500,00")
             g.CurrentCell = g.Rows(0).Cells(5)
             GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g, New Object() {New KeyEventArgs(Keys.Return)})
             Assert.Equal(New Drawing.Point(6, 0), g.CurrentCellAddress)
