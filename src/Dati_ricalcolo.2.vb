@@ -490,6 +490,17 @@ Partial Public Class dati_ricalcolo
 		End Get
 	End Property
 
+	'per imputazioni data di fine
+	Public ReadOnly Property data_riferimento_finale As Date
+		Get
+			' Once the account's lista_scalare is built, its last possible date; before that, no end.
+			If Not IsNothing(Me.m_conto) AndAlso Not IsNothing(Me.m_conto.lista_scalare) AndAlso Me.m_conto.lista_scalare.Count > 0 Then
+				Return Me.m_conto.ultima_data_possibile
+			End If
+			Return Date.MaxValue
+		End Get
+	End Property
+
 #End Region
 
 #Region " Costruttore riinizializzatore (in funzione) "

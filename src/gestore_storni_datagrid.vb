@@ -471,6 +471,9 @@ Public Class gestore_storni_datagrid
         m_conto = Nothing
         m_read_only = read_only_flag
         m_show_NON_editable = m_read_only
+        ' Typed dates are checked against the account's period.
+        m_data_inizio_solare = l_parametri_ricalcolo.data_riferimento_iniziale
+        m_data_fine_solare = l_parametri_ricalcolo.data_riferimento_finale
 
         datagrid_setup()
         m_modified_controls = False

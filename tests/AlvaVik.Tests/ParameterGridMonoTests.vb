@@ -41,6 +41,41 @@ Public Class ParameterGridMonoTests
         Assert.Equal({0.0001, 0.0125}, ric.parametri.lista_tassi_debito.Select(Function(r) Math.Round(r.parametro, 6)))
     End Sub
 
+    ' The account of RecalculationTests runs from 01/01/2021 to 30/06/2021: a date typed inside it is
+    ' taken by each grid, one after it refused with the program's message.
+    <Theory>
+    <InlineData(0, "Data decorrenza successiva alla fine del trimestre")>
+    <InlineData(1, "Data operazione successiva alla fine del trimestre")>
+    <InlineData(2, "Data decorrenza successiva alla fine del trimestre")>
+    Public Sub Data_digitata_nel_periodo_del_conto_accettata_dopo_rifiutata(griglia As Integer, messaggio As String)
+        UsuryTests.Prepara_tabelle()
+        Dim conto As dati_conto = Nothing
+        Dim calc As calcolatore_banca = Nothing
+        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, calc:=calc)
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_ricalcolo(ric, calc, conto)
+            f.Show(principale)
+            Dim g = {f.fidi_DataGrid, f.storni_DataGrid, f.tassi_debito_DataGrid}(griglia)
+            Dim c = g.Parent
+            While c IsNot Nothing
+                If TypeOf c Is TabPage Then CType(c.Parent, TabControl).SelectedTab = CType(c, TabPage)
+                c = c.Parent
+            End While
+            Dim riga = g.Rows.Count - 1
+            g.CurrentCell = g.Rows(riga).Cells(0)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "15/03/2021"
+            Assert.True(g.EndEdit())
+            Assert.DoesNotContain(catcher.Texts, Function(t) t.StartsWith("Data"))
+            Assert.Equal(#3/15/2021#, g.Rows(riga).Cells(0).Value)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "01/07/2021"
+            Assert.False(g.EndEdit())
+            Assert.Contains(messaggio, catcher.Texts)
+            g.CancelEdit()
+            f.Close()
+        End Using
+    End Sub
+
     ' The usury window's grids hold the same quarter: fees typed in one go to its sisters, and each
     ' recomputes the row's total and T.E.G.
     <Fact>
