@@ -362,18 +362,19 @@ Public Module riga_nuova_Mono
         If corrente IsNot Nothing Then griglia.CurrentCell = corrente
     End Sub
 
-    ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell. Under DoEvents
-    ' Mono raises no PreviewKeyDown, so both are raised again here; and Mono moves the current cell
-    ' down after KeyDown even when a handler took the key, so a key taken is taken from Mono.
+    ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell and make Delete
+    ' reset the cell. Under DoEvents Mono raises no PreviewKeyDown, so both are raised again here;
+    ' and Mono moves the current cell down after KeyDown even when a handler took the key, so a key
+    ' taken (and every Return) is taken from Mono.
     Private Sub Invio_della_griglia(ByVal sender As Object, ByVal e As KeyEventArgs)
-        If e.KeyCode <> Keys.Return Then Exit Sub
+        If e.KeyCode <> Keys.Return AndAlso e.KeyCode <> Keys.Delete Then Exit Sub
         If Not e.Handled AndAlso Not m_invio Then
             m_invio = True
             GetType(Control).GetMethod("OnPreviewKeyDown", PRIVATO).Invoke(sender, New Object() {New PreviewKeyDownEventArgs(e.KeyData)})
             GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(sender, New Object() {e})
             m_invio = False
         End If
-        If e.Handled OrElse Not m_invio Then GetType(KeyEventArgs).GetField("key_data", PRIVATO).SetValue(e, Keys.None)
+        If e.Handled OrElse (Not m_invio AndAlso e.KeyCode = Keys.Return) Then GetType(KeyEventArgs).GetField("key_data", PRIVATO).SetValue(e, Keys.None)
     End Sub
 
     ' Mono's text box of a cell keeps the Tab, which .NET's hands to the grid: Mono moves to the

@@ -159,4 +159,19 @@ Public Class QuarterEntryMonoTests
             Assert.Null(conto.get_trimestre(2003, 1))
         End Using
     End Sub
+
+    ' Under DoEvents Mono raises no PreviewKeyDown, so Delete left the limit of a rate as it was.
+    <Fact>
+    Public Sub Canc_sul_limite_da_nessun_limite()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.TabControl.SelectedIndex = 1
+            Dim g As DataGridView = f.tassi_debito_DataGrid
+            Digita(g, 0, 2, "5000")
+            GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g, New Object() {New KeyEventArgs(Keys.Delete)})
+            Assert.Equal(Long.MaxValue, CType(g.DataSource, IList)(0).limite)
+            f.Close()
+        End Using
+    End Sub
 End Class
