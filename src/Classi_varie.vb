@@ -378,15 +378,18 @@ Public Module riga_nuova_Mono
     End Sub
 
     ' Mono's text box of a cell keeps the Tab, which .NET's hands to the grid: Mono moves to the
-    ' next cell only where its message loop pre-processes the key, not under DoEvents.
+    ' next cell only where its message loop pre-processes the key, not under DoEvents. Mono's text
+    ' cell edits in its own text box whatever EditType says, so MyTextBoxEditingControl never turns
+    ' Return into a Tab: here Return in a MyTextBoxCell moves on as a Tab does.
     Private Sub Controllo_della_cella(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs)
         RemoveHandler e.Control.KeyDown, AddressOf Tab_della_cella
         AddHandler e.Control.KeyDown, AddressOf Tab_della_cella
     End Sub
 
     Private Sub Tab_della_cella(ByVal sender As Object, ByVal e As KeyEventArgs)
-        If e.KeyCode <> Keys.Tab Then Exit Sub
         Dim griglia As DataGridView = CType(sender, IDataGridViewEditingControl).EditingControlDataGridView
+        If e.KeyData = Keys.Return AndAlso TypeOf griglia.CurrentCell Is MyTextBoxCell Then e = New KeyEventArgs(Keys.Tab)
+        If e.KeyCode <> Keys.Tab Then Exit Sub
         e.Handled = CBool(GetType(DataGridView).GetMethod("ProcessDataGridViewKey", PRIVATO).Invoke(griglia, New Object() {e}))
     End Sub
 End Module

@@ -174,4 +174,23 @@ Public Class QuarterEntryMonoTests
             f.Close()
         End Using
     End Sub
+
+    ' Mono's text cell edits in its own text box, not in MyTextBoxEditingControl, so Return left
+    ' the cell in edit mode; it commits the value and moves to the next cell, as on .NET.
+    <Fact>
+    Public Sub Invio_nella_cella_conferma_e_passa_alla_cella_seguente()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.TabControl.SelectedIndex = 1
+            Dim g As DataGridView = f.tassi_debito_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(1)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "11"
+            GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g.EditingControl, New Object() {New KeyEventArgs(Keys.Return)})
+            Assert.Equal(New Drawing.Point(2, 0), g.CurrentCellAddress)
+            Assert.Equal(0.11, CType(g.DataSource, IList)(0).parametro)
+            f.Close()
+        End Using
+    End Sub
 End Class
