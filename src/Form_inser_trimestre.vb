@@ -217,6 +217,14 @@ OK:
 
     Private Sub Button_OK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button_OK.Click
 
+        ' On .NET OK validates the grid being edited, which commits its cell or, refused, keeps the
+        ' window open. Mono's PerformClick validates nothing, so the grids end their edit here.
+        If SU_MONO Then
+            For Each g As DataGridView In {movimenti_DataGrid, scalare_DataGrid, tassi_debito_DataGrid, tassi_credito_DataGrid, CMS_DataGrid, cartacee_DataGrid}
+                If Not g.EndEdit() Then Exit Sub
+            Next
+        End If
+
         If Me.modified_controls() Then
             ' A failed commit is reported, but the form still closes afterwards.
             If Not committ_data(tipo_inserimento_ComboBox.SelectedIndex, _

@@ -193,4 +193,20 @@ Public Class QuarterEntryMonoTests
             f.Close()
         End Using
     End Sub
+
+    ' Mono's PerformClick of OK validated nothing, so a rate still being edited was lost.
+    <Fact>
+    Public Sub OK_porta_nel_trimestre_il_tasso_ancora_in_modifica()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.TabControl.SelectedIndex = 1
+            Dim g As DataGridView = f.tassi_debito_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(1)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "11"
+            f.Button_OK.PerformClick()
+            Assert.Equal(0.11, conto.get_trimestre(2003, 1).lista_tassi_debito.Single().parametro)
+        End Using
+    End Sub
 End Class
