@@ -439,4 +439,25 @@ OK:
 
     End Sub
 
+    ' Mono, active again once a message box is closed, selects anew its active control, the outer
+    ' container, and raises Leave on the controls within it: a grid being edited checks its cell a
+    ' second time (the message comes twice) and loses the keyboard. .NET gives the focus back to the
+    ' control that had it: under Mono that control is the one selected, then the container is put
+    ' back as the window's active control.
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        Dim esterno As Control = Me.ActiveControl
+        If SU_MONO AndAlso m.Msg = &H6 AndAlso m.WParam <> IntPtr.Zero AndAlso TypeOf esterno Is ContainerControl Then
+            Dim attivo As Control = esterno
+            While TypeOf attivo Is ContainerControl AndAlso CType(attivo, ContainerControl).ActiveControl IsNot Nothing
+                attivo = CType(attivo, ContainerControl).ActiveControl
+            End While
+            Dim campo As Reflection.FieldInfo = GetType(ContainerControl).GetField("active_control", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            campo.SetValue(Me, attivo)
+            MyBase.WndProc(m)
+            If campo.GetValue(Me) Is attivo Then campo.SetValue(Me, esterno)
+        Else
+            MyBase.WndProc(m)
+        End If
+    End Sub
+
 End Class

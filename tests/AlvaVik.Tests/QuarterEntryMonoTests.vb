@@ -209,4 +209,23 @@ Public Class QuarterEntryMonoTests
             Assert.Equal(0.11, conto.get_trimestre(2003, 1).lista_tassi_debito.Single().parametro)
         End Using
     End Sub
+
+    ' Mono, active again once a message box was closed, raised Leave on the grid being edited,
+    ' which checked its refused cell a second time: the message came twice for one Tab.
+    <Fact>
+    Public Sub Finestra_di_nuovo_attiva_non_ricontrolla_la_cella()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(1)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "15/05/2003"
+            GetType(Form).GetMethod("WndProc", PRIVATO).Invoke(f, New Object() {Message.Create(f.Handle, &H6, New IntPtr(1), IntPtr.Zero)})
+            Assert.Empty(catcher.Texts)
+            Assert.True(g.IsCurrentCellInEditMode)
+            g.CancelEdit()
+            f.Close()
+        End Using
+    End Sub
 End Class
