@@ -362,11 +362,12 @@ Public Module riga_nuova_Mono
         If corrente IsNot Nothing Then griglia.CurrentCell = corrente
     End Sub
 
-    ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell. Under DoEvents
-    ' Mono raises no PreviewKeyDown, so both are raised again here; and Mono moves the current cell
-    ' down after KeyDown even when a handler took the key, so a key taken is taken from Mono.
+    ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell, reset a cell on
+    ' Delete and open a list on Down. Under DoEvents Mono raises no PreviewKeyDown, so both are
+    ' raised again here; and Mono acts on the key after KeyDown even when a handler took it (moves
+    ' down), so a key taken is taken from Mono.
     Private Sub Invio_della_griglia(ByVal sender As Object, ByVal e As KeyEventArgs)
-        If e.KeyCode <> Keys.Return Then Exit Sub
+        If e.KeyCode <> Keys.Return AndAlso e.KeyCode <> Keys.Delete AndAlso e.KeyCode <> Keys.Down Then Exit Sub
         If Not e.Handled AndAlso Not m_invio Then
             m_invio = True
             GetType(Control).GetMethod("OnPreviewKeyDown", PRIVATO).Invoke(sender, New Object() {New PreviewKeyDownEventArgs(e.KeyData)})

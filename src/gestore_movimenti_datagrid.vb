@@ -1624,7 +1624,13 @@ Public Class gestore_movimenti_datagrid
             Me.m_movimenti_DataGrid.CurrentCell = Me.m_movimenti_DataGrid.Rows(myb_cell.RowIndex).Cells(myb_cell.ColumnIndex)
             e.Handled = True
             Me.m_KeyDown_forced_down = False
-            SendKeys.Send("{F4}")
+            ' Mono's SendKeys sends F4 as the letter s (X11 keycode of the keysym 0x73): the list
+            ' is opened as F4 opens it.
+            If Not SU_MONO Then
+                SendKeys.Send("{F4}")
+            ElseIf Me.m_movimenti_DataGrid.BeginEdit(True) Then
+                CType(Me.m_movimenti_DataGrid.EditingControl, ComboBox).DroppedDown = True
+            End If
         ElseIf Me.m_KeyDown_forced_esc Then
             e.Handled = True
             Me.m_KeyDown_forced_esc = False

@@ -21,6 +21,16 @@ Public Class QuarterEntryMonoTests
         Assert.True(g.EndEdit())
     End Sub
 
+    ' A key pressed in the grid as under DoEvents: KeyDown with no PreviewKeyDown before it.
+    Private Shared Sub Tasto(g As DataGridView, premuto As Keys)
+        GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g, New Object() {New KeyEventArgs(premuto)})
+    End Sub
+
+    ' The movements grid of 2002 Q1 holding one movement on each date.
+    Private Shared Function Trimestre(conto As dati_conto, ParamArray giorni() As Date) As dati_trimestre
+        Return ProjectTests.Trimestre(conto, 2002, 1, giorni.Select(Function(d) ProjectTests.Movimento(d, 0, 2500000000L)).ToArray(), Nothing)
+    End Function
+
     <Fact>
     Public Sub Apertura_mostra_la_griglia_dei_movimenti()
         Dim conto As New dati_conto()
@@ -144,6 +154,38 @@ Public Class QuarterEntryMonoTests
             GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g, New Object() {New KeyEventArgs(Keys.Return)})
             Assert.Equal(New Drawing.Point(6, 0), g.CurrentCellAddress)
             Assert.Equal(1, CType(g.DataSource, IList).Count)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Under Mono Delete on an amount, out of edit mode, left it as it was (no PreviewKeyDown under
+    ' DoEvents); the project resets it to 0.
+    <Fact>
+    Public Sub Canc_azzera_l_importo()
+        Dim conto As New dati_conto()
+        Trimestre(conto, #1/15/2002#)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2002, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(4)
+            Tasto(g, Keys.Delete)
+            Assert.Equal(0L, CType(g.DataSource, IList)(0).avere)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Under Mono Down on a description moved to the row below; the project opens its list.
+    <Fact>
+    Public Sub Giu_sulla_descrizione_apre_la_lista()
+        Dim conto As New dati_conto()
+        Trimestre(conto, #1/15/2002#, #2/20/2002#)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2002, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(5)
+            Tasto(g, Keys.Down)
+            Assert.Equal(New Drawing.Point(5, 0), g.CurrentCellAddress)
+            Assert.True(CType(g.EditingControl, ComboBox).DroppedDown)
             f.Close()
         End Using
     End Sub
