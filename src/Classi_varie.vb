@@ -178,6 +178,17 @@ Public Class MyTextBoxCell
         Return MyBase.SetValue(rowIndex, value)
     End Function
 
+    ' Mono's text cell edits in a text box of its own, not in the EditType's that the grid has just
+    ' made, so Return never reached MyTextBoxEditingControl: the cell is given the grid's box,
+    ' borderless as Mono's own.
+    Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
+        If SU_MONO Then
+            CType(Me.DataGridView.EditingControl, TextBox).BorderStyle = BorderStyle.None
+            GetType(DataGridViewTextBoxCell).GetField("editingControl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Me, Me.DataGridView.EditingControl)
+        End If
+        MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+    End Sub
+
 End Class
 Class MyTextBoxEditingControl
     Inherits DataGridViewTextBoxEditingControl

@@ -174,6 +174,24 @@ Public Class QuarterEntryMonoTests
         End Using
     End Sub
 
+    ' Under Mono Return in a cell's text box left the cell in edit mode: Mono's text cell edited in a
+    ' box of its own, not in the project's, which sends Return on as a Tab (SendKeys: its keys reach
+    ' the window a window manager made active, which the try checks).
+    <Fact>
+    Public Sub Cella_di_testo_modificata_nella_casella_del_progetto()
+        Dim conto As New dati_conto()
+        Trimestre(conto, #1/15/2002#)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2002, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(4)
+            g.BeginEdit(True)
+            Assert.IsType(Of MyTextBoxEditingControl)(g.EditingControl)
+            Assert.Equal("2.500,00", g.EditingControl.Text)
+            f.Close()
+        End Using
+    End Sub
+
     ' Under Mono Down on a description moved to the row below; the project opens its list.
     <Fact>
     Public Sub Giu_sulla_descrizione_apre_la_lista()
