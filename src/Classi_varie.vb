@@ -240,6 +240,27 @@ Public Class MyComboBoxCell
         End Get
     End Property
 
+    ' As in MyTextBoxCell: Mono converts the picked text with the type's converter before
+    ' CellValidating ("Saldo neg. extra" is no tipo_rimessa), so the cell never left edit mode.
+    Private m_testo As Object
+    Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As TypeConverter, ByVal valueTypeConverter As TypeConverter) As Object
+        If SU_MONO Then
+            m_testo = formattedValue
+            Return formattedValue
+        End If
+        Return MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter)
+    End Function
+
+    Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+        If value IsNot Nothing AndAlso value Is m_testo Then
+            m_testo = Nothing
+            Dim e As New DataGridViewCellParsingEventArgs(rowIndex, Me.ColumnIndex, value, Me.ValueType, Me.InheritedStyle)
+            GetType(DataGridView).GetMethod("OnCellParsing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Me.DataGridView, New Object() {e})
+            value = If(e.ParsingApplied, e.Value, MyBase.ParseFormattedValue(value, Me.InheritedStyle, Nothing, Nothing))
+        End If
+        Return MyBase.SetValue(rowIndex, value)
+    End Function
+
 End Class
 Class MyComboBoxEditingControl
     Inherits DataGridViewComboBoxEditingControl

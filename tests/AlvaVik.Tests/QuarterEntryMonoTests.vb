@@ -208,6 +208,25 @@ Public Class QuarterEntryMonoTests
         End Using
     End Sub
 
+    ' Under Mono an item picked in the list of "Condizione rimessa" was converted by the enum's
+    ' converter, which refused it: the cell stayed in edit mode with its old value.
+    <Fact>
+    Public Sub Rimessa_scelta_nella_lista_arriva_nel_movimento()
+        Dim conto As New dati_conto()
+        Trimestre(conto, #1/15/2002#, #2/20/2002#)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2002, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(6)
+            g.BeginEdit(True)
+            CType(g.EditingControl, ComboBox).SelectedIndex = 1
+            g.CurrentCell = g.Rows(1).Cells(9)
+            Assert.Equal(New Drawing.Point(9, 1), g.CurrentCellAddress)
+            Assert.Equal(tipo_rimessa.saldo_neg_intra_extra, CType(g.DataSource, IList)(0).rimessa)
+            f.Close()
+        End Using
+    End Sub
+
     ' Under Mono the movements grid, cleared as its handle was created on the empty list, counted
     ' as changed, and OK kept the untouched quarter in the account.
     <Fact>
