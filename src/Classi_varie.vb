@@ -348,6 +348,7 @@ Public Module riga_nuova_Mono
         AddHandler griglia.EditingControlShowing, AddressOf Controllo_della_cella
         AddHandler griglia.CellValueChanged, AddressOf Valore_cambiato
         AddHandler griglia.RowLeave, AddressOf Riga_lasciata
+        AddHandler griglia.MouseDown, AddressOf Intestazione_di_riga
         AddHandler griglia.KeyDown, AddressOf Invio_della_griglia
     End Sub
 
@@ -406,7 +407,26 @@ Public Module riga_nuova_Mono
             GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(sender, New Object() {e})
             m_invio = False
         End If
+        If m_invio AndAlso Not e.Handled AndAlso e.KeyCode = Keys.Delete Then Sopra_la_riga_nuova(CType(sender, DataGridView))
         If e.Handled OrElse Not m_invio Then GetType(KeyEventArgs).GetField("key_data", PRIVATO).SetValue(e, Keys.None)
+    End Sub
+
+    ' Removing the current row, the last above the new row, Mono makes the new row current and adds
+    ' its item while the row goes; .NET makes the row above current.
+    Private Sub Sopra_la_riga_nuova(ByVal griglia As DataGridView)
+        Dim riga As Integer = griglia.CurrentCellAddress.Y
+        If riga < 1 OrElse riga <> griglia.NewRowIndex - 1 OrElse Not griglia.Rows(riga).Selected Then Exit Sub
+        Dim scelte As DataGridViewRow() = griglia.SelectedRows.Cast(Of DataGridViewRow).ToArray()
+        griglia.CurrentCell = griglia.Rows(riga - 1).Cells(griglia.CurrentCellAddress.X)
+        For Each r As DataGridViewRow In scelte : r.Selected = True : Next
+    End Sub
+
+    ' A click on a row header makes the row's first cell current on .NET; Mono leaves the current
+    ' cell where it was, so Delete reset that cell instead of removing the row picked.
+    Private Sub Intestazione_di_riga(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Dim griglia As DataGridView = CType(sender, DataGridView)
+        Dim punto As DataGridView.HitTestInfo = griglia.HitTest(e.X, e.Y)
+        If punto.Type = DataGridViewHitTestType.RowHeader Then griglia.CurrentCell = griglia.Rows(punto.RowIndex).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
     End Sub
 
     ' Mono's text box of a cell keeps the Tab, which .NET's hands to the grid: Mono moves to the

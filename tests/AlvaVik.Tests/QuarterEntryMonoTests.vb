@@ -227,6 +227,25 @@ Public Class QuarterEntryMonoTests
         End Using
     End Sub
 
+    ' Under Mono a row picked by its header did not become current, so Delete reset the current
+    ' cell instead; and removing the last row Mono moved onto the new row and added a movement.
+    <Fact>
+    Public Sub Ultima_riga_scelta_dall_intestazione_tolta_con_Canc()
+        Dim conto As New dati_conto()
+        Trimestre(conto, #1/15/2002#, #2/20/2002#, #3/10/2002#)
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2002, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.CurrentCell = g.Rows(0).Cells(9)
+            Dim r As Drawing.Rectangle = g.GetCellDisplayRectangle(-1, 2, False)
+            GetType(Control).GetMethod("OnMouseDown", PRIVATO).Invoke(g, New Object() {New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)})
+            Tasto(g, Keys.Delete)
+            Assert.Equal({#1/15/2002#, #2/20/2002#}, CType(g.DataSource, IEnumerable).Cast(Of riga_movimenti).Select(Function(m) m.data))
+            Assert.Equal(3, g.Rows.Count)
+            f.Close()
+        End Using
+    End Sub
+
     ' Under Mono the movements grid, cleared as its handle was created on the empty list, counted
     ' as changed, and OK kept the untouched quarter in the account.
     <Fact>
