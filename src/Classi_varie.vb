@@ -229,6 +229,27 @@ Public Class MyComboBoxCell
         End Get
     End Property
 
+    ' As in MyTextBoxCell: Mono converts the picked text with the type's converter before
+    ' CellValidating ("Saldo neg. extra" is no tipo_rimessa), so the cell never left edit mode.
+    Private m_testo As Object
+    Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As TypeConverter, ByVal valueTypeConverter As TypeConverter) As Object
+        If SU_MONO Then
+            m_testo = formattedValue
+            Return formattedValue
+        End If
+        Return MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter)
+    End Function
+
+    Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+        If value IsNot Nothing AndAlso value Is m_testo Then
+            m_testo = Nothing
+            Dim e As New DataGridViewCellParsingEventArgs(rowIndex, Me.ColumnIndex, value, Me.ValueType, Me.InheritedStyle)
+            GetType(DataGridView).GetMethod("OnCellParsing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Me.DataGridView, New Object() {e})
+            value = If(e.ParsingApplied, e.Value, MyBase.ParseFormattedValue(value, Me.InheritedStyle, Nothing, Nothing))
+        End If
+        Return MyBase.SetValue(rowIndex, value)
+    End Function
+
 End Class
 Class MyComboBoxEditingControl
     Inherits DataGridViewComboBoxEditingControl
@@ -316,6 +337,7 @@ Public Module riga_nuova_Mono
         AddHandler griglia.EditingControlShowing, AddressOf Controllo_della_cella
         AddHandler griglia.CellValueChanged, AddressOf Valore_cambiato
         AddHandler griglia.RowLeave, AddressOf Riga_lasciata
+        AddHandler griglia.MouseDown, AddressOf Intestazione_di_riga
         AddHandler griglia.KeyDown, AddressOf Invio_della_griglia
     End Sub
 
@@ -362,19 +384,38 @@ Public Module riga_nuova_Mono
         If corrente IsNot Nothing Then griglia.CurrentCell = corrente
     End Sub
 
-    ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell and make Delete
-    ' reset the cell. Under DoEvents Mono raises no PreviewKeyDown, so both are raised again here;
-    ' and Mono moves the current cell down after KeyDown even when a handler took the key, so a key
-    ' taken (and every Return) is taken from Mono.
+    ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell, reset a cell on
+    ' Delete and open a list on Down. Under DoEvents Mono raises no PreviewKeyDown, so both are
+    ' raised again here; and Mono acts on the key after KeyDown even when a handler took it (moves
+    ' down), so a key taken is taken from Mono.
     Private Sub Invio_della_griglia(ByVal sender As Object, ByVal e As KeyEventArgs)
-        If e.KeyCode <> Keys.Return AndAlso e.KeyCode <> Keys.Delete Then Exit Sub
+        If e.KeyCode <> Keys.Return AndAlso e.KeyCode <> Keys.Delete AndAlso e.KeyCode <> Keys.Down Then Exit Sub
         If Not e.Handled AndAlso Not m_invio Then
             m_invio = True
             GetType(Control).GetMethod("OnPreviewKeyDown", PRIVATO).Invoke(sender, New Object() {New PreviewKeyDownEventArgs(e.KeyData)})
             GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(sender, New Object() {e})
             m_invio = False
         End If
-        If e.Handled OrElse (Not m_invio AndAlso e.KeyCode = Keys.Return) Then GetType(KeyEventArgs).GetField("key_data", PRIVATO).SetValue(e, Keys.None)
+        If m_invio AndAlso Not e.Handled AndAlso e.KeyCode = Keys.Delete Then Sopra_la_riga_nuova(CType(sender, DataGridView))
+        If e.Handled OrElse Not m_invio Then GetType(KeyEventArgs).GetField("key_data", PRIVATO).SetValue(e, Keys.None)
+    End Sub
+
+    ' Removing the current row, the last above the new row, Mono makes the new row current and adds
+    ' its item while the row goes; .NET makes the row above current.
+    Private Sub Sopra_la_riga_nuova(ByVal griglia As DataGridView)
+        Dim riga As Integer = griglia.CurrentCellAddress.Y
+        If riga < 1 OrElse riga <> griglia.NewRowIndex - 1 OrElse Not griglia.Rows(riga).Selected Then Exit Sub
+        Dim scelte As DataGridViewRow() = griglia.SelectedRows.Cast(Of DataGridViewRow).ToArray()
+        griglia.CurrentCell = griglia.Rows(riga - 1).Cells(griglia.CurrentCellAddress.X)
+        For Each r As DataGridViewRow In scelte : r.Selected = True : Next
+    End Sub
+
+    ' A click on a row header makes the row's first cell current on .NET; Mono leaves the current
+    ' cell where it was, so Delete reset that cell instead of removing the row picked.
+    Private Sub Intestazione_di_riga(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Dim griglia As DataGridView = CType(sender, DataGridView)
+        Dim punto As DataGridView.HitTestInfo = griglia.HitTest(e.X, e.Y)
+        If punto.Type = DataGridViewHitTestType.RowHeader Then griglia.CurrentCell = griglia.Rows(punto.RowIndex).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
     End Sub
 
     ' Mono's text box of a cell keeps the Tab, which .NET's hands to the grid: Mono moves to the
