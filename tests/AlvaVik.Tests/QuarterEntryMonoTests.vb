@@ -53,6 +53,24 @@ Public Class QuarterEntryMonoTests
         File.Delete(nome)
     End Sub
 
+    ' Under Mono the file dialog, closed, left the keyboard nowhere: a click on the grid made a cell
+    ' current but did not give the grid the keyboard.
+    <Fact>
+    Public Sub Carica_movimenti_lascia_la_tastiera_alla_griglia_cliccata()
+        Dim conto As New dati_conto()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".mvn")
+        File.WriteAllLines(nome, {"Data operazione" & vbTab & "Data valuta" & vbTab & "Dare" & vbTab & "Avere",
+                                  "10/01/2003" & vbTab & "10/01/2003" & vbTab & vbTab & "2.500,00"})
+        Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.Carica_Button.PerformClick()
+            GetType(Control).GetMethod("Select", PRIVATO, Nothing, {GetType(Boolean), GetType(Boolean)}, Nothing).Invoke(f.movimenti_DataGrid, New Object() {True, True})
+            Assert.True(f.movimenti_DataGrid.ContainsFocus)
+            f.Close()
+        End Using
+        File.Delete(nome)
+    End Sub
+
     ' Under Mono the new row of a bound grid added two items, and a cell left in it cancelled the
     ' row: the item is at once an ordinary row, with the defaults of DefaultValuesNeeded.
     <Fact>
