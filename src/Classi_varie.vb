@@ -362,6 +362,19 @@ Public Module riga_nuova_Mono
         If corrente IsNot Nothing Then griglia.CurrentCell = corrente
     End Sub
 
+    ' .NET cancels a new row left untouched at an Escape out of edit mode, and when OK validates
+    ' the grid (.NET's PerformClick validates the active control); Mono does neither: the item is
+    ' dropped here, the current cell put first on the row above (Mono would move it onto the new
+    ' row, which adds an item again).
+    Public Sub Annulla(ByVal griglia As DataGridView)
+        Dim riga As Object = m_intatta
+        If riga Is Nothing OrElse griglia.IsCurrentCellInEditMode OrElse griglia.CurrentRow.DataBoundItem IsNot riga Then Exit Sub
+        m_intatta = Nothing
+        Dim sopra As Integer = griglia.CurrentCellAddress.Y - 1
+        griglia.CurrentCell = If(sopra >= 0, griglia.Rows(sopra).Cells(griglia.CurrentCellAddress.X), Nothing)
+        CType(griglia.DataSource, IList).Remove(riga)
+    End Sub
+
     ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell. Under DoEvents
     ' Mono raises no PreviewKeyDown, so both are raised again here; and Mono moves the current cell
     ' down after KeyDown even when a handler took the key, so a key taken is taken from Mono.

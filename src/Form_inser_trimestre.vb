@@ -217,6 +217,7 @@ OK:
 
     Private Sub Button_OK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button_OK.Click
 
+        If SU_MONO Then riga_nuova_Mono.Annulla(Me.movimenti_DataGrid)
         If Me.modified_controls() Then
             ' A failed commit is reported, but the form still closes afterwards.
             If Not committ_data(tipo_inserimento_ComboBox.SelectedIndex, _

@@ -149,6 +149,21 @@ Public Class QuarterEntryMonoTests
         End Using
     End Sub
 
+    ' Under Mono OK, which validates nothing there, kept the item of a new row entered and left
+    ' untouched as an empty movement; .NET cancels it.
+    <Fact>
+    Public Sub OK_non_porta_nel_trimestre_la_nuova_riga_intatta()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            Digita(g, 0, 4, "2500,00")
+            g.CurrentCell = g.Rows(1).Cells(5)
+            f.Button_OK.PerformClick()
+            Assert.Equal({2500000000L}, conto.get_trimestre(2003, 1).lista_movimenti.Select(Function(m) m.avere))
+        End Using
+    End Sub
+
     ' Under Mono Return moved the current cell down onto the new row; the project moves it to the
     ' next cell, as on .NET.
     <Fact>
