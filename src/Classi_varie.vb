@@ -317,6 +317,7 @@ Public Module riga_nuova_Mono
         AddHandler griglia.CellValueChanged, AddressOf Valore_cambiato
         AddHandler griglia.RowLeave, AddressOf Riga_lasciata
         AddHandler griglia.KeyDown, AddressOf Invio_della_griglia
+        AddHandler griglia.KeyDown, AddressOf Esc_della_griglia
     End Sub
 
     ' Mono raises this only while it takes away its placeholder row to add the item: the row is
@@ -375,6 +376,10 @@ Public Module riga_nuova_Mono
         CType(griglia.DataSource, IList).Remove(riga)
     End Sub
 
+    Private Sub Esc_della_griglia(ByVal sender As Object, ByVal e As KeyEventArgs)
+        If e.KeyCode = Keys.Escape AndAlso Not CType(sender, DataGridView).IsCurrentCellInEditMode Then Annulla(CType(sender, DataGridView))
+    End Sub
+
     ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell. Under DoEvents
     ' Mono raises no PreviewKeyDown, so both are raised again here; and Mono moves the current cell
     ' down after KeyDown even when a handler took the key, so a key taken is taken from Mono.
@@ -390,15 +395,18 @@ Public Module riga_nuova_Mono
     End Sub
 
     ' Mono's text box of a cell keeps the Tab, which .NET's hands to the grid: Mono moves to the
-    ' next cell only where its message loop pre-processes the key, not under DoEvents.
+    ' next cell only where its message loop pre-processes the key, not under DoEvents. It keeps
+    ' the Escape too (it wants every key but the arrows), which .NET's grid takes to cancel the edit.
     Private Sub Controllo_della_cella(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs)
         RemoveHandler e.Control.KeyDown, AddressOf Tab_della_cella
         AddHandler e.Control.KeyDown, AddressOf Tab_della_cella
     End Sub
 
     Private Sub Tab_della_cella(ByVal sender As Object, ByVal e As KeyEventArgs)
-        If e.KeyCode <> Keys.Tab Then Exit Sub
+        If e.KeyCode <> Keys.Tab AndAlso e.KeyCode <> Keys.Escape Then Exit Sub
         Dim griglia As DataGridView = CType(sender, IDataGridViewEditingControl).EditingControlDataGridView
         e.Handled = CBool(GetType(DataGridView).GetMethod("ProcessDataGridViewKey", PRIVATO).Invoke(griglia, New Object() {e}))
+        ' Mono's CancelEdit hides the text box and, unlike its EndEdit, gives the grid no keyboard.
+        If e.KeyCode = Keys.Escape Then griglia.Focus()
     End Sub
 End Module

@@ -164,6 +164,41 @@ Public Class QuarterEntryMonoTests
         End Using
     End Sub
 
+    ' Mono's text box of a cell kept the Escape; the grid cancels the edit and has the keyboard.
+    <Fact>
+    Public Sub Esc_nella_cella_annulla_il_testo_digitato()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.Focus()
+            g.CurrentCell = g.Rows(0).Cells(4)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "10"
+            GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g.EditingControl, New Object() {New KeyEventArgs(Keys.Escape)})
+            Assert.False(g.IsCurrentCellInEditMode)
+            Assert.True(g.Focused)
+            Assert.Equal(0L, CType(g.DataSource, IList)(0).avere)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Under Mono Escape out of edit mode left the new row's item; .NET cancels the new row.
+    <Fact>
+    Public Sub Esc_sulla_nuova_riga_intatta_la_annulla()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            Digita(g, 0, 4, "2500,00")
+            g.CurrentCell = g.Rows(1).Cells(1)
+            GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g, New Object() {New KeyEventArgs(Keys.Escape)})
+            Assert.Equal(1, CType(g.DataSource, IList).Count)
+            Assert.Equal(2, g.Rows.Count)
+            f.Close()
+        End Using
+    End Sub
+
     ' Under Mono Return moved the current cell down onto the new row; the project moves it to the
     ' next cell, as on .NET.
     <Fact>
