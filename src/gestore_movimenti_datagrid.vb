@@ -949,6 +949,15 @@ Public Class gestore_movimenti_datagrid
                 ' when it left early.
                 If error_press Then
                     MsgBox(err_msg, MsgBoxStyle.Critical, MSG0x0000)
+                    ' Mono, activating the window again as the message closes, selects its outer
+                    ' SplitContainer anew: that leaves the grid (whose Leave validates the cell
+                    ' again, a second message) and the keyboard on the container. The cell's text
+                    ' box takes the keyboard and is made the form's active control, where Windows
+                    ' gives the keyboard back.
+                    If SU_MONO AndAlso Not IsNothing(Me.m_movimenti_DataGrid.EditingControl) Then
+                        Me.m_movimenti_DataGrid.EditingControl.Focus()
+                        Me.m_movimenti_DataGrid.FindForm().ActiveControl = Me.m_movimenti_DataGrid.EditingControl
+                    End If
                     Me.m_movimenti_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Valore non corretto"
                     e.Cancel = True
                 End If

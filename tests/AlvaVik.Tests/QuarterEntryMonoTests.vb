@@ -164,6 +164,28 @@ Public Class QuarterEntryMonoTests
         End Using
     End Sub
 
+    ' Under Mono the window, activated again as a refused value's message closed, selected its
+    ' outer container: the grid was left, its cell validated again (a second message) and the
+    ' keyboard stayed on the container.
+    <Fact>
+    Public Sub Messaggio_di_valore_rifiutato_lascia_la_tastiera_nella_cella()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.Focus()
+            g.CurrentCell = g.Rows(0).Cells(1)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "15/05/2003"
+            Assert.False(g.EndEdit())
+            Dim attiva As Message = Message.Create(f.Handle, &H6, New IntPtr(1), IntPtr.Zero)
+            GetType(Form).GetMethod("WndProc", PRIVATO).Invoke(f, New Object() {attiva})
+            Assert.Equal({"Data operazione successiva alla fine del trimestre"}, catcher.Texts)
+            Assert.True(g.EditingControl.Focused)
+            f.Close()
+        End Using
+    End Sub
+
     ' Mono's text box of a cell kept the Escape; the grid cancels the edit and has the keyboard.
     <Fact>
     Public Sub Esc_nella_cella_annulla_il_testo_digitato()
