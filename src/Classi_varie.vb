@@ -318,6 +318,14 @@ Public Module riga_nuova_Mono
         AddHandler griglia.RowLeave, AddressOf Riga_lasciata
         AddHandler griglia.KeyDown, AddressOf Invio_della_griglia
         AddHandler griglia.KeyDown, AddressOf Esc_della_griglia
+        AddHandler griglia.MouseDown, AddressOf Clic_della_griglia
+    End Sub
+
+    ' .NET's click gives the grid the keyboard; Mono's makes it its container's active control
+    ' but sends it the keyboard only while the window holds it (not after a file dialog, nor once
+    ' the tab page that held it is taken away).
+    Private Sub Clic_della_griglia(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If Not CType(sender, Control).ContainsFocus Then CType(sender, Control).Focus()
     End Sub
 
     ' Mono raises this only while it takes away its placeholder row to add the item: the row is

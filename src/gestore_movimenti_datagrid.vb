@@ -1782,10 +1782,6 @@ RETURN_ERROR:
 
         Try
             DlgResult = dialog.ShowDialog()
-            ' Mono's file dialog, closed, leaves the keyboard on no window when its owner was never
-            ' told it lost activation, and a click then gives no control the keyboard: the form
-            ' takes it back for its active control, as on .NET.
-            If SU_MONO Then Me.m_movimenti_DataGrid.FindForm().Focus()
             If DlgResult = DialogResult.OK Then
                 carica_testo = My.Computer.FileSystem.OpenTextFileReader(dialog.FileName)
                 'Determina l'output istruzione come standard

@@ -53,10 +53,10 @@ Public Class QuarterEntryMonoTests
         File.Delete(nome)
     End Sub
 
-    ' Under Mono the file dialog, closed, left the keyboard nowhere: a click on the grid made a cell
-    ' current but did not give the grid the keyboard.
+    ' Under Mono a click on the grid, after the file dialog had left the keyboard nowhere, made a
+    ' cell current but did not give the grid the keyboard.
     <Fact>
-    Public Sub Carica_movimenti_lascia_la_tastiera_alla_griglia_cliccata()
+    Public Sub Clic_dopo_Carica_movimenti_da_la_tastiera_alla_griglia()
         Dim conto As New dati_conto()
         Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".mvn")
         File.WriteAllLines(nome, {"Data operazione" & vbTab & "Data valuta" & vbTab & "Dare" & vbTab & "Avere",
@@ -64,8 +64,14 @@ Public Class QuarterEntryMonoTests
         Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
             f.Show(principale)
             f.Carica_Button.PerformClick()
-            GetType(Control).GetMethod("Select", PRIVATO, Nothing, {GetType(Boolean), GetType(Boolean)}, Nothing).Invoke(f.movimenti_DataGrid, New Object() {True, True})
-            Assert.True(f.movimenti_DataGrid.ContainsFocus)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            Dim r As Drawing.Rectangle = g.GetCellDisplayRectangle(3, 0, False)
+            Dim punto As New IntPtr((r.Y + r.Height \ 2) << 16 Or (r.X + r.Width \ 2))
+            For Each messaggio As Integer In {&H201, &H202}
+                GetType(Control).GetMethod("WndProc", PRIVATO).Invoke(g, New Object() {Message.Create(g.Handle, messaggio, New IntPtr(1), punto)})
+            Next
+            Assert.Equal(New Drawing.Point(3, 0), g.CurrentCellAddress)
+            Assert.True(g.ContainsFocus)
             f.Close()
         End Using
         File.Delete(nome)
