@@ -377,7 +377,7 @@ Public Module riga_nuova_Mono
     ' row, which adds an item again).
     Public Sub Annulla(ByVal griglia As DataGridView)
         Dim riga As Object = m_intatta
-        If riga Is Nothing OrElse griglia.IsCurrentCellInEditMode OrElse griglia.CurrentRow.DataBoundItem IsNot riga Then Exit Sub
+        If riga Is Nothing OrElse griglia.CurrentRow Is Nothing OrElse griglia.IsCurrentCellInEditMode OrElse griglia.CurrentRow.DataBoundItem IsNot riga Then Exit Sub
         m_intatta = Nothing
         Dim sopra As Integer = griglia.CurrentCellAddress.Y - 1
         griglia.CurrentCell = If(sopra >= 0, griglia.Rows(sopra).Cells(griglia.CurrentCellAddress.X), Nothing)

@@ -44,6 +44,7 @@ Public Class gestore_scalare_datagrid
         Else
             m_scalare_DataGrid = l_scalare_DataGrid
         End If
+        riga_nuova_Mono.Aggancia(m_scalare_DataGrid)
         m_trimestre = Nothing
         m_conto = Nothing
         m_scalare_DataGrid.Hide()

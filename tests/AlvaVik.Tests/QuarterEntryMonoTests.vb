@@ -227,6 +227,28 @@ Public Class QuarterEntryMonoTests
         End Using
     End Sub
 
+    ' Under Mono the balances grid added two items for its new row and, leaving the first without
+    ' a date, took it away with a message and threw; a balance typed is in the quarter after OK.
+    <Fact>
+    Public Sub OK_porta_nel_trimestre_il_saldo_digitato()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.tipo_inserimento_ComboBox.SelectedIndex = 1
+            GetType(Form_inser_trimestre).GetMethod("tipo_inserimento_ComboBox_SelectionChangeCommitted", PRIVATO).Invoke(f, New Object() {Nothing, EventArgs.Empty})
+            Dim g As DataGridView = f.scalare_DataGrid
+            Digita(g, 0, 0, "10/01/2003")
+            Digita(g, 0, 1, "1000")
+            f.Button_OK.PerformClick()
+            Assert.Empty(catcher.Texts)
+            Dim saldo As riga_scalare = conto.get_trimestre(2003, 1).lista_scalare.Single()
+            Assert.Equal(#1/10/2003#, saldo.valuta)
+            Assert.Equal(1000000000L, saldo.saldi)
+        End Using
+        ' The form's next new quarter would take the entry mode of this one.
+        GetType(Form_inser_trimestre).GetField("m_last_trimestre", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+    End Sub
+
     ' Under Mono Return moved the current cell down onto the new row; the project moves it to the
     ' next cell, as on .NET.
     <Fact>
