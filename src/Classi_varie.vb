@@ -339,6 +339,15 @@ Public Module riga_nuova_Mono
         AddHandler griglia.RowLeave, AddressOf Riga_lasciata
         AddHandler griglia.MouseDown, AddressOf Intestazione_di_riga
         AddHandler griglia.KeyDown, AddressOf Invio_della_griglia
+        AddHandler griglia.KeyDown, AddressOf Esc_della_griglia
+        AddHandler griglia.MouseDown, AddressOf Clic_della_griglia
+    End Sub
+
+    ' .NET's click gives the grid the keyboard; Mono's makes it its container's active control
+    ' but sends it the keyboard only while the window holds it (not after a file dialog, nor once
+    ' the tab page that held it is taken away).
+    Private Sub Clic_della_griglia(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If Not CType(sender, Control).ContainsFocus Then CType(sender, Control).Focus()
     End Sub
 
     ' Mono raises this only while it takes away its placeholder row to add the item: the row is
@@ -384,6 +393,23 @@ Public Module riga_nuova_Mono
         If corrente IsNot Nothing Then griglia.CurrentCell = corrente
     End Sub
 
+    ' .NET cancels a new row left untouched at an Escape out of edit mode, and when OK validates
+    ' the grid (.NET's PerformClick validates the active control); Mono does neither: the item is
+    ' dropped here, the current cell put first on the row above (Mono would move it onto the new
+    ' row, which adds an item again).
+    Public Sub Annulla(ByVal griglia As DataGridView)
+        Dim riga As Object = m_intatta
+        If riga Is Nothing OrElse griglia.CurrentRow Is Nothing OrElse griglia.IsCurrentCellInEditMode OrElse griglia.CurrentRow.DataBoundItem IsNot riga Then Exit Sub
+        m_intatta = Nothing
+        Dim sopra As Integer = griglia.CurrentCellAddress.Y - 1
+        griglia.CurrentCell = If(sopra >= 0, griglia.Rows(sopra).Cells(griglia.CurrentCellAddress.X), Nothing)
+        CType(griglia.DataSource, IList).Remove(riga)
+    End Sub
+
+    Private Sub Esc_della_griglia(ByVal sender As Object, ByVal e As KeyEventArgs)
+        If e.KeyCode = Keys.Escape AndAlso Not CType(sender, DataGridView).IsCurrentCellInEditMode Then Annulla(CType(sender, DataGridView))
+    End Sub
+
     ' On .NET the project's PreviewKeyDown and KeyDown move Return to the next cell, reset a cell on
     ' Delete and open a list on Down. Under DoEvents Mono raises no PreviewKeyDown, so both are
     ' raised again here; and Mono acts on the key after KeyDown even when a handler took it (moves
@@ -419,9 +445,10 @@ Public Module riga_nuova_Mono
     End Sub
 
     ' Mono's text box of a cell keeps the Tab, which .NET's hands to the grid: Mono moves to the
-    ' next cell only where its message loop pre-processes the key, not under DoEvents. Mono's text
-    ' cell edits in its own text box whatever EditType says, so MyTextBoxEditingControl never turns
-    ' Return into a Tab: here Return in a MyTextBoxCell moves on as a Tab does.
+    ' next cell only where its message loop pre-processes the key, not under DoEvents. It keeps
+    ' the Escape too (it wants every key but the arrows), which .NET's grid takes to cancel the edit.
+    ' Mono's text cell edits in its own text box whatever EditType says, so MyTextBoxEditingControl
+    ' never turns Return into a Tab: here Return in a MyTextBoxCell moves on as a Tab does.
     Private Sub Controllo_della_cella(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs)
         RemoveHandler e.Control.KeyDown, AddressOf Tab_della_cella
         AddHandler e.Control.KeyDown, AddressOf Tab_della_cella
@@ -430,7 +457,9 @@ Public Module riga_nuova_Mono
     Private Sub Tab_della_cella(ByVal sender As Object, ByVal e As KeyEventArgs)
         Dim griglia As DataGridView = CType(sender, IDataGridViewEditingControl).EditingControlDataGridView
         If e.KeyData = Keys.Return AndAlso TypeOf griglia.CurrentCell Is MyTextBoxCell Then e = New KeyEventArgs(Keys.Tab)
-        If e.KeyCode <> Keys.Tab Then Exit Sub
+        If e.KeyCode <> Keys.Tab AndAlso e.KeyCode <> Keys.Escape Then Exit Sub
         e.Handled = CBool(GetType(DataGridView).GetMethod("ProcessDataGridViewKey", PRIVATO).Invoke(griglia, New Object() {e}))
+        ' Mono's CancelEdit hides the text box and, unlike its EndEdit, gives the grid no keyboard.
+        If e.KeyCode = Keys.Escape Then griglia.Focus()
     End Sub
 End Module

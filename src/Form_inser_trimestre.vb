@@ -223,6 +223,7 @@ OK:
             For Each g As DataGridView In {movimenti_DataGrid, scalare_DataGrid, tassi_debito_DataGrid, tassi_credito_DataGrid, CMS_DataGrid, cartacee_DataGrid}
                 If Not g.EndEdit() Then Exit Sub
             Next
+            riga_nuova_Mono.Annulla(Me.movimenti_DataGrid)
         End If
 
         If Me.modified_controls() Then

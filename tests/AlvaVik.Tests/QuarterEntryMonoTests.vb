@@ -63,6 +63,30 @@ Public Class QuarterEntryMonoTests
         File.Delete(nome)
     End Sub
 
+    ' Under Mono a click on the grid, after the file dialog had left the keyboard nowhere, made a
+    ' cell current but did not give the grid the keyboard.
+    <Fact>
+    Public Sub Clic_dopo_Carica_movimenti_da_la_tastiera_alla_griglia()
+        Dim conto As New dati_conto()
+        Dim nome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".mvn")
+        File.WriteAllLines(nome, {"Data operazione" & vbTab & "Data valuta" & vbTab & "Dare" & vbTab & "Avere",
+                                  "10/01/2003" & vbTab & "10/01/2003" & vbTab & vbTab & "2.500,00"})
+        Using catcher As New MessageBoxCatcher() With {.FileName = nome}, principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.Carica_Button.PerformClick()
+            Dim g As DataGridView = f.movimenti_DataGrid
+            Dim r As Drawing.Rectangle = g.GetCellDisplayRectangle(3, 0, False)
+            Dim punto As New IntPtr((r.Y + r.Height \ 2) << 16 Or (r.X + r.Width \ 2))
+            For Each messaggio As Integer In {&H201, &H202}
+                GetType(Control).GetMethod("WndProc", PRIVATO).Invoke(g, New Object() {Message.Create(g.Handle, messaggio, New IntPtr(1), punto)})
+            Next
+            Assert.Equal(New Drawing.Point(3, 0), g.CurrentCellAddress)
+            Assert.True(g.ContainsFocus)
+            f.Close()
+        End Using
+        File.Delete(nome)
+    End Sub
+
     ' Under Mono the new row of a bound grid added two items, and a cell left in it cancelled the
     ' row: the item is at once an ordinary row, with the defaults of DefaultValuesNeeded.
     <Fact>
@@ -139,6 +163,100 @@ Public Class QuarterEntryMonoTests
             Assert.Equal(2, g.Rows.Count)
             f.Close()
         End Using
+    End Sub
+
+    ' Under Mono OK, which validates nothing there, kept the item of a new row entered and left
+    ' untouched as an empty movement; .NET cancels it.
+    <Fact>
+    Public Sub OK_non_porta_nel_trimestre_la_nuova_riga_intatta()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            Digita(g, 0, 4, "2500,00")
+            g.CurrentCell = g.Rows(1).Cells(5)
+            f.Button_OK.PerformClick()
+            Assert.Equal({2500000000L}, conto.get_trimestre(2003, 1).lista_movimenti.Select(Function(m) m.avere))
+        End Using
+    End Sub
+
+    ' Under Mono the window, activated again as a refused value's message closed, selected its
+    ' outer container: the grid was left, its cell validated again (a second message) and the
+    ' keyboard stayed on the container.
+    <Fact>
+    Public Sub Messaggio_di_valore_rifiutato_lascia_la_tastiera_nella_cella()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.Focus()
+            g.CurrentCell = g.Rows(0).Cells(1)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "15/05/2003"
+            Assert.False(g.EndEdit())
+            Dim attiva As Message = Message.Create(f.Handle, &H6, New IntPtr(1), IntPtr.Zero)
+            GetType(Form).GetMethod("WndProc", PRIVATO).Invoke(f, New Object() {attiva})
+            Assert.Equal({"Data operazione successiva alla fine del trimestre"}, catcher.Texts)
+            Assert.True(g.EditingControl.Focused)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Mono's text box of a cell kept the Escape; the grid cancels the edit and has the keyboard.
+    <Fact>
+    Public Sub Esc_nella_cella_annulla_il_testo_digitato()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            g.Focus()
+            g.CurrentCell = g.Rows(0).Cells(4)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "10"
+            GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g.EditingControl, New Object() {New KeyEventArgs(Keys.Escape)})
+            Assert.False(g.IsCurrentCellInEditMode)
+            Assert.True(g.Focused)
+            Assert.Equal(0L, CType(g.DataSource, IList)(0).avere)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Under Mono Escape out of edit mode left the new row's item; .NET cancels the new row.
+    <Fact>
+    Public Sub Esc_sulla_nuova_riga_intatta_la_annulla()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            Dim g As DataGridView = f.movimenti_DataGrid
+            Digita(g, 0, 4, "2500,00")
+            g.CurrentCell = g.Rows(1).Cells(1)
+            GetType(Control).GetMethod("OnKeyDown", PRIVATO).Invoke(g, New Object() {New KeyEventArgs(Keys.Escape)})
+            Assert.Equal(1, CType(g.DataSource, IList).Count)
+            Assert.Equal(2, g.Rows.Count)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Under Mono the balances grid added two items for its new row and, leaving the first without
+    ' a date, took it away with a message and threw; a balance typed is in the quarter after OK.
+    <Fact>
+    Public Sub OK_porta_nel_trimestre_il_saldo_digitato()
+        Dim conto As New dati_conto()
+        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
+            f.Show(principale)
+            f.tipo_inserimento_ComboBox.SelectedIndex = 1
+            GetType(Form_inser_trimestre).GetMethod("tipo_inserimento_ComboBox_SelectionChangeCommitted", PRIVATO).Invoke(f, New Object() {Nothing, EventArgs.Empty})
+            Dim g As DataGridView = f.scalare_DataGrid
+            Digita(g, 0, 0, "10/01/2003")
+            Digita(g, 0, 1, "1000")
+            f.Button_OK.PerformClick()
+            Assert.Empty(catcher.Texts)
+            Dim saldo As riga_scalare = conto.get_trimestre(2003, 1).lista_scalare.Single()
+            Assert.Equal(#1/10/2003#, saldo.valuta)
+            Assert.Equal(1000000000L, saldo.saldi)
+        End Using
+        ' The form's next new quarter would take the entry mode of this one.
+        GetType(Form_inser_trimestre).GetField("m_last_trimestre", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
     End Sub
 
     ' Under Mono Return moved the current cell down onto the new row; the project moves it to the
@@ -287,25 +405,6 @@ Public Class QuarterEntryMonoTests
             g.EditingControl.Text = "11"
             f.Button_OK.PerformClick()
             Assert.Equal(0.11, conto.get_trimestre(2003, 1).lista_tassi_debito.Single().parametro)
-        End Using
-    End Sub
-
-    ' Mono, active again once a message box was closed, raised Leave on the grid being edited,
-    ' which checked its refused cell a second time: the message came twice for one Tab.
-    <Fact>
-    Public Sub Finestra_di_nuovo_attiva_non_ricontrolla_la_cella()
-        Dim conto As New dati_conto()
-        Using catcher As New MessageBoxCatcher(), principale As Form_principale = QuarterFormTests.Finestra_principale(conto), f As New Form_inser_trimestre(conto, 2003, 1)
-            f.Show(principale)
-            Dim g As DataGridView = f.movimenti_DataGrid
-            g.CurrentCell = g.Rows(0).Cells(1)
-            g.BeginEdit(True)
-            g.EditingControl.Text = "15/05/2003"
-            GetType(Form).GetMethod("WndProc", PRIVATO).Invoke(f, New Object() {Message.Create(f.Handle, &H6, New IntPtr(1), IntPtr.Zero)})
-            Assert.Empty(catcher.Texts)
-            Assert.True(g.IsCurrentCellInEditMode)
-            g.CancelEdit()
-            f.Close()
         End Using
     End Sub
 End Class
