@@ -1416,6 +1416,9 @@ Public Class gestore_movimenti_datagrid
             ElseIf TypeOf e.Control Is DataGridViewComboBoxEditingControl Then
                 Dim ctl_myComboBox As DataGridViewComboBoxEditingControl = CType(e.Control, DataGridViewComboBoxEditingControl)
                 ctl_myComboBox.DropDownStyle = ComboBoxStyle.DropDown
+                ' Mono selects only an item equal to the cell's text ("0 - Generica ..." is none),
+                ' where .NET's box shows that text: under Mono the box is given it here.
+                If SU_MONO Then ctl_myComboBox.Text = CStr(Me.m_movimenti_DataGrid.CurrentCell.FormattedValue)
                 RemoveHandler ctl_myComboBox.PreviewKeyDown, AddressOf m_movimenti_DataGrid_PreviewKeyDown
                 AddHandler ctl_myComboBox.PreviewKeyDown, AddressOf m_movimenti_DataGrid_PreviewKeyDown
 

@@ -292,7 +292,7 @@ Public Class QuarterEntryMonoTests
         End Using
     End Sub
 
-    ' Under Mono Down on a description moved to the row below; the project opens its list.
+    ' Under Mono Down on a description moved to the row below; the project opens its list,
     <Fact>
     Public Sub Giu_sulla_descrizione_apre_la_lista()
         Dim conto As New dati_conto()
@@ -304,6 +304,8 @@ Public Class QuarterEntryMonoTests
             Tasto(g, Keys.Down)
             Assert.Equal(New Drawing.Point(5, 0), g.CurrentCellAddress)
             Assert.True(CType(g.EditingControl, ComboBox).DroppedDown)
+            ' and its box shows the cell's text, as on .NET (Mono's showed nothing)
+            Assert.Equal("0 - Generica (disp. valuta)", g.EditingControl.Text)
             f.Close()
         End Using
     End Sub
