@@ -198,6 +198,7 @@ Public Class QuarterEntryMonoTests
             GetType(Form).GetMethod("WndProc", PRIVATO).Invoke(f, New Object() {attiva})
             Assert.Equal({"Data operazione successiva alla fine del trimestre"}, catcher.Texts)
             Assert.True(g.EditingControl.Focused)
+            g.CancelEdit()
             f.Close()
         End Using
     End Sub
