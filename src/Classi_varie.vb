@@ -171,9 +171,7 @@ Public Class MyTextBoxCell
     Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
         If value IsNot Nothing AndAlso value Is m_testo Then
             m_testo = Nothing
-            Dim e As New DataGridViewCellParsingEventArgs(rowIndex, Me.ColumnIndex, value, Me.ValueType, Me.InheritedStyle)
-            GetType(DataGridView).GetMethod("OnCellParsing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Me.DataGridView, New Object() {e})
-            value = If(e.ParsingApplied, e.Value, MyBase.ParseFormattedValue(value, Me.InheritedStyle, Nothing, Nothing))
+            value = riga_nuova_Mono.Valore_analizzato(Me, rowIndex, value, Function(testo) MyBase.ParseFormattedValue(testo, Me.InheritedStyle, Nothing, Nothing))
         End If
         Return MyBase.SetValue(rowIndex, value)
     End Function
@@ -243,9 +241,7 @@ Public Class MyComboBoxCell
     Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
         If value IsNot Nothing AndAlso value Is m_testo Then
             m_testo = Nothing
-            Dim e As New DataGridViewCellParsingEventArgs(rowIndex, Me.ColumnIndex, value, Me.ValueType, Me.InheritedStyle)
-            GetType(DataGridView).GetMethod("OnCellParsing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Me.DataGridView, New Object() {e})
-            value = If(e.ParsingApplied, e.Value, MyBase.ParseFormattedValue(value, Me.InheritedStyle, Nothing, Nothing))
+            value = riga_nuova_Mono.Valore_analizzato(Me, rowIndex, value, Function(testo) MyBase.ParseFormattedValue(testo, Me.InheritedStyle, Nothing, Nothing))
         End If
         Return MyBase.SetValue(rowIndex, value)
     End Function
@@ -329,6 +325,14 @@ Public Module riga_nuova_Mono
     Private m_colonna As Integer = -1
     Private m_intatta As Object
     Private m_invio As Boolean
+
+    ' The typed text that MyTextBoxCell and MyComboBoxCell let go on under Mono, made a value when it
+    ' is stored: by CellParsing, which Mono never raises, or else by the cell's own conversion.
+    Public Function Valore_analizzato(ByVal cella As DataGridViewCell, ByVal rowIndex As Integer, ByVal testo As Object, ByVal converti As Func(Of Object, Object)) As Object
+        Dim e As New DataGridViewCellParsingEventArgs(rowIndex, cella.ColumnIndex, testo, cella.ValueType, cella.InheritedStyle)
+        GetType(DataGridView).GetMethod("OnCellParsing", PRIVATO).Invoke(cella.DataGridView, New Object() {e})
+        Return If(e.ParsingApplied, e.Value, converti(testo))
+    End Function
 
     Public Sub Aggancia(ByVal griglia As DataGridView)
         If Not SU_MONO Then Exit Sub

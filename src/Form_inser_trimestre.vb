@@ -446,8 +446,8 @@ OK:
     ' control that had it: under Mono that control is the one selected, then the container is put
     ' back as the window's active control.
     Protected Overrides Sub WndProc(ByRef m As Message)
-        Dim esterno As Control = Me.ActiveControl
-        If SU_MONO AndAlso m.Msg = &H6 AndAlso m.WParam <> IntPtr.Zero AndAlso TypeOf esterno Is ContainerControl Then
+        If SU_MONO AndAlso m.Msg = &H6 AndAlso m.WParam <> IntPtr.Zero AndAlso TypeOf Me.ActiveControl Is ContainerControl Then
+            Dim esterno As Control = Me.ActiveControl
             Dim attivo As Control = esterno
             While TypeOf attivo Is ContainerControl AndAlso CType(attivo, ContainerControl).ActiveControl IsNot Nothing
                 attivo = CType(attivo, ContainerControl).ActiveControl

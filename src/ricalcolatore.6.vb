@@ -946,7 +946,7 @@ Partial Public Class ricalcolatore
                         saldo_iniziale += movimento.avere - movimento.dare + movimento.rettifica_ricalcolo
                     ElseIf data_mov <= data_finale Then
                         l_sub_movimenti.Add(movimento)
-                    ElseIf data_mov > data_finale AndAlso (k < 0 OrElse (movimento.data >= dati_trimestre.data_inizio_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto) _
+                    ElseIf (k < 0 OrElse (movimento.data >= dati_trimestre.data_inizio_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto) _
                                                                         AndAlso movimento.data <= dati_trimestre.data_fine_solare(lista_trimestri(k).anno, lista_trimestri(k).quarto))) Then
                         'movimenti con data successiva alla fine (del trimestre)
                         postergati += movimento.avere - movimento.dare + movimento.rettifica_ricalcolo
