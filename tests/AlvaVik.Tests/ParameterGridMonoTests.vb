@@ -4,14 +4,18 @@
 ''' </summary>
 Public Class ParameterGridMonoTests
 
-    ' The account of RecalculationTests charges 10% (the bank) while the parameters hold 5%.
-    <Fact>
-    Public Sub Tassi_da_conto_con_cella_corrente_salvati_con_OK()
+    ' The account of RecalculationTests, with the tables and the BOT/legal rates on: the bank
+    ' charges 10% while the parameters hold 5%.
+    Private Shared Function Ricalcolatore(ByRef conto As dati_conto, ByRef calc As calcolatore_banca) As ricalcolatore
         UsuryTests.Prepara_tabelle()
         variabili_globali.TASSI_BOT_LEGALI_ABILITATI = True
-        Dim conto As dati_conto = Nothing
-        Dim calc As calcolatore_banca = Nothing
-        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, calc:=calc)
+        Return RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, calc:=calc)
+    End Function
+
+    <Fact>
+    Public Sub Tassi_da_conto_con_cella_corrente_salvati_con_OK()
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = Ricalcolatore(conto, calc)
         Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_ricalcolo(ric, calc, conto)
             f.Show(principale)
             f.TabControl.SelectedTab = f.costi_TabPage
@@ -26,11 +30,8 @@ Public Class ParameterGridMonoTests
     ' year after the last quarter (2022, 1.25%) inserted.
     <Fact>
     Public Sub Tassi_legali_importati_e_salvati_con_OK()
-        UsuryTests.Prepara_tabelle()
-        variabili_globali.TASSI_BOT_LEGALI_ABILITATI = True
-        Dim conto As dati_conto = Nothing
-        Dim calc As calcolatore_banca = Nothing
-        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, calc:=calc)
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = Ricalcolatore(conto, calc)
         Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_ricalcolo(ric, calc, conto)
             f.Show(principale)
             f.TabControl.SelectedTab = f.costi_TabPage
@@ -48,10 +49,8 @@ Public Class ParameterGridMonoTests
     <InlineData(1, "Data operazione successiva alla fine del trimestre")>
     <InlineData(2, "Data decorrenza successiva alla fine del trimestre")>
     Public Sub Data_digitata_nel_periodo_del_conto_accettata_dopo_rifiutata(griglia As Integer, messaggio As String)
-        UsuryTests.Prepara_tabelle()
-        Dim conto As dati_conto = Nothing
-        Dim calc As calcolatore_banca = Nothing
-        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, calc:=calc)
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = Ricalcolatore(conto, calc)
         Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_ricalcolo(ric, calc, conto)
             f.Show(principale)
             Dim g = {f.fidi_DataGrid, f.storni_DataGrid, f.tassi_debito_DataGrid}(griglia)
