@@ -345,6 +345,8 @@ Public Module riga_nuova_Mono
         AddHandler griglia.KeyDown, AddressOf Invio_della_griglia
         AddHandler griglia.KeyDown, AddressOf Esc_della_griglia
         AddHandler griglia.MouseDown, AddressOf Clic_della_griglia
+        AddHandler griglia.Leave, AddressOf Griglia_lasciata
+        AddHandler griglia.CellValidating, AddressOf Valore_rifiutato
     End Sub
 
     ' .NET's click gives the grid the keyboard; Mono's makes it its container's active control
@@ -408,6 +410,58 @@ Public Module riga_nuova_Mono
         Dim sopra As Integer = griglia.CurrentCellAddress.Y - 1
         griglia.CurrentCell = If(sopra >= 0, griglia.Rows(sopra).Cells(griglia.CurrentCellAddress.X), Nothing)
         CType(griglia.DataSource, IList).Remove(riga)
+    End Sub
+
+    ' A value refused keeps the keyboard in its cell on .NET. Mono, refusing it as the focus leaves
+    ' for a click elsewhere (OK), leaves the keyboard on a container: it is given back to the cell.
+    Private Sub Valore_rifiutato(ByVal sender As Object, ByVal e As DataGridViewCellValidatingEventArgs)
+        Dim griglia As DataGridView = CType(sender, DataGridView)
+        If e.Cancel Then griglia.BeginInvoke(New MethodInvoker(Sub() If griglia.EditingControl IsNot Nothing Then griglia.EditingControl.Focus()))
+    End Sub
+
+    ' .NET leaves a grid's untouched new row cancelled when the grid is left; Mono keeps its item.
+    Private Sub Griglia_lasciata(ByVal sender As Object, ByVal e As EventArgs)
+        Annulla(CType(sender, DataGridView))
+    End Sub
+
+    Private Function Griglie(ByVal c As Control) As IEnumerable(Of DataGridView)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) If(TypeOf x Is DataGridView, {CType(x, DataGridView)}, Griglie(x)))
+    End Function
+
+    ' On .NET OK validates the grid being edited, which commits its cell or, refused, keeps the
+    ' window open with the keyboard in the cell (Valore_rifiutato). Mono's PerformClick validates nothing:
+    ' here the grids of the window end their edit.
+    Public Function Fine_modifica(ByVal finestra As Form) As Boolean
+        Return Griglie(finestra).All(Function(g) g.EndEdit())
+    End Function
+
+    Public Delegate Sub Procedura_della_finestra(ByRef m As Message)
+
+    ' Mono, active again once a message box is closed, selects anew its active control, the outer
+    ' container, and raises Leave on the controls within it: a grid being edited checks its cell a
+    ' second time (the message comes twice) and loses the keyboard. .NET gives the focus back to the
+    ' control that had it: under Mono that control is the one selected, then the container is put
+    ' back as the window's active control.
+    ' The close box of a modal window validates nothing on .NET: the window closes through its own
+    ' FormClosing. Mono's grid, still editing a cell, throws when FormClosing empties its list: the
+    ' edit is cancelled first.
+    Public Sub Messaggio_della_finestra(ByVal finestra As Form, ByRef m As Message, ByVal base As Procedura_della_finestra)
+        If SU_MONO AndAlso m.Msg = &H10 Then
+            For Each g As DataGridView In Griglie(finestra) : g.CancelEdit() : Next
+        End If
+        If SU_MONO AndAlso m.Msg = &H6 AndAlso m.WParam <> IntPtr.Zero AndAlso TypeOf finestra.ActiveControl Is ContainerControl Then
+            Dim esterno As Control = finestra.ActiveControl
+            Dim attivo As Control = esterno
+            While TypeOf attivo Is ContainerControl AndAlso CType(attivo, ContainerControl).ActiveControl IsNot Nothing
+                attivo = CType(attivo, ContainerControl).ActiveControl
+            End While
+            Dim campo As Reflection.FieldInfo = GetType(ContainerControl).GetField("active_control", PRIVATO)
+            campo.SetValue(finestra, attivo)
+            base(m)
+            If campo.GetValue(finestra) Is attivo Then campo.SetValue(finestra, esterno)
+        Else
+            base(m)
+        End If
     End Sub
 
     Private Sub Esc_della_griglia(ByVal sender As Object, ByVal e As KeyEventArgs)

@@ -27,6 +27,11 @@ Partial Public Class Form_banca_usura
 
     End Sub
 
+    ' Mono: the activation and the close box, as riga_nuova_Mono.Messaggio_della_finestra says.
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        riga_nuova_Mono.Messaggio_della_finestra(Me, m, AddressOf MyBase.WndProc)
+    End Sub
+
 #End Region
 
 End Class

@@ -220,9 +220,7 @@ OK:
         ' On .NET OK validates the grid being edited, which commits its cell or, refused, keeps the
         ' window open. Mono's PerformClick validates nothing, so the grids end their edit here.
         If SU_MONO Then
-            For Each g As DataGridView In {movimenti_DataGrid, scalare_DataGrid, tassi_debito_DataGrid, tassi_credito_DataGrid, CMS_DataGrid, cartacee_DataGrid}
-                If Not g.EndEdit() Then Exit Sub
-            Next
+            If Not riga_nuova_Mono.Fine_modifica(Me) Then Exit Sub
             riga_nuova_Mono.Annulla(Me.movimenti_DataGrid)
         End If
 
@@ -440,25 +438,9 @@ OK:
 
     End Sub
 
-    ' Mono, active again once a message box is closed, selects anew its active control, the outer
-    ' container, and raises Leave on the controls within it: a grid being edited checks its cell a
-    ' second time (the message comes twice) and loses the keyboard. .NET gives the focus back to the
-    ' control that had it: under Mono that control is the one selected, then the container is put
-    ' back as the window's active control.
+    ' Mono: the activation and the close box, as riga_nuova_Mono.Messaggio_della_finestra says.
     Protected Overrides Sub WndProc(ByRef m As Message)
-        If SU_MONO AndAlso m.Msg = &H6 AndAlso m.WParam <> IntPtr.Zero AndAlso TypeOf Me.ActiveControl Is ContainerControl Then
-            Dim esterno As Control = Me.ActiveControl
-            Dim attivo As Control = esterno
-            While TypeOf attivo Is ContainerControl AndAlso CType(attivo, ContainerControl).ActiveControl IsNot Nothing
-                attivo = CType(attivo, ContainerControl).ActiveControl
-            End While
-            Dim campo As Reflection.FieldInfo = GetType(ContainerControl).GetField("active_control", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            campo.SetValue(Me, attivo)
-            MyBase.WndProc(m)
-            If campo.GetValue(Me) Is attivo Then campo.SetValue(Me, esterno)
-        Else
-            MyBase.WndProc(m)
-        End If
+        riga_nuova_Mono.Messaggio_della_finestra(Me, m, AddressOf MyBase.WndProc)
     End Sub
 
 End Class

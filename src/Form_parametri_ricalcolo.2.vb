@@ -159,6 +159,7 @@ Partial Public Class Form_parametri_ricalcolo
     End Sub
 
     Private Sub Button_OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_OK.Click
+        If SU_MONO AndAlso Not riga_nuova_Mono.Fine_modifica(Me) Then Exit Sub
         If modified_controls() Then
             ' SelectedIndex is -1 when no currency is selected, and CByte of -1, or of any value
             ' above 255, raises an OverflowException.
@@ -195,5 +196,10 @@ Partial Public Class Form_parametri_ricalcolo
         End If
 
     End Function
+
+    ' Mono: the activation and the close box, as riga_nuova_Mono.Messaggio_della_finestra says.
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        riga_nuova_Mono.Messaggio_della_finestra(Me, m, AddressOf MyBase.WndProc)
+    End Sub
 
 End Class

@@ -118,6 +118,7 @@ Partial Public Class gestore_usura_datagrid
         ' and its state untouched.
         If IsNothing(l_usura_DataGrid) Then Throw New System.MissingMemberException("gestore_usura_datagrid.New(): the DataGrid argument can't be Nothing.")
         m_usura_DataGrid = l_usura_DataGrid
+        riga_nuova_Mono.Aggancia(m_usura_DataGrid)
         '
         m_usura_DataGrid.Hide()
         ' The grid stays hidden while the columns are rebuilt and is shown again only afterwards,

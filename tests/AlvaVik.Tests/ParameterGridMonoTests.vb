@@ -1,3 +1,5 @@
+Imports System.Reflection
+
 ''' <summary>
 ''' The rate grids of the recalculation parameters window, used as the user does: the debit rates
 ''' imported, a cell of the grid made current, then OK.
@@ -10,6 +12,28 @@ Public Class ParameterGridMonoTests
         UsuryTests.Prepara_tabelle()
         variabili_globali.TASSI_BOT_LEGALI_ABILITATI = True
         Return RecalculationTests.Ricalcolatore(conto, 0.05, tipo_capitalizzazione.trimestrale, calc:=calc)
+    End Function
+
+    ' The grid's tab pages brought up, as the user clicks them.
+    Private Shared Function Mostra(g As DataGridView) As DataGridView
+        Dim c = g.Parent
+        While c IsNot Nothing
+            If TypeOf c Is TabPage Then CType(c.Parent, TabControl).SelectedTab = CType(c, TabPage)
+            c = c.Parent
+        End While
+        Return g
+    End Function
+
+    ' A date after the account's period typed into the new row of the credit lines.
+    Private Shared Function Data_rifiutata(f As Form_parametri_ricalcolo, catcher As MessageBoxCatcher) As DataGridView
+        Dim g = Mostra(f.fidi_DataGrid)
+        g.Focus()
+        g.CurrentCell = g.Rows(g.Rows.Count - 1).Cells(0)
+        g.BeginEdit(True)
+        g.EditingControl.Text = "01/07/2021"
+        Assert.False(g.EndEdit())
+        catcher.Texts.Clear()
+        Return g
     End Function
 
     <Fact>
@@ -53,12 +77,7 @@ Public Class ParameterGridMonoTests
         Dim ric = Ricalcolatore(conto, calc)
         Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_ricalcolo(ric, calc, conto)
             f.Show(principale)
-            Dim g = {f.fidi_DataGrid, f.storni_DataGrid, f.tassi_debito_DataGrid}(griglia)
-            Dim c = g.Parent
-            While c IsNot Nothing
-                If TypeOf c Is TabPage Then CType(c.Parent, TabControl).SelectedTab = CType(c, TabPage)
-                c = c.Parent
-            End While
+            Dim g = Mostra({f.fidi_DataGrid, f.storni_DataGrid, f.tassi_debito_DataGrid}(griglia))
             Dim riga = g.Rows.Count - 1
             g.CurrentCell = g.Rows(riga).Cells(0)
             g.BeginEdit(True)
@@ -72,6 +91,93 @@ Public Class ParameterGridMonoTests
             Assert.Contains(messaggio, catcher.Texts)
             g.CancelEdit()
             f.Close()
+        End Using
+    End Sub
+
+    ' Under Mono the new row of the credit lines, entered and left untouched for another grid,
+    ' kept its item: OK stored a credit line with no limit. .NET cancels it.
+    <Fact>
+    Public Sub Nuova_riga_dei_fidi_lasciata_intatta_non_salvata()
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = Ricalcolatore(conto, calc)
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_ricalcolo(ric, calc, conto)
+            f.Show(principale)
+            Dim g = Mostra(f.fidi_DataGrid)
+            g.Focus()
+            g.CurrentCell = g.Rows(0).Cells(0)
+            f.tassi_debito_DataGrid.Focus()
+            f.Button_OK.PerformClick()
+        End Using
+        Assert.Empty(ric.parametri.lista_fidi)
+    End Sub
+
+    ' A refused date: the press on OK checks it (one message) and the keyboard goes back to its
+    ' cell, which Mono left on a container; OK keeps the window open (under Mono it stored the
+    ' list being edited and threw); Escape, Escape cancel the value and the new row.
+    <Fact>
+    Public Sub OK_con_data_rifiutata_lascia_aperta_la_finestra()
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = Ricalcolatore(conto, calc)
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_ricalcolo(ric, calc, conto)
+            f.Show(principale)
+            Dim g = Data_rifiutata(f, catcher)
+            f.Button_OK.Focus()
+            Application.DoEvents()
+            Assert.True(g.EditingControl.Focused)
+            f.Button_OK.PerformClick()
+            Application.DoEvents()
+            Assert.Equal({"Data decorrenza successiva alla fine del trimestre"}, catcher.Texts.Distinct())
+            Assert.True(f.Visible)
+            Assert.True(g.EditingControl.Focused)
+            For Each c As Control In {g.EditingControl, g}
+                GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {New KeyEventArgs(Keys.Escape)})
+            Next
+            f.Button_OK.PerformClick()
+            Assert.False(f.Visible)
+        End Using
+        Assert.Empty(ric.parametri.lista_fidi)
+    End Sub
+
+    ' The close box with a refused date: the window closes through its FormClosing, with its
+    ' message; under Mono emptying the list being edited threw and took the program down.
+    <Fact>
+    Public Sub Chiusura_con_data_rifiutata_chiude_la_finestra()
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = Ricalcolatore(conto, calc)
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_ricalcolo(ric, calc, conto)
+            f.Show(principale)
+            Data_rifiutata(f, catcher)
+            GetType(Form).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {Message.Create(f.Handle, &H10, IntPtr.Zero, IntPtr.Zero)})
+            Assert.Equal({"Le ultime modifche inserite sono andate perse."}, catcher.Texts)
+            Assert.True(f.IsDisposed OrElse Not f.Visible)
+        End Using
+        Assert.Empty(ric.parametri.lista_fidi)
+    End Sub
+
+    ' Under Mono a refused amount of the usury window, its message closed, was checked again
+    ' without end; Escape in its cell did nothing. One message, then Escape gives back the fees.
+    <Fact>
+    Public Sub Spese_rifiutate_un_messaggio_poi_Esc_le_ripristina()
+        UsuryTests.Prepara_tabelle()
+        Dim conto As dati_conto = Nothing, calc As calcolatore_banca = Nothing
+        Dim ric = RecalculationTests.Ricalcolatore(conto, 0.3, tipo_capitalizzazione.trimestrale, calc:=calc, tasso_banca:=0.3)
+        Using catcher As New MessageBoxCatcher(), principale As New Form_principale(),
+              f As New Form_banca_usura(conto, ric, calc, True, False)
+            f.Show(principale)
+            Dim g = f.usura1int_DataGrid
+            g.Focus()
+            g.CurrentCell = g.Rows(0).Cells("Spese")
+            Dim spese = g.CurrentCell.Value
+            g.BeginEdit(True)
+            g.EditingControl.Text = "abc"
+            Assert.False(g.EndEdit())
+            GetType(Form).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {Message.Create(f.Handle, &H6, New IntPtr(1), IntPtr.Zero)})
+            Application.DoEvents()
+            Assert.Equal({"Valore in Euro non corretto"}, catcher.Texts)
+            Assert.True(g.EditingControl.Focused)
+            GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g.EditingControl, New Object() {New KeyEventArgs(Keys.Escape)})
+            Assert.False(g.IsCurrentCellInEditMode)
+            Assert.Equal(spese, g.CurrentCell.Value)
         End Using
     End Sub
 
