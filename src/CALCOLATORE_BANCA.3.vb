@@ -318,9 +318,9 @@ Partial Public Class calcolatore_banca
                 t -= 1
             End While
             ' A copy of the tassi block is needed when the fido starts on a date no tassi row has:
-            ' between two tassi dates, or after the last one for the first fido only. With t = -1
+            ' between two tassi dates, or after the last one for the latest fido only. With t = -1
             ' nothing is copied.
-            If (((t + 1 > lista_tassi.Count - 1) And (n = 0))) _
+            If (((t + 1 > lista_tassi.Count - 1) And (n = lista_fidi.Count - 1))) _
                     OrElse _
                     ((t + 1 <= lista_tassi.Count - 1) AndAlso (lista_tassi(t + 1).decorrenza <> lista_fidi.Item(n).decorrenza)) Then
 
