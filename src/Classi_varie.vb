@@ -92,7 +92,7 @@ Public Class MyBindingList(Of T)
                 retValue = DirectCast(xValue, IComparable).CompareTo(yValue)
             ElseIf TypeOf yValue Is IComparable Then
                 retValue = -DirectCast(yValue, IComparable).CompareTo(xValue)
-            ElseIf xValue.Equals(yValue) Then
+            ElseIf Object.Equals(xValue, yValue) Then
                 retValue = 0
             Else
                 retValue = xValue.ToString().CompareTo(yValue.ToString())
