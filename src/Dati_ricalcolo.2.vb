@@ -643,8 +643,8 @@ Partial Public Class dati_ricalcolo
 		End If
 		If l_tipo_competenza = tipo_competenza.tasso_credito Or l_tipo_competenza = -1 Then
 			'pulisci eventuali bindinglist
-			FlushCostiBindingLists(l_tipo_competenza)
-			Flush_liste_costi(l_tipo_competenza)
+			FlushCostiBindingLists(tipo_competenza.tasso_credito)
+			Flush_liste_costi(tipo_competenza.tasso_credito)
 
 
 			If Not IsNothing(Me.m_conto) Then
@@ -662,8 +662,8 @@ Partial Public Class dati_ricalcolo
 		End If
 		If l_tipo_competenza = tipo_competenza.CMS Or l_tipo_competenza = -1 Then
 			'pulisci eventuali bindinglist
-			FlushCostiBindingLists(l_tipo_competenza)
-			Flush_liste_costi(l_tipo_competenza)
+			FlushCostiBindingLists(tipo_competenza.CMS)
+			Flush_liste_costi(tipo_competenza.CMS)
 
 
 			If Not IsNothing(Me.m_conto) Then
@@ -1652,6 +1652,7 @@ Partial Public Class dati_ricalcolo
 				End If
 			End If
 			' inserisci debiti
+			j = 4
 			If Not IsNothing(lista_periodi_Debitori) AndAlso ldbb < lista_periodi_Debitori.Count Then
 				p1 = True
 				j = j + 2
@@ -1676,6 +1677,7 @@ Partial Public Class dati_ricalcolo
 				End If
 			End If
 			' inserisci CMS
+			j = 8
 			If Not IsNothing(lista_periodi_CMS) AndAlso lcms < lista_periodi_CMS.Count Then
 				p1 = True
 				j = j + 2
@@ -1696,6 +1698,7 @@ Partial Public Class dati_ricalcolo
 				End If
 			End If
 			' inserisci spese
+			j = 12
 			If Not IsNothing(lista_periodi_Spese) AndAlso lspe < lista_periodi_Spese.Count Then
 				p1 = True
 				j = j + 2
