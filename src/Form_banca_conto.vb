@@ -77,6 +77,7 @@ Public Class Form_banca_conto
         ' se non è stato calcolato si esce
         If Not (m_calcolatore_banca.IsCalcolato) Then
             Me.Close()
+            Exit Sub
         End If
 
         ' intestazione
