@@ -233,9 +233,9 @@ OK:
             End If
         End If
 
-        ' The name is compared trimmed and case-insensitively. A change only in letter case is
-        ' still stored on the next line, but it does not mark the project unsaved.
-        If String.Compare(Me.m_conto.nome, Trim(Me.NomeConto_TextBox.Text), True) <> 0 Then
+        ' The name is compared trimmed and case-sensitively, so a change only in letter case
+        ' also marks the project unsaved.
+        If String.Compare(Me.m_conto.nome, Trim(Me.NomeConto_TextBox.Text), False) <> 0 Then
             Form_principale.FILE_SAVED = False
         End If
         Me.m_conto.nome = Trim(Me.NomeConto_TextBox.Text)
