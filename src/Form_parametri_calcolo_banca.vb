@@ -75,6 +75,7 @@ Public Class Form_parametri_calcolo_banca
             stesso_giorno_RadioButton.Checked = False
             giorno_dopo_RadioButton.Checked = True
         End If
+        m_modified_controls = False
     End Sub
 
     Private Function committ_data() As Boolean
