@@ -74,8 +74,8 @@ Partial Public Class Form_parametri_ricalcolo
         soglia_spese_DateTimePicker.MinDate = New Date(1900, 1, 1)
         soglia_debitori_DateTimePicker.MaxDate = New Date(2100, 12, 31)
         soglia_creditori_DateTimePicker.MaxDate = New Date(2100, 12, 31)
-        soglia_CMS_DateTimePicker.MaxDate = New Date(2100, 12, 13)
-        soglia_spese_DateTimePicker.MaxDate = New Date(2100, 12, 13)
+        soglia_CMS_DateTimePicker.MaxDate = New Date(2100, 12, 31)
+        soglia_spese_DateTimePicker.MaxDate = New Date(2100, 12, 31)
         data_prescrizione_Date_TimePicker.MinDate = New Date(1900, 1, 1)
         data_prescrizione_Date_TimePicker.MaxDate = New Date(2100, 12, 31)
 
