@@ -77,6 +77,7 @@ Partial Public Class Form_principale
             If m_instance_always_running Then
                 MsgBox("Un'istanza del software è già in esecuzione.", MsgBoxStyle.Information, MSG0x0000)
                 Application.Exit()
+                Exit Sub
             End If
             REGERROR = Registry.OnExec(True, m_TIPO_LICENZA, INNER_CODICE, INNER_MESSAGE)
             ' AndAlso short-circuits, so the usury tables are loaded only when the registry check
