@@ -76,10 +76,6 @@ Partial Public Class Form_principale
         End If
 
 
-        ' The current project is cleared before a file is chosen, so it stays cleared if the
-        ' dialog is then cancelled.
-        inner_reset()
-
         OpenFileDialog.Filter = "Dati progetto (*.prj)|*.prj|" + "File di testo (*.txt)|*.txt|" + "Sequenza movimenti (*.mvn)|*.mvn|" + "Sequenza movimenti (*.txt)|*.txt|" + "Sequenza competenze (*.cmp)|*.cmp|" + "Sequenza competenze (*.txt)|*.txt|" + "Tutti i file (*.*)|*.*"
         OpenFileDialog.FilterIndex = 1
         OpenFileDialog.RestoreDirectory = True
@@ -119,6 +115,9 @@ Partial Public Class Form_principale
             ' DialogResult.OK and MsgBoxResult.Ok share the value 1, so this test matches a
             ' confirmed dialog.
             If result = MsgBoxResult.Ok Then
+
+                ' The current project is cleared only once a file has been chosen.
+                inner_reset()
 
                 Abilita_cursore_attesa()
 
@@ -266,7 +265,11 @@ Partial Public Class Form_principale
 
                                     ' ret_val now reflects the second sequence, so the final
                                     ' success message depends on it.
-                                    ret_val = m_conto_banca.Load_sequenza_competenze(istream_cmp, is_cmp_file, False, ostream_error_log)
+                                    Try
+                                        ret_val = m_conto_banca.Load_sequenza_competenze(istream_cmp, is_cmp_file, False, ostream_error_log)
+                                    Finally
+                                        istream_cmp.Close()
+                                    End Try
 
                                     Ripristina_cursore()
 
@@ -317,7 +320,11 @@ Partial Public Class Form_principale
                                             is_mvn_seq_file = False
                                         End If
 
-                                        ret_val = m_conto_banca.Load_sequenza_movimenti(istream_mvn, is_mvn_seq_file, False, ostream_error_log)
+                                        Try
+                                            ret_val = m_conto_banca.Load_sequenza_movimenti(istream_mvn, is_mvn_seq_file, False, ostream_error_log)
+                                        Finally
+                                            istream_mvn.Close()
+                                        End Try
                                         competenze_caricate = ret_val
 
                                         Ripristina_cursore()
@@ -534,7 +541,8 @@ Partial Public Class Form_principale
 
 
     ''' <summary>
-    ''' Returns False only when the user cancels; True lets the caller exit.
+    ''' Returns False when the user cancels, or answers Yes and the save does not complete; True
+    ''' lets the caller exit.
     ''' </summary>
     Private Function inner_exit() As Boolean
 
@@ -550,10 +558,13 @@ Partial Public Class Form_principale
                     If msg_res = MsgBoxResult.Cancel Then
                         Return False
                     Else
-                        ' inner_save returns nothing, so after Yes the exit proceeds whether or
-                        ' not the save completed.
+                        ' inner_save returns nothing, so after Yes FILE_SAVED tells whether the
+                        ' save completed; if not, the exit is interrupted.
                         If msg_res = MsgBoxResult.Yes Then
                             inner_save()
+                            If Not FILE_SAVED Then
+                                Return False
+                            End If
                         End If
                     End If
                 End If
