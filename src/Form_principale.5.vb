@@ -293,6 +293,7 @@ Partial Public Class Form_principale
         Dim form_parametri As Form_parametri_ricalcolo = New Form_parametri_ricalcolo(m_ricalcolatore, m_calcolatore_banca, m_conto_banca)
         ' This dialog is modal, so the main window waits until it is closed.
         form_parametri.ShowDialog(Me)
+        form_parametri.Dispose()
         form_parametri = Nothing
     End Sub
     Private Sub visualizzazione_ricalcolo_trimestre_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles visualizzazione_ricalcolo_trimestre_Button.Click
