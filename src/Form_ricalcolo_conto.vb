@@ -43,6 +43,7 @@ Public Class Form_ricalcolo_conto
         ' the form loads.
         If Not m_ricalcolatore.IsCalcolato Then
             Me.Close()
+            Exit Sub
         End If
 
         'stampigliamo il nuovo nome della form con eventuale *
