@@ -96,9 +96,9 @@ Public Class Form_ricalcolo_trimestre
         ElseIf TabControl.TabPages.IndexOf(tab_competenze) >= 0 Then
             Me.TabControl.SelectedTab = tab_competenze
         End If
-        ' Removed only after aggiorna_trimestre has filled the capitalisation grid. No code in
-        ' this form inserts tab_capital again, so later reloads leave it out of the control.
-        TabControl.TabPages.Remove(tab_capital)
+        ' Removed only after aggiorna_trimestre has filled the capitalisation grid, and kept for a
+        ' quarter with no entered data, where it is the page shown.
+        If Not IsNothing(m_trimestre) Then TabControl.TabPages.Remove(tab_capital)
         funzioni_generali.RefreshDatagrids(Me, True)
         ' Focus goes to dummy_Button, which the designer sets as AcceptButton, instead of a
         ' spinner or a grid.
@@ -453,8 +453,8 @@ Public Class Form_ricalcolo_trimestre
                 End If
                 Label_inserimento.Text = "N/D"
                 Me.Label_aliquota.Text = FormatNumber(m_conto.get_aliquota_fiscale_trimestre(m_anno, m_quarto) * 100.0, 3, TriState.True, TriState.False, TriState.True)
-                ' Every page except tab_capital is removed; this method never adds or removes
-                ' tab_capital itself.
+                ' Every page except tab_capital is removed; tab_capital is added again if absent and
+                ' selected.
                 If TabControl.TabPages.IndexOf(tab_creditori) >= 0 Then TabControl.TabPages.Remove(tab_creditori)
                 If TabControl.TabPages.IndexOf(tab_debitori) >= 0 Then TabControl.TabPages.Remove(tab_debitori)
                 If TabControl.TabPages.IndexOf(tab_CMS) >= 0 Then TabControl.TabPages.Remove(tab_CMS)
@@ -464,6 +464,8 @@ Public Class Form_ricalcolo_trimestre
                 If TabControl.TabPages.IndexOf(tab_scalare) >= 0 Then TabControl.TabPages.Remove(tab_scalare)
                 If TabControl.TabPages.IndexOf(tab_disponibile) >= 0 Then TabControl.TabPages.Remove(tab_disponibile)
                 If TabControl.TabPages.IndexOf(tab_rimesse) >= 0 Then TabControl.TabPages.Remove(tab_rimesse)
+                If TabControl.TabPages.IndexOf(tab_capital) < 0 Then TabControl.TabPages.Add(tab_capital)
+                TabControl.SelectedTab = tab_capital
                 ' Records what stays selected after the removals; when that is Nothing, the next
                 ' rebuild selects the first page.
                 old_tab_page = TabControl.SelectedTab
@@ -511,7 +513,8 @@ Public Class Form_ricalcolo_trimestre
                     Me.inconsistenteLabel.Hide()
                     ' The inserts run in ascending index order. Each index is valid only because
                     ' the pages before it are already present, and this keeps the tabs in a fixed
-                    ' sequence.
+                    ' sequence. tab_capital is shown only for a quarter with no entered data.
+                    If TabControl.TabPages.IndexOf(tab_capital) >= 0 Then TabControl.TabPages.Remove(tab_capital)
                     If TabControl.TabPages.IndexOf(tab_creditori) < 0 Then TabControl.TabPages.Insert(0, tab_creditori)
                     If TabControl.TabPages.IndexOf(tab_debitori) < 0 Then TabControl.TabPages.Insert(1, tab_debitori)
                     If TabControl.TabPages.IndexOf(tab_CMS) < 0 Then TabControl.TabPages.Insert(2, tab_CMS)
