@@ -230,8 +230,9 @@ Partial Public Class Form_visual_trimestre
 
             Call funzioni_generali.PrintDataGrid(scalare_DataGrid, "Riepilogo inserimento dati", "Conto scalare trimestrale", m_conto, True)
 
-            ' The residual grid is printed as a second page only when it has rows.
-            If residui_DataGrid.Rows.Count > 0 Then
+            ' The residual grid is printed as a second page only when the current quarter has
+            ' residual rows.
+            If Not main_scalare_SplitContainer.Panel1Collapsed AndAlso residui_DataGrid.Rows.Count > 0 Then
                 Call funzioni_generali.PrintDataGrid(residui_DataGrid, "Riepilogo inserimento dati", "Conto scalare trimestrale (ripresa saldi antergati)", m_conto, False)
             End If
 
