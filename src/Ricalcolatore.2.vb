@@ -135,7 +135,7 @@ Partial Public Class ricalcolatore
                 End If
 
                 ' Scorre i periodi all'indietro fino a che la data delle rata è inferiore alla data iniziale di uno dei periodi.
-                While DateTime.Compare(d_ini_min, dati_trimestre.data_inizio_contabile(lista_periodi_corrente(index_per_temp).anno_iniziale, lista_periodi_corrente(index_per_temp).quarto_iniziale)) < 0
+                While index_per_temp > 0 AndAlso DateTime.Compare(d_ini_min, dati_trimestre.data_inizio_contabile(lista_periodi_corrente(index_per_temp).anno_iniziale, lista_periodi_corrente(index_per_temp).quarto_iniziale)) < 0
                     index_per_temp -= 1
                 End While
                 l_sub_movimenti_trimestre.Clear()
