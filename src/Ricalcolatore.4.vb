@@ -76,6 +76,9 @@ Partial Public Class ricalcolatore : Implements IDisposable
 #End Region
 #Region "Routine di popolamento di un datagrid"
     ' Variabili globali per le routine comuni di popolamento
+    ' Font grassetto riutilizzato tra gli aggiornamenti e font della griglia da cui deriva
+    Private m_boldFont As Font
+    Private m_boldFont_base As Font
 
 
 #Region "Pulisci_Griglia"
@@ -172,7 +175,11 @@ Partial Public Class ricalcolatore : Implements IDisposable
         Dim boldStyle As New DataGridViewCellStyle
 
         ' Set details of style.
-        boldStyle.Font = New Font(m_DataGrid.Font, FontStyle.Bold)
+        If m_boldFont Is Nothing OrElse Not m_boldFont_base Is m_DataGrid.Font Then
+            m_boldFont_base = m_DataGrid.Font
+            m_boldFont = New Font(m_DataGrid.Font, FontStyle.Bold)
+        End If
+        boldStyle.Font = m_boldFont
 
         ' Clear the DataGrid.
         Pulisci_Griglia(l_DataGrid)
