@@ -497,7 +497,7 @@ Partial Public Class calcolatore_banca
             'Scrive la riga di intestazione con i nomi delle colonne
             Dim riga As String = ""
             For Each col As DataGridViewColumn In l_DataGrid.Columns
-                riga += col.HeaderCell.Value.ToString & vbTab
+                riga += If(col.HeaderCell.Value, "").ToString & vbTab
             Next col
             ' Header texts may contain line breaks, which become spaces so each grid row stays on
             ' one line of the file. Every line ends with a trailing tab.
