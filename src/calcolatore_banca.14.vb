@@ -128,7 +128,7 @@ Partial Public Class calcolatore_banca
                 Case Else
                     Exit Sub
             End Select
-        Catch ex As FormatException
+        Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
             ' On a bad value the grid shows it with its default formatting.
             e.FormattingApplied = False
         End Try
