@@ -120,9 +120,9 @@ Partial Public Class calcolatore_banca
         'index_periodo rappresenta l'indice da cui cominciare a ricercare alla prossima chiamata
         index_periodo_iniziale = index_periodo
         Do While (trimestre_corrente.anno > lista_periodi_corrente(index_periodo).anno_finale) OrElse ((trimestre_corrente.anno = lista_periodi_corrente(index_periodo).anno_finale) And (trimestre_corrente.quarto > lista_periodi_corrente(index_periodo).quarto_finale))
-            ' index_periodo_iniziale does not change inside the loop. Starting from 0, every
-            ' skipped period gets 0, not only the first.
-            If index_periodo_iniziale = 0 Then
+            ' Only the first period of the list gets 0; every later skipped period starts
+            ' from the balance carried from the one before.
+            If index_periodo = 0 Then
                 lista_periodi_corrente(index_periodo).saldo_scalare_finale = 0
             Else
                 ' Otherwise a period starts from the previous period's final balance, set on
