@@ -670,7 +670,7 @@ Partial Public Class calcolatore_banca
 
         ' elimina tutte le ultime righe vuote in fondo
         For i = m_DataGrid.Rows.Count - 1 To 0 Step -1
-            If Not String.IsNullOrEmpty(m_DataGrid.Rows(i).Cells(2).FormattedValue.ToString) Then Exit For
+            If Not String.IsNullOrEmpty(m_DataGrid.Rows(i).Cells(2).FormattedValue.ToString) OrElse Not String.IsNullOrEmpty(m_DataGrid.Rows(i).Cells(9).FormattedValue.ToString) Then Exit For
             m_DataGrid.Rows.RemoveAt(i)
         Next
 
