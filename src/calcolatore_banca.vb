@@ -545,7 +545,7 @@ Partial Public Class calcolatore_banca
       lista_movimenti_periodo_precedente.Sort(AddressOf comparatore.ComparaMovimentiByDataValuta)
 
       ' torna indietro finché la valuta minima precede l'inizio del periodo
-      While (Date.Compare(lista_movimenti_periodo_precedente.Item(0).valuta, _
+      While (index_trimestre_prec_inizio > 0 AndAlso Date.Compare(lista_movimenti_periodo_precedente.Item(0).valuta, _
       dati_trimestre.data_inizio_contabile(lista_periodi_corrente(index_trimestre_prec_inizio).anno_iniziale, _
                                    lista_periodi_corrente(index_trimestre_prec_inizio).quarto_iniziale)) < 0)
         'decrementa l'indice del periodo precedente
