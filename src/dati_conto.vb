@@ -1570,10 +1570,10 @@ Partial Public Class dati_conto
                                                                      ptr_trimestre2, ValueWriter)
                     End If
                     ' Exactly one of debitori or CMS unmatched is an error. When both are
-                    ' unmatched, the same valuta and a non-zero sum allow one more search on their
-                    ' sum, and only its failure is logged. If their dates differ or the sum is
-                    ' zero, or the summed search succeeds, the code goes on to the spese without
-                    ' an error.
+                    ' unmatched with different dates, that is an error too. With the same valuta
+                    ' and a non-zero sum one more search runs on their sum, and only its failure
+                    ' is logged. With the same valuta, a zero sum or a summed search that succeeds
+                    ' goes on to the spese without an error.
                     If debitori_associati = False And CMS_associate Then
                         last_message = "ERRORE nel trimestre " & ptr_trimestre1.quarto.ToString & ", anno " & ptr_trimestre1.anno.ToString & ": " &
                                    "impossibile identificare un movimento compatibile con gli interessi debitori"
@@ -1604,14 +1604,14 @@ Partial Public Class dati_conto
                             ValueWriter.WriteLine(last_message)
                         End If
                         flag_error = 1
-                    ElseIf debitori_associati = False And CMS_associate = False And debitori_data = CMS_data And
-                        debitori_competenza + CMS_competenza <> 0 AndAlso
+                    ElseIf debitori_associati = False And CMS_associate = False AndAlso
+                        (debitori_data <> CMS_data OrElse (debitori_competenza + CMS_competenza <> 0 AndAlso
                         Associa_movimento_per_descrizione(debitori_data, debitori_competenza + CMS_competenza,
                                                           0, tipo_ricerca.debito_no_spese, ptr_trimestre1, data_operazione,
                                                           ptr_trimestre2, ValueWriter) = False AndAlso
                         Associa_movimento_per_valore(debitori_data, debitori_competenza + CMS_competenza,
                                                      0, tipo_ricerca.debito_no_spese, ptr_trimestre1, data_operazione,
-                                                     ptr_trimestre2, ValueWriter) = False Then
+                                                     ptr_trimestre2, ValueWriter) = False)) Then
                         last_message = "ERRORE nel trimestre " & ptr_trimestre1.quarto.ToString & ", anno " & ptr_trimestre1.anno.ToString & ": " &
                           "impossibile identificare un movimento compatibile con CMS e interessi debitori, né singolarmente " &
                           "né tra essi sommati"
@@ -1706,7 +1706,7 @@ prossimo_trimestre:
             If l_silent_mode = False Then
                 If MsgBox("L'associazione delle competenze cartacee ai movimenti del conto non è andata a buon fine." &
                           vbCr & vbLf & vbCr & vbLf & "Vuoi controllare ora il file " & file_name,
-                          MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question,
+                          MsgBoxStyle.YesNo Or MsgBoxStyle.Critical,
                           MSG0x0000) = MsgBoxResult.Yes Then
                     Visualizza_file(file_name, True)
                 End If
@@ -2179,6 +2179,7 @@ prossimo_trimestre:
                     loc_trim.Dispose()
                 End If
             Next
+            Array.Clear(m_lista_trimestri, 0, m_lista_trimestri.Length)
             'Flush delle liste dei binding sources'
             Me.FlushScalareBindingList()
             Me.FlushMovimentiBindingList()
@@ -2473,6 +2474,7 @@ non_multiline_nota_conto:
                         loc_trimestre.Dispose()
                     End If
                 Next
+                Array.Clear(m_lista_trimestri, 0, m_lista_trimestri.Length)
             End If
             'Flush delle liste dei binding sources'
             Me.FlushScalareBindingList()
@@ -2487,9 +2489,9 @@ non_multiline_nota_conto:
             Do
                 auxline = FileReader.ReadLine
                 readed_lines += 1
-                ' An empty line compares equal to Nothing and ends the read as end of file would.
-                ' The check below only skips lines made of tabs.
-                If auxline = Nothing Then
+                ' Only end of file ends the read. The check below skips empty lines and lines
+                ' made of tabs.
+                If auxline Is Nothing Then
                     'fine del file'
                     Exit Do
                 End If
@@ -2595,6 +2597,7 @@ non_multiline_nota_conto:
                         loc_trimestre.Dispose()
                     End If
                 Next
+                Array.Clear(m_lista_trimestri, 0, m_lista_trimestri.Length)
             End If
             'Flush delle liste dei binding sources'
             Me.FlushScalareBindingList()
@@ -2633,18 +2636,18 @@ non_multiline_nota_conto:
                 Do
                     auxline = FileReader.ReadLine
                     readed_lines += 1
-                    ' The search for the begin tag also ends on an empty line or at end of file.
+                    ' The search for the begin tag also ends at end of file.
                     ' Reading of the section then starts right after it.
-                    If auxline = Nothing OrElse String.Compare(auxline.Trim, begin_message, True) = 0 Then Exit Do
+                    If auxline Is Nothing OrElse String.Compare(auxline.Trim, begin_message, True) = 0 Then Exit Do
                 Loop
                 iter_no_while = 0
                 Do
                     auxline = FileReader.ReadLine
                     readed_lines += 1
                     iter_no_while += 1
-                    ' An empty line ends the section, as end of file would. Lines made of tabs are
+                    ' End of file ends the section. Empty lines and lines made of tabs are
                     ' skipped.
-                    If auxline = Nothing OrElse String.Compare(auxline.Trim, end_message, True) = 0 Then
+                    If auxline Is Nothing OrElse String.Compare(auxline.Trim, end_message, True) = 0 Then
                         Exit Do
                     End If
                     If String.IsNullOrEmpty(auxline.Trim(ControlChars.Tab)) Then
