@@ -2185,7 +2185,7 @@ Partial Public Class dati_trimestre
     End If
 
     ' The note is written only when a closing string is given.
-    If Not String.IsNullOrEmpty(l_stringa_chiusura) Then p_lista_scalare(p_lista_scalare.Count - 1).SetEditableNotaOnly(l_stringa_chiusura)
+    If Not String.IsNullOrEmpty(l_stringa_chiusura) AndAlso Not IsNothing(p_lista_scalare) AndAlso p_lista_scalare.Count > 0 Then p_lista_scalare(p_lista_scalare.Count - 1).SetEditableNotaOnly(l_stringa_chiusura)
 
   End Sub
   ''' <summary>
@@ -2278,6 +2278,7 @@ Partial Public Class dati_trimestre
 
       '----- MODIFICA SALDO INIZIALE DELLA CONTABILITA' A SCALARE -----
       Riga_movimenti.Converti_Lira2Euro(m_saldo_iniziale_movimenti)
+      Riga_movimenti.Converti_Lira2Euro(m_saldo_finale_movimenti)
 
       '----- MODIFICA DATI DELLA CONTABILITA' A SCALARE -----
       riga_movimenti.Converti_Lira2Euro(m_spese_no_ricalcolo)
@@ -2333,6 +2334,7 @@ Partial Public Class dati_trimestre
 
       '----- MODIFICA SALDO INIZIALE DELLA CONTABILITA' A SCALARE -----
       Riga_movimenti.Converti_Euro2Lira(m_saldo_iniziale_movimenti)
+      Riga_movimenti.Converti_Euro2Lira(m_saldo_finale_movimenti)
 
       '----- MODIFICA DATI DELLA CONTABILITA' A SCALARE -----
       riga_movimenti.Converti_Euro2Lira(m_spese_no_ricalcolo)
