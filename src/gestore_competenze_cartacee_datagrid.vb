@@ -891,7 +891,7 @@ L1:
                 ' fails.
                 line = logFile.ReadLine()
                 righe_lette += 1
-            Loop Until line = Nothing OrElse String.Compare(line.Trim(), tag_row, True) = 0
+            Loop Until line Is Nothing OrElse String.Compare(line.Trim(), tag_row, True) = 0
             '
             ' caricamento
             line = logFile.ReadLine()
