@@ -840,6 +840,12 @@ Public Class gestore_competenze_datagrid
                             If Not err Then
 
                                 Dim i As Integer
+                                Dim valore_confronto As Double = CDbl(m_validated_value)
+
+                                ' Euro limits are compared on the stored scale, in millionths of a euro.
+                                If m_tipo_valuta = tipo_valuta.euro AndAlso CLng(m_validated_value) <> Long.MaxValue Then
+                                    valore_confronto = CLng(1000000 * CDbl(m_validated_value))
+                                End If
 
                                 For i = 0 To m_competenze_DataGrid.Rows.Count - 2
 
@@ -849,7 +855,7 @@ Public Class gestore_competenze_datagrid
                                         ' has the same date. The placeholder row (Count - 1) is
                                         ' left out.
                                         If CDate(m_competenze_DataGrid.Rows(e.RowIndex).Cells(m_Idecorrenza).Value) = CDate(m_competenze_DataGrid.Rows(i).Cells(m_Idecorrenza).Value) And _
-                                           CDbl(m_validated_value) = CDbl(m_competenze_DataGrid.Rows(i).Cells(m_Ilimite).Value) Then
+                                           valore_confronto = CDbl(m_competenze_DataGrid.Rows(i).Cells(m_Ilimite).Value) Then
 
                                             errore_str = "Decorrenza e limite già presenti nell'elenco."
                                             err = True
@@ -1556,10 +1562,12 @@ Public Class gestore_competenze_datagrid
 
                         m_competenze_DataGrid.Rows(e.RowIndex).HeaderCell.ToolTipText = ""
 
-                        Dim RowIndexFont As New System.Drawing.Font("Microsoft Sans Serif", 10)
-                        Dim RowIndexBrush As New System.Drawing.SolidBrush(Color.Black)
+                        Using RowIndexFont As New System.Drawing.Font("Microsoft Sans Serif", 10), _
+                              RowIndexBrush As New System.Drawing.SolidBrush(Color.Black)
 
-                        e.Graphics.DrawString("", RowIndexFont, RowIndexBrush, e.CellBounds)
+                            e.Graphics.DrawString("", RowIndexFont, RowIndexBrush, e.CellBounds)
+
+                        End Using
 
                     Else
 
@@ -1759,7 +1767,7 @@ Public Class gestore_competenze_datagrid
 
                 ' Outside edit mode, Delete resets the cell: rate to 0, limit to no limit, note to
                 ' empty. The date cannot be cleared this way.
-                If currentCell.IsInEditMode Then
+                If currentCell.IsInEditMode Or m_read_only Then
 
                     e.Handled = False
 
@@ -2144,11 +2152,9 @@ Public Class gestore_competenze_datagrid
                 str = f_reader.ReadLine()
                 n_riga += 1
 
-                ' The skip loop stops on the tag line or when str = Nothing. In Visual Basic a
-                ' String compared with = Nothing is also true for an empty string, so an empty
-                ' line stops the search just as end of file does. That the tag was really found is
-                ' never checked afterwards.
-                If Not str = Nothing AndAlso Not String.Compare(str.Trim, tag_row, True) = 0 Then Continue Do
+                ' The skip loop stops on the tag line or at end of file. Empty lines are skipped
+                ' like any other line. That the tag was really found is never checked afterwards.
+                If Not str Is Nothing AndAlso Not String.Compare(str.Trim, tag_row, True) = 0 Then Continue Do
 
                 Exit Do
 
