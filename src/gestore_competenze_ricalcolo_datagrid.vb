@@ -192,7 +192,7 @@ Public Class gestore_competenze_ricalcolo_datagrid
             Case tipo_competenza.CMS
                 l_txt_Column.Name = "Aliquota (%)"
                 l_txt_Column.Width = l_txt_Column.Width + 14
-                l_txt_Column.MinimumWidth = l_txt_Column.Width + 14
+                l_txt_Column.MinimumWidth = l_txt_Column.Width
         End Select
         l_txt_Column.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         If Not m_read_only Then l_txt_Column.ToolTipText = "Coefficiente in formato decimale"
@@ -368,6 +368,8 @@ Public Class gestore_competenze_ricalcolo_datagrid
                         r_aliquota.limite = l_aliquote(i_aliquota).limite
                         lista_tassi.Add(r_aliquota)
                         l_inserimento = True
+                        'Se periodo di interesse ha termine entro il primo periodo
+                        If l_data_finale <= l_aliquote(i_aliquota).data Then Exit For
                     Else
                         r_aliquota = New funzioni_tabelle.riga_aliquota
                         'Aliquota inizia il primo giorno successivo del periodo precedente

@@ -68,8 +68,8 @@ Public Class ParameterGridMonoTests
         Assert.Equal({0.1}, ric.parametri.lista_tassi_debito.Select(Function(r) r.parametro).Distinct())
     End Sub
 
-    ' "Da Legali" on the filled grid: its rows removed, then the legal rates from 2021 (0.01%) to the
-    ' year after the last quarter (2022, 1.25%) inserted.
+    ' "Da Legali" on the filled grid: its rows removed, then the legal rate of the account's period
+    ' (2021, 0.01%) inserted, and none of the year after it.
     <Fact>
     Public Sub Tassi_legali_importati_e_salvati_con_OK()
         Dim ric = Nella_finestra(
@@ -78,8 +78,8 @@ Public Class ParameterGridMonoTests
                 f.importa_debito_Legali_Button.PerformClick()
                 f.Button_OK.PerformClick()
             End Sub)
-        Assert.Equal({#1/1/2021#, #1/1/2022#}, ric.parametri.lista_tassi_debito.Select(Function(r) r.decorrenza))
-        Assert.Equal({0.0001, 0.0125}, ric.parametri.lista_tassi_debito.Select(Function(r) Math.Round(r.parametro, 6)))
+        Assert.Equal({#1/1/2021#}, ric.parametri.lista_tassi_debito.Select(Function(r) r.decorrenza))
+        Assert.Equal({0.0001}, ric.parametri.lista_tassi_debito.Select(Function(r) Math.Round(r.parametro, 6)))
     End Sub
 
     ' The account of RecalculationTests runs from 01/01/2021 to 30/06/2021: a date typed inside it is
