@@ -165,6 +165,7 @@ Public Class gestore_movimenti_datagrid
     Protected Overridable Sub datagrid_setup()
         ' Old rows and columns are disposed before clearing, because setup runs again on every
         ' Bind of the same grid.
+        Me.m_movimenti_DataGrid.DataSource = Nothing
         If Me.m_movimenti_DataGrid.Rows.Count > 0 Then
             For Each r_row As DataGridViewRow In Me.m_movimenti_DataGrid.Rows
                 r_row.Dispose()
@@ -1348,9 +1349,11 @@ Public Class gestore_movimenti_datagrid
                 Else
                     If e.ColumnIndex = -1 Then
                         Me.m_movimenti_DataGrid.Rows(e.RowIndex).HeaderCell.ToolTipText = ""
-                        Dim font As New Font("Microsoft Sans Serif", 10)
-                        Dim stringBrush As New SolidBrush(Color.Black)
-                        e.Graphics.DrawString("", font, stringBrush, e.CellBounds)
+                        Using font As New Font("Microsoft Sans Serif", 10)
+                            Using stringBrush As New SolidBrush(Color.Black)
+                                e.Graphics.DrawString("", font, stringBrush, e.CellBounds)
+                            End Using
+                        End Using
                     Else
                         Me.m_movimenti_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Style.BackColor = default_rowcell_backcolor
                     End If
@@ -1695,6 +1698,7 @@ RETURN_ERROR:
             output_string = ""
             '1) OutPut commento campi + nota
             For i = 1 To Me.m_movimenti_DataGrid.Columns.Count - 1
+                If i = Me.m_Idisponibilità Then Continue For
                 output_string &= Me.m_movimenti_DataGrid.Columns(i).HeaderCell.Value.ToString & vbTab
             Next
             salva_testo.WriteLine(output_string)
@@ -1703,6 +1707,7 @@ RETURN_ERROR:
             For Each d_row In Me.m_movimenti_DataGrid.Rows
                 output_string = ""
                 For i = 1 To d_row.Cells.Count - 1
+                    If i = Me.m_Idisponibilità Then Continue For
                     If i = Me.m_Idescrizione Or i = Me.m_Irimessa Then
                         'Analizza Codici descrizione operazione e condizione rimessa
                         If Not IsNothing(d_row.Cells(i).Value) Then

@@ -130,7 +130,7 @@ Public Class ViewTests
         End Using
         Dim righe = File.ReadAllLines(nome)
         File.Delete(nome)
-        Assert.Contains("15/02/2021" & vbTab & "15/02/2021" & vbTab & "15/02/2021" & vbTab & "3.000,00" & vbTab, righe(2))
+        Assert.StartsWith("15/02/2021" & vbTab & "15/02/2021" & vbTab & "3.000,00" & vbTab, righe(2))
     End Sub
 
 End Class
