@@ -148,6 +148,7 @@ Public Class gestore_scalare_datagrid
         ' from the column count as the column is added. The addition order below defines
         ' m_Ivaluta, m_Isaldi and the rest. Nota is added last, and the Enter handling treats the
         ' last column as the end of a row.
+        m_scalare_DataGrid.DataSource = Nothing
         If m_scalare_DataGrid.Rows.Count > 0 Then
             For Each row In m_scalare_DataGrid.Rows
                 row.Dispose()
@@ -966,6 +967,8 @@ Public Class gestore_scalare_datagrid
                         Dim myfont As New Font("Microsoft Sans Serif", 10)
                         Dim mybrush As New SolidBrush(Color.Black)
                         e.Graphics.DrawString("", myfont, mybrush, e.CellBounds)
+                        mybrush.Dispose()
+                        myfont.Dispose()
                     Else
                         m_scalare_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Style.BackColor = m_rows_default_backcolor
                     End If
@@ -1075,7 +1078,9 @@ Public Class gestore_scalare_datagrid
                     ' Enter outside edit mode moves right, then to the first cell of the next row,
                     ' and from the last cell back to the top-left cell.
                     If my_cell.ColumnIndex < m_scalare_DataGrid.Columns.Count - 1 Then
-                        m_scalare_DataGrid.CurrentCell = m_scalare_DataGrid.Rows(my_cell.RowIndex).Cells(my_cell.ColumnIndex + 1)
+                        Dim next_index As Integer = my_cell.ColumnIndex + 1
+                        If Not m_scalare_DataGrid.Columns(next_index).Visible AndAlso next_index < m_scalare_DataGrid.Columns.Count - 1 Then next_index += 1
+                        m_scalare_DataGrid.CurrentCell = m_scalare_DataGrid.Rows(my_cell.RowIndex).Cells(next_index)
                     ElseIf my_cell.RowIndex < m_scalare_DataGrid.Rows.Count - 1 Then
                         m_scalare_DataGrid.CurrentCell = m_scalare_DataGrid.Rows(my_cell.RowIndex + 1).Cells(0)
                     Else
@@ -1122,6 +1127,7 @@ Public Class gestore_scalare_datagrid
 
         Dim my_print_file As IO.StreamWriter = Nothing
         Dim temp As String
+        Dim my_BindingList As MyBindingList(Of riga_scalare) = TryCast(m_scalare_DataGrid.DataSource, MyBindingList(Of riga_scalare))
 
         dialog.Filter = "Dati scalare (*.scl)|*.scl|File di testo (*.txt)|*.txt|Tutti i file (*.*)|*.*"
         dialog.FilterIndex = 1
@@ -1155,9 +1161,10 @@ Public Class gestore_scalare_datagrid
                     ' under STILE_CULTURA to read them back.
                     temp &= cell.FormattedValue.ToString & vbTab
                 Next
-                ' The row header tooltip holds the row's warning message. It becomes the last
+                ' The row's warning message, taken from its list item, becomes the last
                 ' field, which Load reads into the string after the note.
-                temp &= row.HeaderCell.ToolTipText & vbTab
+                If Not IsNothing(my_BindingList) AndAlso row.Index < my_BindingList.Count Then temp &= my_BindingList(row.Index).messaggio
+                temp &= vbTab
                 ' A row whose cells are all empty, such as the blank input row, is not written.
                 If Not String.IsNullOrEmpty(temp.Trim(CChar(vbTab))) Then my_print_file.WriteLine(temp)
             Next
