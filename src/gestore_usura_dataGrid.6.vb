@@ -212,13 +212,14 @@ Partial Public Class gestore_usura_datagrid
             End If
 
             rigale = Nothing
-        Catch
+        Catch ex As Exception
             ' Any exception, such as a cell value CLng cannot convert or an OverflowException,
-            ' yields all-zero corrections with no message.
+            ' yields all-zero corrections and a message naming the row.
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
             rettifica_NONannualizzati = 0
+            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
         End Try
     End Sub
 
@@ -365,11 +366,12 @@ Partial Public Class gestore_usura_datagrid
             End If
 
             rigale = Nothing
-        Catch
+        Catch ex As Exception
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
             rettifica_NONannualizzati = 0
+            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
         End Try
     End Sub
 
