@@ -49,7 +49,8 @@ Partial Public Class gestore_usura_datagrid
                         If value_long = Long.MaxValue Then
                             Str_value = "Nessun limite"
                         Else
-                            If IsRowLire(e.RowIndex) Then
+                            If IsRowLire(e.RowIndex) OrElse _
+                                ((Not (IsRowEuro(e.RowIndex))) AndAlso m_tot_valuta = 0) Then
                                 Str_value = FormatNumber(value_long, 0, TriState.True, TriState.False, TriState.True)
                             Else
                                 ' Euro rows hold millionths of a euro as a Long, as written by
