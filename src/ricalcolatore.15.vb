@@ -1007,12 +1007,13 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                     Loop
 
-                    ' Trailing rows whose COMPETENZA cell (index 2) is empty are removed from the
-                    ' bottom up, stopping at the first labelled row. The header row holding
-                    ' "COMPETENZA" stops the loop at the latest.
+                    ' Trailing rows whose COMPETENZA cell (index 2) and deviation cell (index 9)
+                    ' are both empty are removed from the bottom up, stopping at the first row
+                    ' holding either. The header row holding "COMPETENZA" stops the loop at the latest.
                     For cnt2 As Integer = m_DataGrid.Rows.Count - 1 To 0 Step -1
 
-                        If (Not String.IsNullOrEmpty(m_DataGrid.Rows(cnt2).Cells(2).FormattedValue.ToString)) Then
+                        If (Not String.IsNullOrEmpty(m_DataGrid.Rows(cnt2).Cells(2).FormattedValue.ToString) OrElse _
+                            Not String.IsNullOrEmpty(m_DataGrid.Rows(cnt2).Cells(9).FormattedValue.ToString)) Then
                             Exit For
                         End If
 
