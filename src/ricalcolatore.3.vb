@@ -446,9 +446,9 @@ Partial Public Class ricalcolatore
         Do While trimestre_corrente.anno > lista_periodi_corrente(index_periodo).anno_finale OrElse _
                  (trimestre_corrente.anno = lista_periodi_corrente(index_periodo).anno_finale And _
                   trimestre_corrente.quarto > lista_periodi_corrente(index_periodo).quarto_finale)
-            ' Tests the starting index, not the moving one, so when the scan starts at 0 every
-            ' skipped period gets a zero balance.
-            If indice_periodo_iniziale = 0 Then
+            ' Only the first period of the list has no previous balance to chain from, so it
+            ' gets a zero balance.
+            If index_periodo = 0 Then
                 lista_periodi_corrente(index_periodo).saldo_scalare_finale = 0
             Else
                 lista_periodi_corrente(index_periodo).saldo_scalare_finale = lista_periodi_corrente(index_periodo - 1).saldo_scalare_finale
