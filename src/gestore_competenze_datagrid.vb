@@ -280,7 +280,7 @@ Public Class gestore_competenze_datagrid
 
                     .Name = "Aliquota (%)"
                     .Width += 14
-                    .MinimumWidth = .Width + 14
+                    .MinimumWidth = .Width
 
             End Select
 
