@@ -88,9 +88,9 @@ Public Class Form_banca_trimestre
         ElseIf TabControl.TabPages.IndexOf(tab_competenze) >= 0 Then
             TabControl.SelectedTab() = tab_competenze
         End If
-        ' Nothing in this class inserts tab_capital again, so the page stays off from here on. Its
-        ' grid is still filled by aggiorna_trimestre.
-        TabControl.TabPages.Remove(tab_capital)
+        ' The page shows only for a quarter with no entered data; its grid is still filled by
+        ' aggiorna_trimestre.
+        If Not IsNothing(m_trimestre) Then TabControl.TabPages.Remove(tab_capital)
         RefreshDatagrids(Me, True)
         ' dummy_Button is the form's AcceptButton. Giving it focus keeps the quarter and year
         ' fields from taking the first keystrokes.
@@ -336,8 +336,8 @@ Public Class Form_banca_trimestre
                 If TabControl.TabPages.IndexOf(tab_residui) >= 0 Then TabControl.TabPages.Remove(tab_residui)
                 If TabControl.TabPages.IndexOf(tab_movimenti) >= 0 Then TabControl.TabPages.Remove(tab_movimenti)
                 If TabControl.TabPages.IndexOf(tab_scalare) >= 0 Then TabControl.TabPages.Remove(tab_scalare)
-                ' With the data pages removed, this may be Nothing, which sends the next loaded
-                ' quarter to its first page.
+                If TabControl.TabPages.IndexOf(tab_capital) < 0 Then TabControl.TabPages.Add(tab_capital)
+                TabControl.SelectedTab = tab_capital
                 old_tab_page = TabControl.SelectedTab
                 m_calcolatore_banca.Aggiorna_Griglia_Capitalizzazioni(capitalizzazioni_DataGridView, m_anno, m_quarto, m_tipo_valuta)
                 inconsistenteLabel.Show() : inconsistenteLabel.Text = "I dati di questo trimestre non sono stati inseriti sebbene abbia capitalizzazioni nel periodo."
@@ -382,6 +382,7 @@ Public Class Form_banca_trimestre
                     ' Insert positions assume the earlier pages are present, so the order of these
                     ' lines keeps credit, debit, CMS and summary first. Without fidi, the residui
                     ' page is dropped and movimenti and scalare take positions 4 and 5.
+                    If TabControl.TabPages.IndexOf(tab_capital) >= 0 Then TabControl.TabPages.Remove(tab_capital)
                     If TabControl.TabPages.IndexOf(tab_creditori) < 0 Then TabControl.TabPages.Insert(0, tab_creditori)
                     If TabControl.TabPages.IndexOf(tab_debitori) < 0 Then TabControl.TabPages.Insert(1, tab_debitori)
                     If TabControl.TabPages.IndexOf(tab_CMS) < 0 Then TabControl.TabPages.Insert(2, tab_CMS)
