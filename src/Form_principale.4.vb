@@ -67,6 +67,8 @@ Partial Public Class Form_principale
                 Else
                     If msg_res = MsgBoxResult.Yes Then
                         inner_save()
+                        ' A save that did not complete keeps the current project.
+                        If Not FILE_SAVED Then Return
                         ' inner_save re-enables the panels when it ends, so they are disabled
                         ' again for the load.
                         Disable_panels()

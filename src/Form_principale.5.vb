@@ -514,11 +514,12 @@ Partial Public Class Form_principale
                    "Premere 'Si' per salvare il progetto corrente prima di procedere al reset totale. " & _
                    "Premere 'No' per procedere al reset totale senza salvare il progetto corrente. " & _
                    "Premere 'Annulla' per interrompere l'operazione di reset totale e rimanere sul progetto corrente.", MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, stringhe_messaggi.MSG0x0000)
-            ' Cancel keeps the current project. Any other answer leads to inner_reset, and a save
-            ' is attempted first only for Yes.
+            ' Cancel, or a Yes whose save does not complete, keeps the current project. Any other
+            ' answer leads to inner_reset.
             If risposta = MsgBoxResult.Cancel Then Exit Sub
             If risposta = MsgBoxResult.Yes Then
                 inner_save()
+                If Not Form_principale.FILE_SAVED Then Exit Sub
             End If
         End If
         ' This runs directly when there is nothing to save, or after the prompt above.

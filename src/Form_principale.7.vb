@@ -185,7 +185,8 @@ Partial Public Class Form_principale
 
 
         ' The prompt appears only when quarters exist and the project is unsaved. Cancel keeps the
-        ' project, Yes saves then resets, and No resets without saving.
+        ' project, Yes saves then resets (a save that does not complete keeps the project), and No
+        ' resets without saving.
         If ((m_conto_banca.get_trimestri_allocati().Count > 0) AndAlso Not FILE_SAVED) Then
 
             Dim res_msgbox As MsgBoxResult = MsgBox("Salvare le modifiche al progetto corrente (" + funzioni_generali.CalcolaNomeIntestazione(False) + ")?" + vbNewLine + vbNewLine + "Premere 'Si' per salvare il progetto corrente prima di procedere al reset totale. Premere 'No' per procedere al reset totale senza salvare il progetto corrente. Premere 'Annulla' per interrompere l'operazione di reset totale e rimanere sul progetto corrente.", _
@@ -197,6 +198,7 @@ Partial Public Class Form_principale
                 Exit Sub
             ElseIf (res_msgbox = MsgBoxResult.Yes) Then
                 inner_save()
+                If Not FILE_SAVED Then Exit Sub
             End If
 
 
