@@ -321,6 +321,7 @@ Partial Public Class Form_parametri_ricalcolo
         ' The dialog is modal, so the lists below are cleared only after the analysis window
         ' closes.
         analisi_frm.ShowDialog()
+        analisi_frm.Dispose()
 
 
         If lista_fidi.Count > 0 Then lista_fidi.Clear()

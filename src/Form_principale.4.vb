@@ -585,6 +585,7 @@ Partial Public Class Form_principale
         ' The dialog receives last_anno and last_quarto as the proposed quarter.
         Dim form As New Form_inser_trimestre(m_conto_banca, last_anno, last_quarto)
         form.ShowDialog(Me)
+        form.Dispose()
         form = Nothing
 
     End Sub
@@ -782,6 +783,7 @@ Partial Public Class Form_principale
 
         Dim form As New Form_parametri_calcolo_banca(m_calcolatore_banca, m_conto_banca, m_ricalcolatore)
         form.ShowDialog(Me)
+        form.Dispose()
         form = Nothing
 
     End Sub
