@@ -65,7 +65,7 @@ Public Class Form_banca_trimestre
     End Sub
 
     Private Sub Form_trimestre_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        If Not m_calcolatore_banca.IsCalcolato Then Close()
+        If Not m_calcolatore_banca.IsCalcolato Then Close() : Exit Sub
 
         Me.Text = "Visualizzazione calcolo bancario" & CalcolaNomeIntestazione(True)
         SetNotaTooltip(NomeConto_Label)

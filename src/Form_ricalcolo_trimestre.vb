@@ -70,9 +70,9 @@ Public Class Form_ricalcolo_trimestre
     End Sub
 
     Private Sub Form_trimestre_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Close does not end this handler; the steps below still run.
         If Not m_ricalcolatore.IsCalcolato Then
             Me.Close()
+            Exit Sub
         End If
         Me.Text = "Visualizzazione ricalcolo trimestre" & funzioni_generali.CalcolaNomeIntestazione(True)
         ' Setting Value raises no Click, so nothing is reloaded until aggiorna_trimestre is called
