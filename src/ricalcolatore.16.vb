@@ -31,9 +31,8 @@ Partial Public Class ricalcolatore
 
             Dim stringa_temp As String = ""
             For Each colonna As DataGridViewColumn In l_DataGrid.Columns
-                ' A header cell with no value throws here; the Catch then closes the writer and
-                ' returns False.
-                stringa_temp &= colonna.HeaderCell.Value.ToString & vbTab
+                ' A header cell with no value is written as an empty field.
+                stringa_temp &= If(colonna.HeaderCell.Value, "").ToString & vbTab
             Next
             ' Line breaks inside headers or cells are flattened to spaces so that each grid row
             ' stays on one output line.
