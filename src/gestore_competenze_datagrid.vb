@@ -2186,7 +2186,7 @@ Public Class gestore_competenze_datagrid
                 n_riga += 1
 
                 'controlli nel caso di file finito o di riga inattesa 
-                If str = Nothing Then Exit Do
+                If str Is Nothing Then Exit Do
 
                 If String.Compare(str.Trim, tag_row_stop, True) = 0 Then Exit Do
 

@@ -1839,10 +1839,9 @@ RETURN_ERROR:
                 out_string = ""
                 riga = carica_testo.ReadLine
                 num_riga += 1
-                ' In VB a String compared with "= Nothing" is also True when the string is empty.
-                ' A completely empty line therefore ends the reading exactly like end of file.
-                ' Lines that hold only tabs are skipped just below instead.
-                If riga = Nothing Then
+                ' Only end of file ends the reading. Empty lines and lines that hold only tabs are
+                ' skipped just below.
+                If riga Is Nothing Then
                     Exit Do
                 End If
 
