@@ -1592,7 +1592,9 @@ Public Class gestore_movimenti_datagrid
             On Error GoTo RETURN_ERROR
             If Not IsNothing(myb_cell) AndAlso Not myb_cell.IsInEditMode Then
                 If myb_cell.ColumnIndex < Me.m_movimenti_DataGrid.Columns.Count - 1 Then
-                    Me.m_movimenti_DataGrid.CurrentCell = Me.m_movimenti_DataGrid.Rows(myb_cell.RowIndex).Cells(myb_cell.ColumnIndex + 1)
+                    Dim next_index As Integer = myb_cell.ColumnIndex + 1
+                    If Not Me.m_movimenti_DataGrid.Columns(next_index).Visible AndAlso next_index < Me.m_movimenti_DataGrid.Columns.Count - 1 Then next_index += 1
+                    Me.m_movimenti_DataGrid.CurrentCell = Me.m_movimenti_DataGrid.Rows(myb_cell.RowIndex).Cells(next_index)
                 ElseIf myb_cell.RowIndex < Me.m_movimenti_DataGrid.Rows.Count - 1 Then
                     Me.m_movimenti_DataGrid.CurrentCell = Me.m_movimenti_DataGrid.Rows(myb_cell.RowIndex + 1).Cells(0)
                 Else
