@@ -1821,6 +1821,7 @@ Public Class gestore_competenze_datagrid
 
 
         Dim f_writer As IO.StreamWriter = Nothing
+        Dim bndlist As MyBindingList(Of riga_condizioni_competenza) = TryCast(m_competenze_DataGrid.DataSource, MyBindingList(Of riga_condizioni_competenza))
 
         Dim pos_point As Integer
         Dim c1 As Boolean
@@ -1929,9 +1930,10 @@ Public Class gestore_competenze_datagrid
                         End If
                     Next datacell
 
-                    ' The header tooltip holds the row's message. Load reads it back as the
+                    ' The row's message, taken from its list item. Load reads it back as the
                     ' description column.
-                    str_row += datarow.HeaderCell.ToolTipText & vbTab
+                    If Not IsNothing(bndlist) AndAlso datarow.Index < bndlist.Count Then str_row += bndlist(datarow.Index).messaggio
+                    str_row += vbTab
 
                     ' Rows whose cells are all empty, such as the placeholder row, are not
                     ' written.
@@ -1958,7 +1960,8 @@ Public Class gestore_competenze_datagrid
 
                     Next datacell
 
-                    str_row += datarow.HeaderCell.ToolTipText & vbTab
+                    If Not IsNothing(bndlist) AndAlso datarow.Index < bndlist.Count Then str_row += bndlist(datarow.Index).messaggio
+                    str_row += vbTab
 
                     If Not String.IsNullOrEmpty(str_row.Trim(vbTab)) Then
 

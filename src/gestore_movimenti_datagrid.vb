@@ -1662,6 +1662,7 @@ RETURN_ERROR:
         dialog.FileName = ""
         Dim output_mvn As Boolean
         Dim output_string As String
+        Dim conto_movimenti As MyBindingList(Of riga_movimenti) = TryCast(Me.m_movimenti_DataGrid.DataSource, MyBindingList(Of riga_movimenti))
 
         Dim old_sort_column As DataGridViewColumn
         Dim old_sort_direction As System.ComponentModel.ListSortDirection
@@ -1727,9 +1728,10 @@ RETURN_ERROR:
                         output_string &= d_row.Cells(i).FormattedValue.ToString & vbTab
                     End If
                 Next
-                ' The row header tooltip, which is the row's message when one is shown, closes the
-                ' line and matches the message field read by Load.
-                output_string &= d_row.HeaderCell.ToolTipText & vbTab
+                ' The row's message, taken from its list item, closes the line and matches the
+                ' message field read by Load.
+                If Not IsNothing(conto_movimenti) AndAlso d_row.Index < conto_movimenti.Count Then output_string &= conto_movimenti(d_row.Index).messaggio
+                output_string &= vbTab
                 ' Lines made only of tabs, such as the placeholder row, are not written.
                 If Not String.IsNullOrEmpty(output_string.Trim(CChar(vbTab))) Then
                     salva_testo.WriteLine(output_string)
