@@ -404,11 +404,12 @@ Partial Public Class gestore_usura_datagrid
                 Calcolo_rientro_soglia_BdI_2016(row, rettifica_spese, rettifica_CMS, rettifica_interessi, rettifica_NONannualizzati, IsDoubleClicked)
             End If
             rigale = Nothing
-        Catch
+        Catch ex As Exception
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
             rettifica_NONannualizzati = 0
+            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
         End Try
     End Sub
 
@@ -436,11 +437,12 @@ Partial Public Class gestore_usura_datagrid
                 Calcolo_rientro_soglia_BdI_2016(row, rettifica_spese, rettifica_CMS, rettifica_interessi, rettifica_NONannualizzati, IsDoubleClicked)
             End If
             rigale = Nothing
-        Catch
+        Catch ex As Exception
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
             rettifica_NONannualizzati = 0
+            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
         End Try
     End Sub
 

@@ -460,10 +460,11 @@ Partial Public Class gestore_usura_datagrid
                     rettifica_interessi = CLng(.Cells(Me.m_Iinteressi).Value)
                 End If
             End With
-        Catch
+        Catch ex As Exception
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
+            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
         End Try
     End Sub
 
@@ -580,10 +581,11 @@ Partial Public Class gestore_usura_datagrid
                     rettifica_interessi = CLng(.Cells(Me.m_Iinteressi).Value)
                 End If
             End With
-        Catch
+        Catch ex As Exception
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
+            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
         End Try
     End Sub
 
@@ -688,10 +690,11 @@ Partial Public Class gestore_usura_datagrid
                     rettifica_interessi = CLng(.Cells(Me.m_Iinteressi).Value)
                 End If
             End With
-        Catch
+        Catch ex As Exception
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
+            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
         End Try
     End Sub
 
@@ -790,10 +793,11 @@ Partial Public Class gestore_usura_datagrid
                 End If
 
             End With
-        Catch
+        Catch ex As Exception
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
+            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
         End Try
     End Sub
 
