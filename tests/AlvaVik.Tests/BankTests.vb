@@ -105,6 +105,25 @@ Public Class BankTests
         ' the bank's fees of 10 are booked as a calculated capitalisation
         Assert.Contains(grids(5).Rows.Cast(Of DataGridViewRow).SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)),
                         Function(c) IsNumeric(c.Value) AndAlso CDbl(c.Value) = 10 * E)
+        ' the last quarter, its bank data no longer consistent, keeps its calculated rows
+        t = conto.get_trimestre(2021, 2)
+        t.Aggiungi_movimento(Movimento(#5/3/2021#, 0, E, tipo_operazione.bonifico_entrata), t.tipo_valuta)
+        calc.Aggiorna_Griglia_Sintesi_Capitalizzazioni(grids(6), 1)
+        Assert.Contains(grids(6).Rows.Cast(Of DataGridViewRow), Function(r) Equals(r.Cells(0).Value, "2-2021"))
+    End Sub
+
+    ' Two credit lines, the later one starting after the last rate: its limit gets its own rows.
+    <Fact>
+    Public Sub Fido_successivo_all_ultimo_tasso_applicato()
+        Dim tasso As New riga_condizioni_competenza, fidi As New List(Of riga_condizioni_competenza)
+        tasso.SetAllData(#1/1/2000#, 0.1, Long.MaxValue, tipo_competenza.tasso_debito, "", "")
+        For Each f In {New Object() {#1/1/2021#, 1000 * E}, New Object() {#7/1/2021#, 2000 * E}}
+            fidi.Add(New riga_condizioni_competenza)
+            fidi.Last.SetAllData(CDate(f(0)), 0, CLng(f(1)), -1, "", "")
+        Next
+        Dim master As List(Of riga_valori_competenza) = Nothing
+        calcolatore_banca.Genera_master_tassi(master, New List(Of riga_condizioni_competenza) From {tasso}, True, fidi)
+        Assert.Contains(master, Function(r) r.decorrenza = #7/1/2021# AndAlso r.limite = 2000 * E)
     End Sub
 
     <Fact>

@@ -114,6 +114,26 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub Sequenza_movimenti_con_riga_vuota_importata_intera()
+        Dim conto As New dati_conto()
+        Dim righe As String = "05/10/2001" & vbTab & "05/10/2001" & vbTab & vbTab & "1.000.000" & vbCrLf & vbCrLf &
+                              "15/01/2002" & vbTab & "16/01/2002" & vbTab & "100,50" & vbCrLf
+        Using reader As New StreamReader(New MemoryStream(Text.Encoding.UTF8.GetBytes(righe))), log_writer As New StreamWriter(New MemoryStream())
+            Assert.True(conto.Load_sequenza_movimenti(reader, True, True, log_writer))
+        End Using
+        Assert.Single(conto.get_trimestre(2002, 1).lista_movimenti)
+    End Sub
+
+    <Fact>
+    Public Sub Cambio_valuta_converte_anche_il_saldo_finale()
+        Dim conto As New dati_conto()
+        Dim t As dati_trimestre = Trimestre(conto, 2001, 4, {Movimento(#10/5/2001#, 0, 1000000)}, Nothing)
+        Assert.True(conto.AggiornaConto(2100, 4, False, True))
+        Assert.True(t.CambiaValuta())
+        Assert.Equal(516456899L, t.saldo_finale_movimenti)
+    End Sub
+
+    <Fact>
     Public Sub Sequenza_competenze_righe_cartacee_a_fine_trimestre_con_rimessa()
         Dim conto As New dati_conto()
         Dim righe As String = String.Join(vbCrLf, "INIZIO_INTERESSI_CREDITORI", "FINE_INTERESSI_CREDITORI", "INIZIO_INTERESSI_DEBITORI",

@@ -149,6 +149,10 @@ Public Class QuarterFormTests
                 Assert.False(CBool(principale.GetType.GetMethod("inner_exit", PRIVATO).Invoke(principale, Nothing)))
                 Assert.StartsWith("Salvare le modifiche al progetto corrente", Assert.Single(catcher.Texts))
             End Using
+            ' Si with a save that fails stays on the project too
+            Using catcher As New MessageBoxCatcher(DialogResult.Yes) With {.FileName = Path.Combine(nome, "progetto.prj")}
+                Assert.False(CBool(principale.GetType.GetMethod("inner_exit", PRIVATO).Invoke(principale, Nothing)))
+            End Using
             Using catcher As New MessageBoxCatcher(DialogResult.Yes) With {.FileName = nome}
                 Assert.True(CBool(principale.GetType.GetMethod("inner_exit", PRIVATO).Invoke(principale, Nothing)))
             End Using

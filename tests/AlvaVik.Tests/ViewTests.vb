@@ -110,6 +110,9 @@ Public Class ViewTests
         Using catcher As New MessageBoxCatcher(), principale As New Form_principale(), f As New Form_parametri_calcolo_banca(calc, conto, ric)
             f.Show(principale)
             Assert.Empty(catcher.Texts)
+            ' OK with nothing changed keeps the bank calculation
+            f.Button_OK.PerformClick()
+            Assert.True(calc.IsCalcolato)
         End Using
         Using f As New Form_parametri_ricalcolo(ric, calc, conto)
             ' quarterly creditor capitalisation before the bank's threshold is turned into annual, with a warning
