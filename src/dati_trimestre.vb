@@ -2868,7 +2868,7 @@ tipo_valuta:
         If Not Long.TryParse(l_stringa, _
                              NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingWhite, _
                              STILE_CULTURA, _
-                             m_saldo_iniziale_movimenti) OrElse Math.Abs(m_saldo_iniziale_movimenti) > 17858938573800797L Then
+                             m_saldo_iniziale_movimenti) OrElse Math.Abs(m_saldo_iniziale_movimenti) > riga_movimenti.MAX_VALUE_LIRA Then
 
           If Not IsNothing(logFileWriter) Then logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                                                        l_notifica & _
@@ -2879,7 +2879,7 @@ tipo_valuta:
         If Not Double.TryParse(l_stringa, _
                                Globalization.NumberStyles.AllowThousands Or Globalization.NumberStyles.AllowTrailingWhite Or Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint, _
                                STILE_CULTURA, _
-                               aliquota) OrElse Math.Abs(aliquota) > 9.223372036853775E+12 Then
+                               aliquota) OrElse Math.Abs(aliquota) > riga_movimenti.MAX_VALUE_EURO Then
 
           If Not IsNothing(logFileWriter) Then logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                                                        l_notifica & _
@@ -2978,7 +2978,7 @@ tipo_valuta:
         If Not Long.TryParse(l_stringa, _
                              NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingWhite, _
                              STILE_CULTURA, _
-                             m_postergati_scalare) OrElse Math.Abs(m_postergati_scalare) > 17858938573800797L Then
+                             m_postergati_scalare) OrElse Math.Abs(m_postergati_scalare) > riga_movimenti.MAX_VALUE_LIRA Then
           If Not IsNothing(logFileWriter) Then logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                                                        l_notifica & _
                                                                        "valore postergati scalare movimenti non valido")
@@ -2988,7 +2988,7 @@ tipo_valuta:
         If Not Double.TryParse(l_stringa, _
                                Globalization.NumberStyles.AllowThousands Or Globalization.NumberStyles.AllowTrailingWhite Or Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint, _
                                STILE_CULTURA, _
-                               aliquota) OrElse Math.Abs(aliquota) > 9.223372036853775E+12 Then
+                               aliquota) OrElse Math.Abs(aliquota) > riga_movimenti.MAX_VALUE_EURO Then
           If Not IsNothing(logFileWriter) Then logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                                                        l_notifica & _
                                                                        "valore postergati scalare movimenti non valido")
@@ -3552,7 +3552,7 @@ tipo_valuta:
           If Not Long.TryParse(l_stringa, _
                                NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingWhite, _
                                STILE_CULTURA, _
-                               m_spese_no_ricalcolo) OrElse Math.Abs(m_spese_no_ricalcolo) > 17858938573800797L Then
+                               m_spese_no_ricalcolo) OrElse Math.Abs(m_spese_no_ricalcolo) > riga_movimenti.MAX_VALUE_LIRA Then
 
             If Not IsNothing(logFileWriter) Then logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                                                          l_notifica & _
@@ -3564,7 +3564,7 @@ tipo_valuta:
                                  Globalization.NumberStyles.AllowThousands Or Globalization.NumberStyles.AllowTrailingWhite Or Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint, _
                                  STILE_CULTURA, _
                                  aliquota _
-                                ) OrElse Math.Abs(aliquota) > 9.223372036853775E+12 Then
+                                ) OrElse Math.Abs(aliquota) > riga_movimenti.MAX_VALUE_EURO Then
 
             If Not IsNothing(logFileWriter) Then logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                                                          l_notifica & _
@@ -3593,7 +3593,7 @@ tipo_valuta:
             If Not Long.TryParse(l_stringa, _
                                  NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingWhite, _
                                  STILE_CULTURA, _
-                                 m_spese_usura) OrElse Math.Abs(m_spese_usura) > 17858938573800797L Then
+                                 m_spese_usura) OrElse Math.Abs(m_spese_usura) > riga_movimenti.MAX_VALUE_LIRA Then
 
               If Not IsNothing(logFileWriter) Then logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                                                            l_notifica & _
@@ -3605,7 +3605,7 @@ tipo_valuta:
                                    Globalization.NumberStyles.AllowThousands Or Globalization.NumberStyles.AllowTrailingWhite Or Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint, _
                                    STILE_CULTURA, _
                                    aliquota _
-                                  ) OrElse Math.Abs(aliquota) > 9.223372036853775E+12 Then
+                                  ) OrElse Math.Abs(aliquota) > riga_movimenti.MAX_VALUE_EURO Then
 
               If Not IsNothing(logFileWriter) Then logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                                                            l_notifica & _

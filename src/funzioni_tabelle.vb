@@ -221,7 +221,7 @@ Module funzioni_tabelle
                             ' Above this value, multiplying by one million would exceed the range
                             ' of Long and make CLng overflow, so the limit is capped at
                             ' Long.MaxValue instead.
-                            If dvalue > 9.223372036853775E+12 Then
+                            If dvalue > riga_condizioni_competenza.MAX_VALUE_EURO Then
                                 limite = Long.MaxValue
                             Else
                                 ' The limit is stored scaled by one million: 1.5 becomes 1500000.

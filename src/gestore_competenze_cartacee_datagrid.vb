@@ -977,7 +977,7 @@ L1:
                                 ' For fixed rows, a parse error jumps to VerificaCompetenza,
                                 ' keeping whatever fields were read so far, and err_msg is not
                                 ' written to the log. Only the CaricamentoNonRiuscito path logs.
-                                If dare > 17858938573800797L Then
+                                If dare > riga_movimenti.MAX_VALUE_LIRA Then
                                     err_msg = "Riga " & righe_lette.ToString & ": valore Dare non valido"
                                     If ind_riga > cc_array.GetUpperBound(0) Then GoTo CaricamentoNonRiuscito
                                     GoTo VerificaCompetenza
@@ -989,7 +989,7 @@ L1:
                             End If
                         Else
                             '
-                            If Double.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, importo) AndAlso importo <= 9223372036853.775 Then
+                            If Double.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, importo) AndAlso importo <= riga_movimenti.MAX_VALUE_EURO Then
                                 ' The bound keeps the scaled value inside Int64: 9223372036853.775
                                 ' × 1,000,000 = 9223372036853775000, just under Int64.MaxValue.
                                 ' Amounts are stored in millionths. For example, 12.5 becomes
@@ -1019,7 +1019,7 @@ L1:
                         Else
                             If m_tipo_valuta = 0 Then
                                 If Int64.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, avere) Then
-                                    If avere > 17858938573800797L Then
+                                    If avere > riga_movimenti.MAX_VALUE_LIRA Then
                                         err_msg = "Riga " & righe_lette.ToString & ": valore Avere non valido"
                                         If ind_riga > cc_array.GetUpperBound(0) Then GoTo CaricamentoNonRiuscito
                                         GoTo VerificaCompetenza
@@ -1031,7 +1031,7 @@ L1:
                                 End If
                             Else
                                 '
-                                If Not Double.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, importo) OrElse importo > 9223372036853.775 Then
+                                If Not Double.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, importo) OrElse importo > riga_movimenti.MAX_VALUE_EURO Then
                                     err_msg = "Riga " & righe_lette.ToString & ": valore Avere non valido"
                                     If ind_riga > cc_array.GetUpperBound(0) Then GoTo CaricamentoNonRiuscito
                                     GoTo VerificaCompetenza

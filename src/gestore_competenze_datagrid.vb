@@ -788,7 +788,7 @@ Public Class gestore_competenze_datagrid
 
                                     err = True
 
-                                ElseIf valore_limite > 17858938573800797 Then
+                                ElseIf valore_limite > riga_condizioni_competenza.MAX_VALUE_LIRA Then
 
                                     m_validated_value = Long.MaxValue
 
@@ -2340,7 +2340,7 @@ Public Class gestore_competenze_datagrid
 
                             End If
 
-                            If lim > 17858938573800797 Then
+                            If lim > riga_condizioni_competenza.MAX_VALUE_LIRA Then
 
                                 lim = Long.MaxValue
 

@@ -792,7 +792,7 @@ Public Class gestore_movimenti_datagrid
                                                     NumberStyles.AllowTrailingWhite Or _
                                                     NumberStyles.AllowLeadingSign Or _
                                                     NumberStyles.AllowThousands, _
-                                                    STILE_CULTURA, l_value) OrElse l_value > 17858938573800797 Then
+                                                    STILE_CULTURA, l_value) OrElse l_value > riga_movimenti.MAX_VALUE_LIRA Then
                                 err_msg = "Valore in Lire non corretto"
                                 error_press = True
                             End If
@@ -806,7 +806,7 @@ Public Class gestore_movimenti_datagrid
                                                     NumberStyles.AllowLeadingSign Or _
                                                     NumberStyles.AllowDecimalPoint Or _
                                                     NumberStyles.AllowThousands, _
-                                                    STILE_CULTURA, d_value) OrElse d_value > 9223372036853.775 Then
+                                                    STILE_CULTURA, d_value) OrElse d_value > riga_movimenti.MAX_VALUE_EURO Then
                                 err_msg = "Valore in Euro non corretto"
                                 error_press = True
                             End If
@@ -834,7 +834,7 @@ Public Class gestore_movimenti_datagrid
                                                     NumberStyles.AllowTrailingWhite Or _
                                                     NumberStyles.AllowLeadingSign Or _
                                                     NumberStyles.AllowThousands, _
-                                                    STILE_CULTURA, l_value) OrElse Math.Abs(l_value) > 17858938573800797 Then
+                                                    STILE_CULTURA, l_value) OrElse Math.Abs(l_value) > riga_movimenti.MAX_VALUE_LIRA Then
                                 'errore
                                 err_msg = "Valore in Lire non corretto"
                                 error_press = True
@@ -850,7 +850,7 @@ Public Class gestore_movimenti_datagrid
                                                     NumberStyles.AllowLeadingSign Or _
                                                     NumberStyles.AllowDecimalPoint Or _
                                                     NumberStyles.AllowThousands, _
-                                                    STILE_CULTURA, d_value) OrElse Math.Abs(d_value) > 9223372036853.775 Then
+                                                    STILE_CULTURA, d_value) OrElse Math.Abs(d_value) > riga_movimenti.MAX_VALUE_EURO Then
                                 'errore
                                 err_msg = "Valore in Euro non corretto"
                                 error_press = True
@@ -1920,7 +1920,7 @@ RETURN_ERROR:
                                             NumberStyles.AllowLeadingSign Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            riga_issue) OrElse riga_issue > 17858938573800797 Then
+                                            riga_issue) OrElse riga_issue > riga_movimenti.MAX_VALUE_LIRA Then
                         out_string = "Riga " & num_riga.ToString & ": valore Dare non valido"
                         GoTo NOT_VALID_LINE
                     End If
@@ -1932,7 +1932,7 @@ RETURN_ERROR:
                                             NumberStyles.AllowDecimalPoint Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            myb_d_value) OrElse myb_d_value > 9223372036853.775 Then
+                                            myb_d_value) OrElse myb_d_value > riga_movimenti.MAX_VALUE_EURO Then
                         out_string = "Riga " & num_riga.ToString & ": valore Dare non valido"
                         GoTo NOT_VALID_LINE
                     End If
@@ -1970,7 +1970,7 @@ RETURN_ERROR:
                                             NumberStyles.AllowLeadingSign Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            riga_Avere) OrElse riga_Avere > 17858938573800797 Then
+                                            riga_Avere) OrElse riga_Avere > riga_movimenti.MAX_VALUE_LIRA Then
                         out_string = "Riga " & num_riga.ToString & ": valore Avere non valido"
                         GoTo NOT_VALID_LINE
                     End If
@@ -1982,7 +1982,7 @@ RETURN_ERROR:
                                             NumberStyles.AllowDecimalPoint Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            myb_d_value) OrElse myb_d_value > 9223372036853.775 Then
+                                            myb_d_value) OrElse myb_d_value > riga_movimenti.MAX_VALUE_EURO Then
                         out_string = "Riga " & num_riga.ToString & ": valore Avere non valido"
                         GoTo NOT_VALID_LINE
                     End If
@@ -2050,7 +2050,7 @@ RETURN_ERROR:
                                             NumberStyles.AllowLeadingSign Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            riga_rettifica_banca) OrElse Math.Abs(riga_rettifica_banca) > 17858938573800797 Then
+                                            riga_rettifica_banca) OrElse Math.Abs(riga_rettifica_banca) > riga_movimenti.MAX_VALUE_LIRA Then
                         out_string = "Riga " & num_riga.ToString & ": valore rettifica banca non valido"
                         GoTo NOT_VALID_LINE
                     End If
@@ -2062,7 +2062,7 @@ RETURN_ERROR:
                                             NumberStyles.AllowDecimalPoint Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            myb_d_value) OrElse Math.Abs(myb_d_value) > 9223372036853.775 Then
+                                            myb_d_value) OrElse Math.Abs(myb_d_value) > riga_movimenti.MAX_VALUE_EURO Then
                         out_string = "Riga " & num_riga.ToString & ": valore rettifica banca non valido"
                         GoTo NOT_VALID_LINE
                     End If
@@ -2090,7 +2090,7 @@ RETURN_ERROR:
                                             NumberStyles.AllowLeadingSign Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            riga_rettifica_ricalcolo) OrElse Math.Abs(riga_rettifica_ricalcolo) > 17858938573800797 Then
+                                            riga_rettifica_ricalcolo) OrElse Math.Abs(riga_rettifica_ricalcolo) > riga_movimenti.MAX_VALUE_LIRA Then
                         out_string = "Riga " & num_riga.ToString & ": valore rettifica ricalcolo non valido"
                         GoTo NOT_VALID_LINE
                     End If
@@ -2102,7 +2102,7 @@ RETURN_ERROR:
                                             NumberStyles.AllowDecimalPoint Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            myb_d_value) OrElse Math.Abs(myb_d_value) > 9223372036853.775 Then
+                                            myb_d_value) OrElse Math.Abs(myb_d_value) > riga_movimenti.MAX_VALUE_EURO Then
                         out_string = "Riga " & num_riga.ToString & ": valore rettifica ricalcolo non valido"
                         GoTo NOT_VALID_LINE
                     End If

@@ -628,7 +628,7 @@ Public Class gestore_scalare_datagrid
                         ElseIf m_tipo_valuta = tipo_valuta.lira Then
                             ' Lire are whole numbers, so no decimal point is accepted. A value
                             ' past the fixed magnitude limit is rejected like unparsable text.
-                            If Not Long.TryParse(string_value, NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, int_value) OrElse Math.Abs(int_value) > 17858938573800797L Then
+                            If Not Long.TryParse(string_value, NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, int_value) OrElse Math.Abs(int_value) > riga_scalare.MAX_VALUE_LIRA Then
                                 error_message_found = "Valore in Lire non corretto"
                                 error_found = True
                             End If
@@ -641,7 +641,7 @@ Public Class gestore_scalare_datagrid
                             ' This bound keeps the later multiplication by 1,000,000 inside Long.
                             ' 9.223372036853775E+12 × 1,000,000 is just under Long.MaxValue (about
                             ' 9.2234E+18), so CLng in CellParsing cannot overflow.
-                            If Not Double.TryParse(string_value, NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > 9.223372036853775E+12 Then
+                            If Not Double.TryParse(string_value, NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > riga_scalare.MAX_VALUE_EURO Then
                                 error_message_found = "Valore in Euro non corretto"
                                 error_found = True
                             End If
@@ -1299,12 +1299,12 @@ Public Class gestore_scalare_datagrid
                     long_value = 0
                 Else
                     If m_tipo_valuta = tipo_valuta.lira Then
-                        If Not Long.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, long_value) OrElse Math.Abs(long_value) > 17858938573800797L Then
+                        If Not Long.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, long_value) OrElse Math.Abs(long_value) > riga_scalare.MAX_VALUE_LIRA Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore saldi non valido"
                             GoTo registrazione_errore
                         End If
                     Else    ' attuali tipo_valuta.euro = 1
-                        If Not Double.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > 9.223372036853775E+12 Then
+                        If Not Double.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > riga_scalare.MAX_VALUE_EURO Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore saldi non valido"
                             GoTo registrazione_errore
                         Else
@@ -1323,12 +1323,12 @@ Public Class gestore_scalare_datagrid
                     rettifica_banca = 0
                 Else
                     If m_tipo_valuta = tipo_valuta.lira Then
-                        If Not Long.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, rettifica_banca) OrElse Math.Abs(rettifica_banca) > 17858938573800797L Then
+                        If Not Long.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, rettifica_banca) OrElse Math.Abs(rettifica_banca) > riga_scalare.MAX_VALUE_LIRA Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore rettifica banca non valido"
                             GoTo registrazione_errore
                         End If
                     Else    ' attuali tipo_valuta.euro = 1
-                        If Not Double.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > 9.223372036853775E+12 Then
+                        If Not Double.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > riga_scalare.MAX_VALUE_EURO Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore rettifica banca non valido"
                             GoTo registrazione_errore
                         Else
@@ -1345,12 +1345,12 @@ Public Class gestore_scalare_datagrid
                     rettifica_ricalcolo = 0
                 Else
                     If m_tipo_valuta = tipo_valuta.lira Then
-                        If Not Long.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, rettifica_ricalcolo) OrElse Math.Abs(rettifica_ricalcolo) > 17858938573800797L Then
+                        If Not Long.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, rettifica_ricalcolo) OrElse Math.Abs(rettifica_ricalcolo) > riga_scalare.MAX_VALUE_LIRA Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore rettifica ricalcolo non valido"
                             GoTo registrazione_errore
                         End If
                     Else    ' attuali tipo_valuta.euro = 1
-                        If Not Double.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > 9.223372036853775E+12 Then
+                        If Not Double.TryParse(Left(str_reader, int_index - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint Or NumberStyles.AllowThousands, STILE_CULTURA, double_value) OrElse Math.Abs(double_value) > riga_scalare.MAX_VALUE_EURO Then
                             str_buffer_errori = "Riga " & numero_riga.ToString & ": valore rettifica ricalcolo non valido"
                             GoTo registrazione_errore
                         Else

@@ -365,7 +365,7 @@ Partial Public Class gestore_usura_datagrid
                         If Not (Long.TryParse(valueStr, System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, valueLng)) Then
                             err_msg = "Valore in Lire non corretto"
                             err_detected = True
-                        ElseIf valueLng > 17858938573800797L Then
+                        ElseIf valueLng > riga_condizioni_competenza.MAX_VALUE_LIRA Then
                             m_validated_value = Long.MaxValue
                         Else
                             m_validated_value = valueLng
@@ -374,7 +374,7 @@ Partial Public Class gestore_usura_datagrid
                         If Not (Double.TryParse(valueStr, System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, valueDbl)) Then
                             err_msg = "Valore in Euro non corretto"
                             err_detected = True
-                        ElseIf valueDbl > 9223372036853.775 Then
+                        ElseIf valueDbl > riga_condizioni_competenza.MAX_VALUE_EURO Then
                             m_validated_value = Long.MaxValue
                         Else
                             m_validated_value = valueDbl
@@ -420,7 +420,7 @@ Partial Public Class gestore_usura_datagrid
                         ' Negative amounts are accepted here, unlike accordato. Only magnitudes
                         ' beyond the bound are rejected.
                         If Not (Long.TryParse(valueStr, System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, valueLng)) OrElse _
-                            Math.Abs(valueLng) > 17858938573800797L Then
+                            Math.Abs(valueLng) > riga_condizioni_competenza.MAX_VALUE_LIRA Then
                             err_msg = "Valore in Lire non corretto"
                             err_detected = True
                         End If
@@ -429,7 +429,7 @@ Partial Public Class gestore_usura_datagrid
                         ' ±9,223,372,036,853.775 is the largest euro magnitude whose millionths
                         ' fit in a Long.
                         If Not (Double.TryParse(valueStr, System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, valueDbl)) OrElse _
-                            Math.Abs(valueDbl) > 9223372036853.775 Then
+                            Math.Abs(valueDbl) > riga_condizioni_competenza.MAX_VALUE_EURO Then
                             err_msg = "Valore in Euro non corretto"
                             err_detected = True
                         End If

@@ -157,7 +157,7 @@ Public Class gestore_valuta_TextBox
                                                        Globalization.NumberStyles.AllowThousands Or _
                                                        Globalization.NumberStyles.AllowTrailingWhite, _
                                                        STILE_CULTURA, tmp_value_tot)
-                        If parse_flag = False OrElse Math.Abs(tmp_value_tot) > 17858938573800797L Then
+                        If parse_flag = False OrElse Math.Abs(tmp_value_tot) > riga_movimenti.MAX_VALUE_LIRA Then
                             error_string = "Valore in Lire non corretto"
                             error_flag = True
                         End If
@@ -170,7 +170,7 @@ Public Class gestore_valuta_TextBox
                                                         STILE_CULTURA, tmp_value_euro)
                         ' The euro amount is multiplied by 10^6 below. At this bound that gives
                         ' about 9.22E+18, the top of the Long range.
-                        If parse_flag = False OrElse Math.Abs(tmp_value_euro) > 9.223372036853775E+12 Then
+                        If parse_flag = False OrElse Math.Abs(tmp_value_euro) > riga_movimenti.MAX_VALUE_EURO Then
                             error_string = "Valore in Euro non corretto"
                             error_flag = True
                         End If
