@@ -328,7 +328,7 @@ Partial Public Class calcolatore_banca
             ' from dividing by zero: a zero difference still gives 0, and a nonzero one gives a
             ' huge ratio that is shown as ">100". For example, a difference of 20 on a bank net of
             ' 100 gives 0.2.
-            competenza_cartacea = Math.Abs(competenza_cartacea) / (Math.Abs(trimestre.lista_competenze_cartacee(j).avere - trimestre.lista_competenze_cartacee(j).dare) + 0.000000000001)
+            competenza_cartacea = Math.Abs(competenza_cartacea) / (Math.Abs(trimestre.lista_competenze_cartacee(j).avere - trimestre.lista_competenze_cartacee(j).dare) + EPSILON_DIVISION_ZERO)
             ' A ratio of exactly 1 is still written as a rate. Only ratios above 1 become ">100".
             If competenza_cartacea = 0 Then
                 Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
@@ -369,7 +369,7 @@ Partial Public Class calcolatore_banca
         ' excludes rectifications. The ratio is taken on the bank's other charges.
         competenza_cartacea = altre_spese - competenza_spese
         Scrivi_cella(competenza_cartacea, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
-        competenza_cartacea = Math.Abs(competenza_cartacea) / (Math.Abs(competenza_spese) + 0.000000000001)
+        competenza_cartacea = Math.Abs(competenza_cartacea) / (Math.Abs(competenza_spese) + EPSILON_DIVISION_ZERO)
         If competenza_cartacea = 0 Then
             Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
         ElseIf competenza_cartacea <= 1 Then
@@ -399,7 +399,7 @@ Partial Public Class calcolatore_banca
         ' The rectification row is identical on both sides, so its difference and rate are written
         ' as fixed zeros.
         Scrivi_cella(0, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
-        competenza_cartacea = Math.Abs(competenza_cartacea) / (Math.Abs(competenza_spese) + 0.000000000001)
+        competenza_cartacea = Math.Abs(competenza_cartacea) / (Math.Abs(competenza_spese) + EPSILON_DIVISION_ZERO)
         Scrivi_cella(0, tipo_formato.tasso, DataGridViewContentAlignment.MiddleRight)
 
         ' aggiunge nuova riga
@@ -441,7 +441,7 @@ Partial Public Class calcolatore_banca
         ' balance. A positive value means the recalculation favours the customer.
         competenza_cartacea = competenza_rettificata_creditore - competenza_rettificata_debitore - (competenza_creditore - competenza_debitore)
         Scrivi_cella(competenza_cartacea, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
-        competenza_cartacea = Math.Abs(competenza_cartacea) / (Math.Abs(competenza_creditore - competenza_debitore) + 0.000000000001)
+        competenza_cartacea = Math.Abs(competenza_cartacea) / (Math.Abs(competenza_creditore - competenza_debitore) + EPSILON_DIVISION_ZERO)
         If competenza_cartacea = 0 Then
             Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
         ElseIf competenza_cartacea <= 1 Then

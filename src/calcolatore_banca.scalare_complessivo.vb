@@ -324,7 +324,7 @@ Partial Public Class calcolatore_banca
                 Scrivi_cella(differenza_interessi, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight) ' differenza
 
                 ' calcolo dello scostamento percentuale
-                differenza_interessi = (Math.Abs(differenza_interessi) / (Math.Abs(denominatore) + 0.000000000001))
+                differenza_interessi = (Math.Abs(differenza_interessi) / (Math.Abs(denominatore) + EPSILON_DIVISION_ZERO))
 
                 If differenza_interessi = 0 Then
                     Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight) ' tasso
@@ -390,7 +390,7 @@ Partial Public Class calcolatore_banca
                 Scrivi_cella(postergati_differenza, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight) ' differenza
 
                 ' calcolo dello scostamento percentuale
-                postergati_differenza = (Math.Abs(postergati_differenza) / (Math.Abs(denominatore) + 0.000000000001))
+                postergati_differenza = (Math.Abs(postergati_differenza) / (Math.Abs(denominatore) + EPSILON_DIVISION_ZERO))
                 If postergati_differenza = 0 Then
                     Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight) ' tasso
                 ElseIf postergati_differenza <= 1 Then

@@ -334,7 +334,7 @@ Partial Public Class calcolatore_banca
                 ' The tiny addend stops a zero bank balance from dividing by zero. A gap of 500 on
                 ' a zero balance gives 5e14 and prints ">100", while a zero gap prints "0". Any
                 ' ratio above 1 is written as the text ">100" instead of as a rate.
-                scostamento = Math.Abs(scostamento) / (Math.Abs(denominatore) + 0.000000000001)
+                scostamento = Math.Abs(scostamento) / (Math.Abs(denominatore) + EPSILON_DIVISION_ZERO)
                 If scostamento = 0 Then
                     Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                 ElseIf scostamento <= 1 Then
@@ -417,7 +417,7 @@ Partial Public Class calcolatore_banca
                 m_col_index = 14
 
                 Scrivi_cella(cmp_valintermedi_postergati, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
-                cmp_valintermedi_postergati = Math.Abs(cmp_valintermedi_postergati) / (Math.Abs(denominatore) + 0.000000000001)
+                cmp_valintermedi_postergati = Math.Abs(cmp_valintermedi_postergati) / (Math.Abs(denominatore) + EPSILON_DIVISION_ZERO)
                 If cmp_valintermedi_postergati = 0 Then
                     Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                 ElseIf cmp_valintermedi_postergati <= 1 Then

@@ -78,9 +78,9 @@ Partial Public Class gestore_usura_datagrid
                     ' With a zero overdraft but nonzero CMS, 10000 is stored, so the rate exceeds
                     ' any threshold.
                     x = CLng(.Cells(m_ICMS).Value) - CLng(.Cells(m_Irettificausura_CMS).Value)
-                    If Math.Abs(CLng(.Cells(m_Imaxscoperto).Value)) < 0.000001 And Math.Abs(x) >= 0.000001 Then
+                    If Math.Abs(CLng(.Cells(m_Imaxscoperto).Value)) < EPSILON_TOLERANCE_ZERO And Math.Abs(x) >= EPSILON_TOLERANCE_ZERO Then
                         .Cells(m_IaliquotaCMS).Value = 10000
-                    ElseIf Math.Abs(x) >= 0.000001 Then
+                    ElseIf Math.Abs(x) >= EPSILON_TOLERANCE_ZERO Then
                         .Cells(m_IaliquotaCMS).Value = x / CLng(.Cells(m_Imaxscoperto).Value)
                     Else
                         .Cells(m_IaliquotaCMS).Value = 0
@@ -92,9 +92,9 @@ Partial Public Class gestore_usura_datagrid
                         ' Excess = (rate - threshold) x max overdraft. For example, (0.012 -
                         ' 0.008) x 100,000 = 400, added to the interest part of the TEG.
                         x = CDbl(.Cells(m_IaliquotaCMS).Value) - CDbl(.Cells(m_IsogliaCMS).Value)
-                        If Math.Abs(CLng(.Cells(m_Imaxscoperto).Value)) < 0.000001 And x >= 0.000001 Then
+                        If Math.Abs(CLng(.Cells(m_Imaxscoperto).Value)) < EPSILON_TOLERANCE_ZERO And x >= EPSILON_TOLERANCE_ZERO Then
                             .Cells(m_IdebordoCMS).Value = CLng(.Cells(m_ICMS).Value) - CLng(.Cells(m_Irettificausura_CMS).Value)
-                        ElseIf x >= 0.000001 Then
+                        ElseIf x >= EPSILON_TOLERANCE_ZERO Then
                             .Cells(m_IdebordoCMS).Value = CLng(x * CLng(.Cells(m_Imaxscoperto).Value))
                         End If
                     End If
@@ -176,7 +176,7 @@ Partial Public Class gestore_usura_datagrid
                 If Date.IsLeapYear(data.Year) Then gg_anno = 366
 
                 If m_tipo = tipo_calcolo_usura.TAEG Then
-                    If Math.Abs(x) < 0.000001 Then
+                    If Math.Abs(x) < EPSILON_TOLERANCE_ZERO Then
                         .Cells(m_Iteg).Value = 0
                     Else
                         ' TAEG: TEG = total x days / numeri.
@@ -204,18 +204,18 @@ Partial Public Class gestore_usura_datagrid
                     End If
 
                     ' Zero numeri means there is nothing to rate, so the TEG is 0.
-                    If Math.Abs(x) < 0.000001 Then
+                    If Math.Abs(x) < EPSILON_TOLERANCE_ZERO Then
                         .Cells(m_Iteg).Value = 0
-                    ElseIf (fido_rif < 0.000001) And ((Math.Abs(oneri_teg) >= 0.000001) Or (Math.Abs(non_ann_teg) >= 0.000001)) Then
+                    ElseIf (fido_rif < EPSILON_TOLERANCE_ZERO) And ((Math.Abs(oneri_teg) >= EPSILON_TOLERANCE_ZERO) Or (Math.Abs(non_ann_teg) >= EPSILON_TOLERANCE_ZERO)) Then
                         .Cells(m_Iteg).Value = 10000
                     Else
                         Dim z As Double = 0
                         ' TEG = interest x days / numeri + charges / credit base + non-annualised
                         ' / credit base. For example, 500 x 365 / 3,650,000 + 1,000 / 50,000 =
                         ' 0.05 + 0.02 = 0.07.
-                        If Math.Abs(interessi_teg) >= 0.000001 Then z = interessi_teg * (gg_anno / x)
-                        If Math.Abs(oneri_teg) >= 0.000001 Then z += oneri_teg / fido_rif
-                        If Math.Abs(non_ann_teg) >= 0.000001 Then z += non_ann_teg / fido_rif
+                        If Math.Abs(interessi_teg) >= EPSILON_TOLERANCE_ZERO Then z = interessi_teg * (gg_anno / x)
+                        If Math.Abs(oneri_teg) >= EPSILON_TOLERANCE_ZERO Then z += oneri_teg / fido_rif
+                        If Math.Abs(non_ann_teg) >= EPSILON_TOLERANCE_ZERO Then z += non_ann_teg / fido_rif
                         .Cells(m_Iteg).Value = z
                     End If
                 End If

@@ -368,7 +368,7 @@ Partial Public Class gestore_usura_datagrid
 
                 ' Zero numbers mean no use of the credit line. Leaving here also avoids dividing
                 ' by zero in the rate below.
-                If Abs(l_accordato_periodo) < 0.000001 Then Exit Sub
+                If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
                 'N.B. Il rapporto deve essere sempre minore uguale di uno.
                 'Se così non fosse per eventuali errori umani l'algoritmo
@@ -385,7 +385,7 @@ Partial Public Class gestore_usura_datagrid
 
                 ' With no days at the overdraft peak, all fees and other fees are cancelled, and
                 ' the CMS and interest stages still follow.
-                If Abs(CLng(.Cells(Me.m_Iaccscoperto).Value)) < 0.000001 Then  '0.000001 invece di 0.01
+                If Abs(CLng(.Cells(Me.m_Iaccscoperto).Value)) < EPSILON_TOLERANCE_ZERO Then  '0.000001 invece di 0.01
                     'PMS = 0
                     supero_soglia_PMS = 0
 
@@ -496,7 +496,7 @@ Partial Public Class gestore_usura_datagrid
                 l_ggtrimestre = 365
                 If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = 366
 
-                If Abs(l_accordato_periodo) < 0.000001 Then Exit Sub
+                If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
                 'N.B. Il rapporto deve essere sempre minore uguale di uno.
                 'Se così non fosse per eventuali errori umani l'algoritmo
@@ -508,7 +508,7 @@ Partial Public Class gestore_usura_datagrid
 
                 ' With no days at the peak, fees, other fees and the overdraft charge held in the
                 ' CMS column are all cancelled. The interest stage still follows.
-                If Abs(CLng(.Cells(Me.m_Iaccscoperto).Value)) < 0.000001 Then  '0.000001 invece di 0.01
+                If Abs(CLng(.Cells(Me.m_Iaccscoperto).Value)) < EPSILON_TOLERANCE_ZERO Then  '0.000001 invece di 0.01
                     'PMS = 0
                     competenze_PCS = 0
                     supero_soglia_PCS = 0
@@ -616,7 +616,7 @@ Partial Public Class gestore_usura_datagrid
                 l_ggtrimestre = 365
                 If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = 366
 
-                If Abs(l_accordato_periodo) < 0.000001 Then Exit Sub
+                If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
                 'N.B. Il rapporto deve essere sempre minore uguale di uno.
                 'Se così non fosse per eventuali errori umani l'algoritmo
@@ -625,7 +625,7 @@ Partial Public Class gestore_usura_datagrid
                 'PMS = accordato * (pmi - I/(m/360))
                 If CDbl(.Cells(Me.m_IdebordoCMS).Value) > 0 Then
                     'verifica l'esistenza di debordo
-                    If Abs(CLng(.Cells(Me.m_Imaxscoperto).Value)) < 0.000001 Then
+                    If Abs(CLng(.Cells(Me.m_Imaxscoperto).Value)) < EPSILON_TOLERANCE_ZERO Then
                         ' With no maximum overdraft, the whole CMS is corrected.
                         rettifica_CMS = CLng(.Cells(Me.m_ICMS).Value)
                     Else
@@ -645,7 +645,7 @@ Partial Public Class gestore_usura_datagrid
 
                 'Periodo ordinario - gestione del rilevamento dell'eccesso
                 competenze_PCS = CLng(.Cells(Me.m_Iinteressi).Value) * (l_ggtrimestre / l_accordato_periodo)
-                If Abs(CLng(.Cells(Me.m_Iaccscoperto).Value)) < 0.000001 Then
+                If Abs(CLng(.Cells(Me.m_Iaccscoperto).Value)) < EPSILON_TOLERANCE_ZERO Then
                     'spese con utilizzo del fido = 0
                     supero_soglia_PCS = 0
 
@@ -726,7 +726,7 @@ Partial Public Class gestore_usura_datagrid
                 l_ggtrimestre = 365
                 If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = 366
 
-                If Abs(l_accordato_periodo) < 0.000001 Then Exit Sub
+                If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
                 'N.B. Il rapporto deve essere sempre minore uguale di uno.
                 'Se così non fosse per eventuali errori umani l'algoritmo

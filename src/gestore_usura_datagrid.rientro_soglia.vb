@@ -64,7 +64,7 @@ Partial Public Class gestore_usura_datagrid
             If AnnoBisestile Then n = 366
             ' Zero numeri would make that annualisation divide by zero, so the method returns with
             ' all corrections at zero.
-            If Math.Abs(numeri) < 0.000001 Then Exit Sub
+            If Math.Abs(numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
             CMS_produzione_cum = CLng(rigale.Cells(m_ICMS).Value)
             spese_produzione_cum = CLng(rigale.Cells(m_Ispese).Value) + CLng(rigale.Cells(m_Ialtrespese).Value)
             ggm = 1
@@ -118,7 +118,7 @@ Partial Public Class gestore_usura_datagrid
             s_scoperto_medio_fido_portafoglio_addendo2 = (CLng(rigale.Cells(m_Iannualizzati).Value) / CLng(rigale.Cells(m_Iaccscoperto).Value))
 
             '________________________________________________________________ A.b.1.1) CALCOLO DELLO STORNO PER GLI INTERESSI DI CAPITALE NON PRODOTTO
-            If Math.Abs(CLng(rigale.Cells(m_Iaccscoperto).Value)) < 0.000001 Then
+            If Math.Abs(CLng(rigale.Cells(m_Iaccscoperto).Value)) < EPSILON_TOLERANCE_ZERO Then
                 ' With accscoperto zero, addendo2 was computed by a Double division by zero. It is
                 ' positive infinity when annualised charges are positive, which stops here with no
                 ' correction. It is NaN when they are zero, which fails the test and lets the
@@ -157,7 +157,7 @@ Partial Public Class gestore_usura_datagrid
             End If
 
             '________________________________________________________________ A.b.1.2) CALCOLO DELLO STORNO PER IL CMS IL COMPARTO SPESE E GLI INTERESSI PRODOTTI
-            If Math.Abs(CLng(rigale.Cells(m_Iaccscoperto).Value)) < 0.000001 Then
+            If Math.Abs(CLng(rigale.Cells(m_Iaccscoperto).Value)) < EPSILON_TOLERANCE_ZERO Then
                 ' A zero accscoperto gives no capacity, so all cumulated fees and CMS are reversed
                 ' and the interest step still runs.
                 sogliaspese = 0
@@ -270,7 +270,7 @@ Partial Public Class gestore_usura_datagrid
             n = 365
             AnnoBisestile = DateTime.IsLeapYear(dataele.Year)
             If AnnoBisestile Then n = 366
-            If Math.Abs(numeri) < 0.000001 Then Exit Sub
+            If Math.Abs(numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
             Kymax = 0
             ' Zero and Int64.MaxValue in accordato are both treated as no accordato, and the
@@ -293,7 +293,7 @@ Partial Public Class gestore_usura_datagrid
 
 
             '________________________________________________________________ CALCOLO DELLO STORNO PER GLI INTERESSI DI CAPITALE NON PRODOTTO
-            If Math.Abs(CLng(rigale.Cells(m_Iaccscoperto).Value)) < 0.000001 Then
+            If Math.Abs(CLng(rigale.Cells(m_Iaccscoperto).Value)) < EPSILON_TOLERANCE_ZERO Then
                 COSTI_non_prodotti = 0.0#
                 rettifica_NONannualizzati = CLng(rigale.Cells(m_INONannualizzati).Value)
                 If COSTI_Prodotti_da_attribuire_a_DT > 0 Then
@@ -319,7 +319,7 @@ Partial Public Class gestore_usura_datagrid
 
 
             '________________________________________________________________CALCOLO DELLO STORNO PER GLI INTERESSI, IL COMPARTO SPESE E LA COMMISSIONE DI MASSIMO SCOPERTO
-            If Kymax < 0.000001 Then
+            If Kymax < EPSILON_TOLERANCE_ZERO Then
                 sogliaspese = 0
                 sogliaCMS = 0
                 ' With no capital, the current quarter's fees and CMS are reversed in full and the

@@ -262,7 +262,7 @@ Partial Public Class ricalcolatore
 
                 ' The tiny addend avoids dividing by zero when the bank balance is 0. Example:
                 ' bank 1000, recalculated 1050 gives a deviation of 50 and a ratio of 0.05.
-                disponibile_tasso = Math.Abs(disponibile_interessi) / (Math.Abs(saldo_banca) + 0.000000000001)
+                disponibile_tasso = Math.Abs(disponibile_interessi) / (Math.Abs(saldo_banca) + EPSILON_DIVISION_ZERO)
 
                 ' Exactly 0 only when the deviation is 0.
                 If disponibile_tasso = 0 Then

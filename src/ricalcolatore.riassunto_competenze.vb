@@ -260,7 +260,7 @@ Partial Public Class ricalcolatore
             ' amount from dividing by zero, so any nonzero gap on a zero bank amount lands in the
             ' ">100" branch. Example: a gap of 50 on a bank amount of 150 gives 0.333.
             importo = Math.Abs(importo) / (Math.Abs(trimestre.lista_competenze_cartacee(scorriRiga).avere - trimestre.lista_competenze_cartacee(scorriRiga).dare) + _
-                            0.000000000001)
+                            EPSILON_DIVISION_ZERO)
             If importo = 0 Then
                 Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
             ElseIf importo <= 1 Then
@@ -299,7 +299,7 @@ Partial Public Class ricalcolatore
         Scrivi_cella(importo, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
         importo = Math.Abs(importo) / (Math.Abs(spese) + _
-                        0.000000000001)
+                        EPSILON_DIVISION_ZERO)
         If importo = 0 Then
             Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
         ElseIf importo <= 1 Then
@@ -352,7 +352,7 @@ Partial Public Class ricalcolatore
         Scrivi_cella(importo, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
         importo = Math.Abs(importo) / (Math.Abs(totale_poste_buone - totale_poste_passive) + _
-                        0.000000000001)
+                        EPSILON_DIVISION_ZERO)
         If importo = 0 Then
             Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
         ElseIf importo <= 1 Then

@@ -1464,7 +1464,7 @@ Partial Public Class ricalcolatore
     Private Sub Scrivi_scostamento_creditori(ByVal differenziale As Double, ByVal riferimento As Double)
         m_col_index = 14
         Scrivi_cella(differenziale, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
-        differenziale = System.Math.Abs(differenziale) / (System.Math.Abs(riferimento) + 1.0E-12)
+        differenziale = System.Math.Abs(differenziale) / (System.Math.Abs(riferimento) + EPSILON_DIVISION_ZERO)
         If differenziale = 0 Then
             Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
         ElseIf differenziale <= 1 Then

@@ -321,7 +321,7 @@ Partial Public Class ricalcolatore
                         riga_valori_competenza.Converti_Euro2Lira(primo_differenziale)
                     End If
                     Scrivi_cella(differenziale, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
-                    differenziale = System.Math.Abs(differenziale) / (System.Math.Abs(primo_differenziale) + 1.0E-12)
+                    differenziale = System.Math.Abs(differenziale) / (System.Math.Abs(primo_differenziale) + EPSILON_DIVISION_ZERO)
                     If differenziale = 0 Then
                         Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                     ElseIf differenziale <= 1 Then
@@ -380,7 +380,7 @@ Partial Public Class ricalcolatore
                 'se anche la banca ha postergato la stampa delle tendenze
                 m_col_index = 14
                 Scrivi_cella(differenziale, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
-                differenziale = System.Math.Abs(differenziale) / (System.Math.Abs(primo_differenziale) + 1.0E-12)
+                differenziale = System.Math.Abs(differenziale) / (System.Math.Abs(primo_differenziale) + EPSILON_DIVISION_ZERO)
                 If differenziale = 0 Then
                     Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                 ElseIf differenziale <= 1 Then

@@ -353,7 +353,7 @@ Partial Public Class ricalcolatore
                     ' The 1e-12 avoids dividing by zero. With the numbers above the rate is 50 /
                     ' 1000 = 0.05. A zero bank balance with any gap gives a huge rate, which ends
                     ' up as ">100".
-                    rate = Math.Abs(diff_scostam) / (Math.Abs(level) + 1.0E-12)
+                    rate = Math.Abs(diff_scostam) / (Math.Abs(level) + EPSILON_DIVISION_ZERO)
 
                     ' An exact zero is written as the text "0" instead of going through the rate
                     ' format.
@@ -419,7 +419,7 @@ Partial Public Class ricalcolatore
                 If visualizza_postergati_scalare And visualizza_postergati_competenza Then
                     m_col_index = 14
                     Scrivi_cella(rate, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
-                    rate = Math.Abs(rate) / (Math.Abs(level) + 1.0E-12)
+                    rate = Math.Abs(rate) / (Math.Abs(level) + EPSILON_DIVISION_ZERO)
                     If rate = 0.0 Then
                         Scrivi_cella("0", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                     Else

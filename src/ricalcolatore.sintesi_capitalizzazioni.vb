@@ -793,7 +793,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
                             ' division by zero, so a zero bank figure with any deviation gives a
                             ' huge ratio and ">100". Example: -50 on 200 gives 0.25. Amounts are
                             ' Long, so the ratio is exactly 0 only when the deviation is zero.
-                            l_scostamento = Abs(l_scostamento) / (Abs(l_interessi_creditori_avere - l_interessi_creditori_dare) + 0.000000000001)
+                            l_scostamento = Abs(l_scostamento) / (Abs(l_interessi_creditori_avere - l_interessi_creditori_dare) + EPSILON_DIVISION_ZERO)
 
                             ' Ratios up to 1 use the rate format. Above 1, meaning more than the
                             ' bank figure itself, only ">100" is written. The same three-way rule
@@ -830,7 +830,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                             Call Scrivi_cella(l_scostamento, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
-                            l_scostamento = Abs(l_scostamento) / (Abs(l_interessi_debitori_avere - l_interessi_debitori_dare) + 0.000000000001)
+                            l_scostamento = Abs(l_scostamento) / (Abs(l_interessi_debitori_avere - l_interessi_debitori_dare) + EPSILON_DIVISION_ZERO)
 
                             If (l_scostamento = 0) Then
                                 Call Scrivi_cella("0", _
@@ -864,7 +864,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                             Call Scrivi_cella(l_scostamento, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
-                            l_scostamento = Abs(l_scostamento) / (Abs(l_competenze_cms_avere - l_competenze_cms_dare) + 0.000000000001)
+                            l_scostamento = Abs(l_scostamento) / (Abs(l_competenze_cms_avere - l_competenze_cms_dare) + EPSILON_DIVISION_ZERO)
 
                             If (l_scostamento = 0) Then
                                 Call Scrivi_cella("0", _
@@ -899,7 +899,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                             Call Scrivi_cella(l_scostamento, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
-                            l_scostamento = Abs(l_scostamento) / (Abs(l_competenze_spese_avere - l_competenze_spese_dare) + 0.000000000001)
+                            l_scostamento = Abs(l_scostamento) / (Abs(l_competenze_spese_avere - l_competenze_spese_dare) + EPSILON_DIVISION_ZERO)
 
                             If (l_scostamento = 0) Then
                                 Call Scrivi_cella("0", _
@@ -953,7 +953,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
                             m_DataGrid.Rows(m_row_index).Cells(m_col_index).Style = l_stile_dec
                             Call Scrivi_cella(l_scostamento, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
-                            l_scostamento = Abs(l_scostamento) / (Abs(l_totale_num) + 0.000000000001)
+                            l_scostamento = Abs(l_scostamento) / (Abs(l_totale_num) + EPSILON_DIVISION_ZERO)
 
                             m_DataGrid.Rows(m_row_index).Cells(m_col_index).Style = l_stile_dec
                             If (l_scostamento = 0) Then
@@ -1123,7 +1123,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                     Call Scrivi_cella(l_scostamento, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
-                    l_scostamento = Abs(l_scostamento) / (Abs(l_creditori_avere_totale - l_creditori_dare_totale) + 0.000000000001)
+                    l_scostamento = Abs(l_scostamento) / (Abs(l_creditori_avere_totale - l_creditori_dare_totale) + EPSILON_DIVISION_ZERO)
 
                     If (l_scostamento = 0) Then
                         Call Scrivi_cella("0", _
@@ -1201,7 +1201,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
                                       tipo_formato.interessi, _
                                       DataGridViewContentAlignment.MiddleRight)
 
-                    l_scostamento = Abs(l_scostamento) / (Abs(l_debitori_avere_totale) + 0.000000000001)
+                    l_scostamento = Abs(l_scostamento) / (Abs(l_debitori_avere_totale) + EPSILON_DIVISION_ZERO)
 
                     If (l_scostamento = 0) Then
                         Call Scrivi_cella("0", _
@@ -1279,7 +1279,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                     Call Scrivi_cella(l_scostamento, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
-                    l_scostamento = Abs(l_scostamento) / (Abs(l_debitori_dare_totale) + 0.000000000001)
+                    l_scostamento = Abs(l_scostamento) / (Abs(l_debitori_dare_totale) + EPSILON_DIVISION_ZERO)
 
                     If (l_scostamento = 0) Then
                         Call Scrivi_cella("0", _
@@ -1354,7 +1354,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                     Call Scrivi_cella(l_scostamento, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
-                    l_scostamento = Abs(l_scostamento) / (Abs(l_cms_dare_totale) + 0.000000000001)
+                    l_scostamento = Abs(l_scostamento) / (Abs(l_cms_dare_totale) + EPSILON_DIVISION_ZERO)
 
                     If (l_scostamento = 0) Then
                         Call Scrivi_cella("0", _
@@ -1432,7 +1432,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                     Call Scrivi_cella(l_scostamento, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight)
 
-                    l_scostamento = Abs(l_scostamento) / (Abs(l_spese_dare_totale) + 0.000000000001)
+                    l_scostamento = Abs(l_scostamento) / (Abs(l_spese_dare_totale) + EPSILON_DIVISION_ZERO)
 
                     If (l_scostamento = 0) Then
                         Call Scrivi_cella("0", _
