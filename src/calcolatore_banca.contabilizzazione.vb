@@ -488,9 +488,9 @@ Partial Public Class calcolatore_banca
             ' The year length comes from the day after valuta, so a row dated on the last day
             ' of a year is rated on the next year's length.
             If Date.IsLeapYear(DateAdd(DateInterval.Day, 1, valuta).Year) Then
-                giorni_competenza_totali = 366
+                giorni_competenza_totali = BASE_CALCOLO_INTERESSI_BISESTILE
             Else
-                giorni_competenza_totali = 365
+                giorni_competenza_totali = BASE_CALCOLO_INTERESSI
             End If
             'ciclo di allocazione. Prosegue finche' ci sono giorni disponibili
             Do While giorni_rimanenti > 0

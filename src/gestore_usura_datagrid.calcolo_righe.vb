@@ -172,8 +172,8 @@ Partial Public Class gestore_usura_datagrid
 
                 ' The interest part of the TEG uses the actual days in the quarter's calendar
                 ' year.
-                Dim gg_anno As Integer = 365
-                If Date.IsLeapYear(data.Year) Then gg_anno = 366
+                Dim gg_anno As Integer = BASE_CALCOLO_INTERESSI
+                If Date.IsLeapYear(data.Year) Then gg_anno = BASE_CALCOLO_INTERESSI_BISESTILE
 
                 If m_tipo = tipo_calcolo_usura.TAEG Then
                     If Math.Abs(x) < EPSILON_TOLERANCE_ZERO Then

@@ -363,8 +363,8 @@ Partial Public Class gestore_usura_datagrid
 
                 ' Despite its name this is the number of days in the year, 365 or 366, used to
                 ' annualise the numbers.
-                l_ggtrimestre = 365
-                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = 366
+                l_ggtrimestre = BASE_CALCOLO_INTERESSI
+                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = BASE_CALCOLO_INTERESSI_BISESTILE
 
                 ' Zero numbers mean no use of the credit line. Leaving here also avoids dividing
                 ' by zero in the rate below.
@@ -493,8 +493,8 @@ Partial Public Class gestore_usura_datagrid
                     l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1.0
                 End If
 
-                l_ggtrimestre = 365
-                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = 366
+                l_ggtrimestre = BASE_CALCOLO_INTERESSI
+                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = BASE_CALCOLO_INTERESSI_BISESTILE
 
                 If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
@@ -613,8 +613,8 @@ Partial Public Class gestore_usura_datagrid
                     l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1.0
                 End If
 
-                l_ggtrimestre = 365
-                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = 366
+                l_ggtrimestre = BASE_CALCOLO_INTERESSI
+                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = BASE_CALCOLO_INTERESSI_BISESTILE
 
                 If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
@@ -723,8 +723,8 @@ Partial Public Class gestore_usura_datagrid
                     l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1.0
                 End If
 
-                l_ggtrimestre = 365
-                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = 366
+                l_ggtrimestre = BASE_CALCOLO_INTERESSI
+                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = BASE_CALCOLO_INTERESSI_BISESTILE
 
                 If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 

@@ -59,9 +59,9 @@ Partial Public Class gestore_usura_datagrid
             End If
             ' Interest is annualised as interessi * n / numeri, with n = 366 in leap years. The
             ' result is subtracted from the threshold cell, so both must be on the same scale.
-            n = 365
+            n = BASE_CALCOLO_INTERESSI
             AnnoBisestile = DateTime.IsLeapYear(dataele.Year)
-            If AnnoBisestile Then n = 366
+            If AnnoBisestile Then n = BASE_CALCOLO_INTERESSI_BISESTILE
             ' Zero numeri would make that annualisation divide by zero, so the method returns with
             ' all corrections at zero.
             If Math.Abs(numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
@@ -267,9 +267,9 @@ Partial Public Class gestore_usura_datagrid
                 numeri = CLng(rigale.Cells(m_Inumeri).Value) * 1.0                         ' la componente numero e' qui in euro
             End If
 
-            n = 365
+            n = BASE_CALCOLO_INTERESSI
             AnnoBisestile = DateTime.IsLeapYear(dataele.Year)
-            If AnnoBisestile Then n = 366
+            If AnnoBisestile Then n = BASE_CALCOLO_INTERESSI_BISESTILE
             If Math.Abs(numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
             Kymax = 0

@@ -377,9 +377,9 @@ Partial Public Class ricalcolatore
             Next
         End If
 
-        giorni = 365
+        giorni = BASE_CALCOLO_INTERESSI
         If System.DateTime.IsLeapYear(l_trimestre.anno) Then
-            giorni = 366
+            giorni = BASE_CALCOLO_INTERESSI_BISESTILE
         End If
 
         ' compute_only fills the three outputs without posting. They start at 0 here, and this
