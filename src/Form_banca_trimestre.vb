@@ -377,7 +377,7 @@ Public Class Form_banca_trimestre
                         m_enucleate_TextBox.Bind(m_tipo_valuta, True)
                         ' Both indexes are offsets: years count from 1900 and quarters from zero.
                         ' For example, 2005 Q3 reads competenze_enucleate(105, 2).
-                        m_enucleate_TextBox.value = m_calcolatore_banca.competenze_enucleate(m_trimestre.anno - 1900, m_trimestre.quarto - 1)
+                        m_enucleate_TextBox.value = m_calcolatore_banca.competenze_enucleate(m_trimestre.anno - ANNO_OFFSET, m_trimestre.quarto - 1)
                     End If
                     ' Insert positions assume the earlier pages are present, so the order of these
                     ' lines keeps credit, debit, CMS and summary first. Without fidi, the residui

@@ -339,10 +339,10 @@ Partial Public Class ricalcolatore : Implements IDisposable
     ''' for that slot is set.
     ''' </summary>
     Public Function trimestre_capitalizzato(ByVal l_anno As Int32, ByVal l_quarto As Byte) As Boolean
-        Return Not (IsNothing(m_capitalizzazioni_debitori(l_anno - 1900, l_quarto - 1)) And _
-                    IsNothing(m_capitalizzazioni_creditori(l_anno - 1900, l_quarto - 1)) And _
-                    IsNothing(m_capitalizzazioni_CMS(l_anno - 1900, l_quarto - 1)) And _
-                    IsNothing(m_capitalizzazioni_spese(l_anno - 1900, l_quarto - 1)))
+        Return Not (IsNothing(m_capitalizzazioni_debitori(l_anno - ANNO_OFFSET, l_quarto - 1)) And _
+                    IsNothing(m_capitalizzazioni_creditori(l_anno - ANNO_OFFSET, l_quarto - 1)) And _
+                    IsNothing(m_capitalizzazioni_CMS(l_anno - ANNO_OFFSET, l_quarto - 1)) And _
+                    IsNothing(m_capitalizzazioni_spese(l_anno - ANNO_OFFSET, l_quarto - 1)))
     End Function
 
 #Region "RENDICONTAZIONE"

@@ -61,8 +61,8 @@ Partial Public Class calcolatore_banca
         ' times 2, plus the final and initial period factors from the lookup tables. CMS uses 3
         ' and expenses use 4. Int64 keeps the sum exact.
         l_flag_ordine += 2L * variabili_globali.FATTORE_ORDINE_OPERAZIONE_LUT + _
-                        variabili_globali.FATTORE_ORDINE_FINALE_LUT(anno_finale - 1900, quarto_finale - 1) + _
-                        variabili_globali.FATTORE_ORDINE_INIZIALE_LUT(anno_iniziale - 1900, quarto_iniziale - 1)
+                        variabili_globali.FATTORE_ORDINE_FINALE_LUT(anno_finale - ANNO_OFFSET, quarto_finale - 1) + _
+                        variabili_globali.FATTORE_ORDINE_INIZIALE_LUT(anno_iniziale - ANNO_OFFSET, quarto_iniziale - 1)
 
 
         riga.SetAllData(data_capital, data_capital, DARE, AVERE, tipo_operazione, rimessa, 0, 0, riga_movimenti.CalcolaDataDisponibilità(data_capital, data_capital, tipo_operazione), INTESTAZIONE, "")
@@ -70,18 +70,18 @@ Partial Public Class calcolatore_banca
         riga.flag_ordine = l_flag_ordine
         ' Indexes are year - 1900 and quarter - 1, so quarters run from 1 to 4. The list for the
         ' capitalisation quarter is created on first use and shared by all three booking kinds.
-        If IsNothing(lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1)) Then
-            lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1) = New List(Of riga_movimenti)
+        If IsNothing(lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1)) Then
+            lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1) = New List(Of riga_movimenti)
         End If
-        lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1).Add(riga)
+        lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1).Add(riga)
         ' Slot 0 of the third index holds debit interest, 1 holds CMS and 2 holds expenses. A
         ' filled slot for this final period throws even when intra_extra_flag is False, and by
         ' then the row is already in lista_capitalizzazioni.
-        If Not IsNothing(lista_competenze(anno_finale - 1900, quarto_finale - 1, 0)) Then
+        If Not IsNothing(lista_competenze(anno_finale - ANNO_OFFSET, quarto_finale - 1, 0)) Then
             Throw New ApplicationException("Aggiorna_capitalizzazioni_debitori(): trovata lista competenze già allocata per il periodo " & quarto_finale.ToString & "-" & anno_finale.ToString)
         Else
             If intra_extra_flag Then
-                lista_competenze(anno_finale - 1900, quarto_finale - 1, 0) = riga
+                lista_competenze(anno_finale - ANNO_OFFSET, quarto_finale - 1, 0) = riga
             End If
         End If
         riga = Nothing
@@ -136,22 +136,22 @@ Partial Public Class calcolatore_banca
         End If
 
         l_flag_ordine += 3L * variabili_globali.FATTORE_ORDINE_OPERAZIONE_LUT + _
-                        variabili_globali.FATTORE_ORDINE_FINALE_LUT(anno_finale - 1900, quarto_finale - 1) + _
-                        variabili_globali.FATTORE_ORDINE_INIZIALE_LUT(anno_iniziale - 1900, quarto_iniziale - 1)
+                        variabili_globali.FATTORE_ORDINE_FINALE_LUT(anno_finale - ANNO_OFFSET, quarto_finale - 1) + _
+                        variabili_globali.FATTORE_ORDINE_INIZIALE_LUT(anno_iniziale - ANNO_OFFSET, quarto_iniziale - 1)
 
 
         riga.SetAllData(data_capital, data_capital, DARE, AVERE, tipo_operazione, rimessa, 0, 0, riga_movimenti.CalcolaDataDisponibilità(data_capital, data_capital, tipo_operazione), INTESTAZIONE, "")
 
         riga.flag_ordine = l_flag_ordine
-        If IsNothing(lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1)) Then
-            lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1) = New List(Of riga_movimenti)
+        If IsNothing(lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1)) Then
+            lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1) = New List(Of riga_movimenti)
         End If
-        lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1).Add(riga)
-        If Not IsNothing(lista_competenze(anno_finale - 1900, quarto_finale - 1, 1)) Then
+        lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1).Add(riga)
+        If Not IsNothing(lista_competenze(anno_finale - ANNO_OFFSET, quarto_finale - 1, 1)) Then
             Throw New ApplicationException("Aggiorna_capitalizzazioni_CMS(): trovata lista competenze già allocata per il periodo " & quarto_finale.ToString & "-" & anno_finale.ToString)
         Else
             If intra_extra_flag Then
-                lista_competenze(anno_finale - 1900, quarto_finale - 1, 1) = riga
+                lista_competenze(anno_finale - ANNO_OFFSET, quarto_finale - 1, 1) = riga
             End If
         End If
         riga = Nothing
@@ -212,22 +212,22 @@ Partial Public Class calcolatore_banca
         End If
 
         l_flag_ordine += 4L * variabili_globali.FATTORE_ORDINE_OPERAZIONE_LUT + _
-                        variabili_globali.FATTORE_ORDINE_FINALE_LUT(anno_finale - 1900, quarto_finale - 1) + _
-                        variabili_globali.FATTORE_ORDINE_INIZIALE_LUT(anno_iniziale - 1900, quarto_iniziale - 1)
+                        variabili_globali.FATTORE_ORDINE_FINALE_LUT(anno_finale - ANNO_OFFSET, quarto_finale - 1) + _
+                        variabili_globali.FATTORE_ORDINE_INIZIALE_LUT(anno_iniziale - ANNO_OFFSET, quarto_iniziale - 1)
 
 
         riga.SetAllData(data_capital, data_capital, DARE, AVERE, tipo_operazione, rimessa, 0, 0, riga_movimenti.CalcolaDataDisponibilità(data_capital, data_capital, tipo_operazione), INTESTAZIONE, "")
 
         riga.flag_ordine = l_flag_ordine
-        If IsNothing(lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1)) Then
-            lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1) = New List(Of riga_movimenti)
+        If IsNothing(lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1)) Then
+            lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1) = New List(Of riga_movimenti)
         End If
-        lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1).Add(riga)
-        If Not IsNothing(lista_competenze(anno_finale - 1900, quarto_finale - 1, 2)) Then
+        lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1).Add(riga)
+        If Not IsNothing(lista_competenze(anno_finale - ANNO_OFFSET, quarto_finale - 1, 2)) Then
             Throw New ApplicationException("Aggiorna_capitalizzazioni_spese(): trovata lista competenze già allocata per il periodo " & quarto_finale.ToString & "-" & anno_finale.ToString)
         Else
             If intra_extra_flag Then
-                lista_competenze(anno_finale - 1900, quarto_finale - 1, 2) = riga
+                lista_competenze(anno_finale - ANNO_OFFSET, quarto_finale - 1, 2) = riga
             End If
         End If
 
@@ -607,19 +607,19 @@ Partial Public Class calcolatore_banca
         End If
 
         l_flag_ordine += 1L * variabili_globali.FATTORE_ORDINE_OPERAZIONE_LUT + _
-                        variabili_globali.FATTORE_ORDINE_FINALE_LUT(anno_finale - 1900, quarto_finale - 1) + _
-                        variabili_globali.FATTORE_ORDINE_INIZIALE_LUT(anno_iniziale - 1900, quarto_iniziale - 1)
+                        variabili_globali.FATTORE_ORDINE_FINALE_LUT(anno_finale - ANNO_OFFSET, quarto_finale - 1) + _
+                        variabili_globali.FATTORE_ORDINE_INIZIALE_LUT(anno_iniziale - ANNO_OFFSET, quarto_iniziale - 1)
 
         riga.SetAllData(data_capital, data_capital, DARE, AVERE, tipo_operazione, rimessa, 0, 0, riga_movimenti.CalcolaDataDisponibilità(data_capital, data_capital, tipo_operazione), INTESTAZIONE, "")
 
         riga.flag_ordine = l_flag_ordine
-        If IsNothing(lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1)) Then
-            lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1) = New List(Of riga_movimenti)
+        If IsNothing(lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1)) Then
+            lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1) = New List(Of riga_movimenti)
         End If
-        lista_capitalizzazioni(anno_capital - 1900, quarto_capital - 1).Add(riga)
+        lista_capitalizzazioni(anno_capital - ANNO_OFFSET, quarto_capital - 1).Add(riga)
 
         'dettagli dei creditori del periodo
-        With dettagli_creditori(anno_finale - 1900, quarto_finale - 1)
+        With dettagli_creditori(anno_finale - ANNO_OFFSET, quarto_finale - 1)
             .interessi_lordi = CLng(interessi_competenza)
             .ritenuta_fiscale = RITENUTA
             .aliquota_fiscale = aliquota_fiscale

@@ -690,7 +690,7 @@ Partial Public Class calcolatore_banca
         ' LUT rows are years counted from 1900, and columns are quarters 1 to 4 stored at 0 to
         ' 3. A year or quarter outside the array bounds throws. The value read is what an
         ' earlier call stored for the same quarter, or the array's initial value.
-        dettagli_competenze.interessi_precedenti_liquidati = LUT(anno - 1900, quarto - 1)
+        dettagli_competenze.interessi_precedenti_liquidati = LUT(anno - ANNO_OFFSET, quarto - 1)
 
         ' And binds tighter than Or, so each line is one case. The stored total is replaced
         ' and only the difference is charged when IsAntergato is False, under
@@ -701,7 +701,7 @@ Partial Public Class calcolatore_banca
            (IsAntergato And liquidazione = tipo_liquidazione_antergata.solo_guadagno_banca) And dettagli_competenze.interessi_totali > dettagli_competenze.interessi_precedenti_liquidati Or
            (IsAntergato And liquidazione = tipo_liquidazione_antergata.solo_guadagno_cliente) And dettagli_competenze.interessi_totali < dettagli_competenze.interessi_precedenti_liquidati Or
            Not IsAntergato Then
-            LUT(anno - 1900, quarto - 1) = dettagli_competenze.interessi_totali
+            LUT(anno - ANNO_OFFSET, quarto - 1) = dettagli_competenze.interessi_totali
             dettagli_competenze.interessi_competenza = dettagli_competenze.interessi_totali - dettagli_competenze.interessi_precedenti_liquidati
         ElseIf (IsAntergato And liquidazione = tipo_liquidazione_antergata.solo_guadagno_banca) Or (IsAntergato And liquidazione = tipo_liquidazione_antergata.solo_guadagno_cliente) Or (IsAntergato And liquidazione = tipo_liquidazione_antergata.non_liquidare) Then
             ' These modes land here only when the branch above did not match, so nothing is
@@ -712,7 +712,7 @@ Partial Public Class calcolatore_banca
         ElseIf IsAntergato And liquidazione = tipo_liquidazione_antergata.aggiungi_sempre Then
             ' aggiungi_sempre charges the whole new total and adds it on top of the stored one
             ' instead of replacing it.
-            LUT(anno - 1900, quarto - 1) += dettagli_competenze.interessi_totali
+            LUT(anno - ANNO_OFFSET, quarto - 1) += dettagli_competenze.interessi_totali
             dettagli_competenze.interessi_competenza = dettagli_competenze.interessi_totali
         End If
     End Sub

@@ -348,19 +348,19 @@ Partial Public Class calcolatore_banca
 
 
             ' Capitalizzazioni creditori    
-            If Not IsNothing(m_capitalizzazioni_creditori(y - 1900, x - 1)) Then
+            If Not IsNothing(m_capitalizzazioni_creditori(y - ANNO_OFFSET, x - 1)) Then
                 'converte in euro o lire se richiesto
-                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
+                If m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
                     ' Conversion is called on the stored list for this quarter, not on locals. The
                     ' rows below are read with no further conversion, and the quarter's currency
                     ' marker is set afterwards to match.
-                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(y - 1900, x - 1))
-                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
-                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(y - 1900, x - 1))
+                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(y - ANNO_OFFSET, x - 1))
+                ElseIf m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
+                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(y - ANNO_OFFSET, x - 1))
                 End If
 
                 ' CICLO
-                For Each r In m_capitalizzazioni_creditori(y - 1900, x - 1)
+                For Each r In m_capitalizzazioni_creditori(y - ANNO_OFFSET, x - 1)
                     If r.avere <> 0 Or r.dare <> 0 Then
                         ' Per-category net for the comparison rows uses the same signs as the bank
                         ' side: credit interest as AVERE - DARE, the other three as DARE - AVERE.
@@ -380,16 +380,16 @@ Partial Public Class calcolatore_banca
             End If
 
             ' Capitalizzazioni debitori 
-            If Not IsNothing(m_capitalizzazioni_debitori(y - 1900, x - 1)) Then
+            If Not IsNothing(m_capitalizzazioni_debitori(y - ANNO_OFFSET, x - 1)) Then
                 'converte in euro o lire se richiesto
-                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
-                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(y - 1900, x - 1))
-                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
-                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(y - 1900, x - 1))
+                If m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
+                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(y - ANNO_OFFSET, x - 1))
+                ElseIf m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
+                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(y - ANNO_OFFSET, x - 1))
                 End If
 
                 ' CICLO
-                For Each r In m_capitalizzazioni_debitori(y - 1900, x - 1)
+                For Each r In m_capitalizzazioni_debitori(y - ANNO_OFFSET, x - 1)
                     If r.avere <> 0 Or r.dare <> 0 Then
                         t_origine_totali_decurtati_debitori += r.dare - r.avere  ' trimestre aggiornamento totale debitori
                         movimento_trovato_calc = True  ' se ho almeno una riga la flag chi disegna il tot per trimestre cartaceo
@@ -406,16 +406,16 @@ Partial Public Class calcolatore_banca
             End If
 
             ' Competenze marturate
-            If Not IsNothing(m_capitalizzazioni_CMS(y - 1900, x - 1)) Then
+            If Not IsNothing(m_capitalizzazioni_CMS(y - ANNO_OFFSET, x - 1)) Then
                 'converte in euro o lire se richiesto
-                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
-                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(y - 1900, x - 1))
-                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
-                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(y - 1900, x - 1))
+                If m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
+                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(y - ANNO_OFFSET, x - 1))
+                ElseIf m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
+                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(y - ANNO_OFFSET, x - 1))
                 End If
 
                 ' CICLO
-                For Each r In m_capitalizzazioni_CMS(y - 1900, x - 1)
+                For Each r In m_capitalizzazioni_CMS(y - ANNO_OFFSET, x - 1)
 
                     If r.avere <> 0 Or r.dare <> 0 Then
 
@@ -435,16 +435,16 @@ Partial Public Class calcolatore_banca
             End If
 
             'Spese
-            If Not IsNothing(m_capitalizzazioni_spese(y - 1900, x - 1)) Then
+            If Not IsNothing(m_capitalizzazioni_spese(y - ANNO_OFFSET, x - 1)) Then
                 'converte in euro o lire se richiesto
-                If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
-                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(y - 1900, x - 1))
-                ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
-                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(y - 1900, x - 1))
+                If m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
+                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(y - ANNO_OFFSET, x - 1))
+                ElseIf m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
+                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(y - ANNO_OFFSET, x - 1))
                 End If
 
                 ' CICLO
-                For Each r In m_capitalizzazioni_spese(y - 1900, x - 1)
+                For Each r In m_capitalizzazioni_spese(y - ANNO_OFFSET, x - 1)
                     If r.avere <> 0 Or r.dare <> 0 Then
 
                         t_origine_totali_spese += r.dare - r.avere    ' trimestre aggiornamento totale spese
@@ -524,14 +524,14 @@ Partial Public Class calcolatore_banca
             lista_movimenti_dettaglio = Nothing
 
             ' RIFISSAGGIO VALUTA
-            If m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
+            If m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
                 ' The marker takes the requested currency even when the quarter had no lists. The
                 ' checks above convert only when marker and requested currency differ. So a second
                 ' call with the same currency converts nothing, and switching back converts once
                 ' the other way.
-                m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro
-            ElseIf m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
-                m_capitalizzazioni_valuta(y - 1900, x - 1) = tipo_valuta.lira
+                m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.euro
+            ElseIf m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
+                m_capitalizzazioni_valuta(y - ANNO_OFFSET, x - 1) = tipo_valuta.lira
             End If
 
             ' OPERAZIONI FINALI         

@@ -28,12 +28,12 @@ Partial Public Class calcolatore_banca
         Dim l_test As List(Of riga_movimenti)
 
         ' ricavo debitori e creditori relativi all'anno di riferimento
-        Dim l_debitori As List(Of riga_movimenti) = m_capitalizzazioni_debitori(l_anno - 1900, l_quarto - 1)
-        l_test = m_capitalizzazioni_creditori(l_anno - 1900, l_quarto - 1)
+        Dim l_debitori As List(Of riga_movimenti) = m_capitalizzazioni_debitori(l_anno - ANNO_OFFSET, l_quarto - 1)
+        l_test = m_capitalizzazioni_creditori(l_anno - ANNO_OFFSET, l_quarto - 1)
 
         ' legge puntatori ai vettori contenenti spese e commissione massimo scoperto
-        l_cms = m_capitalizzazioni_CMS(l_anno - 1900, l_quarto - 1)
-        Dim l_spese As List(Of riga_movimenti) = m_capitalizzazioni_spese(l_anno - 1900, l_quarto - 1)
+        l_cms = m_capitalizzazioni_CMS(l_anno - ANNO_OFFSET, l_quarto - 1)
+        Dim l_spese As List(Of riga_movimenti) = m_capitalizzazioni_spese(l_anno - ANNO_OFFSET, l_quarto - 1)
 
         ' imposta il controllo a cui dovrò collegare l'output
         m_DataGrid = l_DataGrid
@@ -150,7 +150,7 @@ Partial Public Class calcolatore_banca
         ' Caso 1: dati acquisiti in valuta non compatibile con quella richiesta dall'utente
         ' in questo caso effettua un cambio di valuta forzato in quanto a questo punto del programma
         ' il mantenimento dell'identità è inutile (anzi forviante)
-        If m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = 1 And m_tipo_valuta = 0 Then
+        If m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 1 And m_tipo_valuta = 0 Then
             If IsNothing(l_test) = False Then riga_movimenti.Converti_Euro2Lira(l_test)
             If IsNothing(l_debitori) = False Then riga_movimenti.Converti_Euro2Lira(l_debitori)
             If IsNothing(l_cms) = False Then riga_movimenti.Converti_Euro2Lira(l_cms)
@@ -159,14 +159,14 @@ Partial Public Class calcolatore_banca
             ' Recording the new currency for this quarter stops the next redisplay in the same
             ' currency from converting the lists again; the conversions run on the lists held in
             ' the quarterly arrays.
-            m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = 0
-        ElseIf m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = 0 And m_tipo_valuta = 1 Then
+            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 0
+        ElseIf m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 0 And m_tipo_valuta = 1 Then
             If IsNothing(l_test) = False Then riga_movimenti.Converti_Lira2Euro(l_test)
             If IsNothing(l_debitori) = False Then riga_movimenti.Converti_Lira2Euro(l_debitori)
             If IsNothing(l_cms) = False Then riga_movimenti.Converti_Lira2Euro(l_cms)
             If IsNothing(l_spese) = False Then riga_movimenti.Converti_Lira2Euro(l_spese)
 
-            m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = 1
+            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 1
         End If
 
         ' *** CAPITALIZZAZIONE CREDITORE ***

@@ -18,39 +18,39 @@ Partial Public Class calcolatore_banca
         ' given as 1 to 4, becomes 0 to 3. For 2-2003 the cell is (103, 1, k). Years or quarters
         ' outside the array bounds throw instead of returning. The third index picks the section:
         ' 0 debit interest, 1 CMS, 2 fees and reversals.
-        If IsNothing(Me.m_competenze(l_anno - 1900, l_quarto - 1, 0)) = False Then
+        If IsNothing(Me.m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, 0)) = False Then
             ' The grid works from the Clone results. The lire conversion further down is applied
             ' to these, never directly to the entries held in m_competenze.
-            righe_ins(0) = Me.m_competenze(l_anno - 1900, l_quarto - 1, 0).Clone
+            righe_ins(0) = Me.m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, 0).Clone
         Else
             righe_ins(0) = Nothing
         End If
         ' Slot 0 of each pair always comes from m_competenze (intra fido) and slot 1 from
         ' m_competenze_extra (extra fido). This order must match tipo_gestione below.
-        If IsNothing(Me.m_competenze_extra(l_anno - 1900, l_quarto - 1, 0)) = False Then
-            righe_ins(1) = Me.m_competenze_extra(l_anno - 1900, l_quarto - 1, 0).Clone
+        If IsNothing(Me.m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, 0)) = False Then
+            righe_ins(1) = Me.m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, 0).Clone
         Else
             righe_ins(1) = Nothing
         End If
 
-        If IsNothing(Me.m_competenze(l_anno - 1900, l_quarto - 1, 1)) = False Then
-            righe_CMS(0) = Me.m_competenze(l_anno - 1900, l_quarto - 1, 1).Clone
+        If IsNothing(Me.m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, 1)) = False Then
+            righe_CMS(0) = Me.m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, 1).Clone
         Else
             righe_CMS(0) = Nothing
         End If
-        If IsNothing(Me.m_competenze_extra(l_anno - 1900, l_quarto - 1, 1)) = False Then
-            righe_CMS(1) = Me.m_competenze_extra(l_anno - 1900, l_quarto - 1, 1).Clone
+        If IsNothing(Me.m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, 1)) = False Then
+            righe_CMS(1) = Me.m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, 1).Clone
         Else
             righe_CMS(1) = Nothing
         End If
 
-        If IsNothing(Me.m_competenze(l_anno - 1900, l_quarto - 1, 2)) = False Then
-            righe_spese(0) = Me.m_competenze(l_anno - 1900, l_quarto - 1, 2).Clone
+        If IsNothing(Me.m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, 2)) = False Then
+            righe_spese(0) = Me.m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, 2).Clone
         Else
             righe_spese(0) = Nothing
         End If
-        If IsNothing(Me.m_competenze_extra(l_anno - 1900, l_quarto - 1, 2)) = False Then
-            righe_spese(1) = Me.m_competenze_extra(l_anno - 1900, l_quarto - 1, 2).Clone
+        If IsNothing(Me.m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, 2)) = False Then
+            righe_spese(1) = Me.m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, 2).Clone
         Else
             righe_spese(1) = Nothing
         End If
@@ -497,7 +497,7 @@ Partial Public Class calcolatore_banca
                 ' The details use the same year-1900 and quarter-1 offsets. Quarter 4-2004 reads
                 ' (104, 3).
                 Call Me.scrivi_competenza(l_trimestre.competenza_globale_Cred_calcolo_banca, l_tipo, l_trimestre, _
-                    True, Me.m_dettagli_creditori(l_trimestre.anno - 1900, l_trimestre.quarto - 1))
+                    True, Me.m_dettagli_creditori(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1))
             End If
         Else
             ' Summary mode: the quarter label goes in the first row and all types go through

@@ -77,7 +77,7 @@ Partial Public Class calcolatore_banca
         Next
 
         ' determina se scrivere o meno
-        Dim scrivo As Boolean = Not IsNothing(m_capitalizzazioni_debitori(trimestre.anno - 1900, trimestre.quarto - 1)) Or Not IsNothing(m_capitalizzazioni_creditori(trimestre.anno - 1900, trimestre.quarto - 1)) Or Not IsNothing(m_capitalizzazioni_CMS(trimestre.anno - 1900, trimestre.quarto - 1)) Or Not IsNothing(m_capitalizzazioni_spese(trimestre.anno - 1900, trimestre.quarto - 1))
+        Dim scrivo As Boolean = Not IsNothing(m_capitalizzazioni_debitori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Or Not IsNothing(m_capitalizzazioni_creditori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Or Not IsNothing(m_capitalizzazioni_CMS(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Or Not IsNothing(m_capitalizzazioni_spese(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1))
         ' The quarter is shown if any recalculated list exists for it, even an empty one, or if
         ' any bank amount in the positional entries is nonzero, or if the net of the other charges
         ' is nonzero. Rectifications alone never count, so a quarter whose only entries are
@@ -139,36 +139,36 @@ Partial Public Class calcolatore_banca
         ' positive meaning in the customer's favour. Debit interest and CMS are dare - avere,
         ' positive meaning a charge. For example, debit movements dare 120 and avere 20 give
         ' debito_fin_netto = 100.
-        If Not IsNothing(m_capitalizzazioni_creditori(trimestre.anno - 1900, trimestre.quarto - 1)) Then
+        If Not IsNothing(m_capitalizzazioni_creditori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Then
             Dim movimento As riga_movimenti
-            For Each movimento In m_capitalizzazioni_creditori(trimestre.anno - 1900, trimestre.quarto - 1)
+            For Each movimento In m_capitalizzazioni_creditori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)
                 credito_fin_netto = credito_fin_netto + movimento.avere - movimento.dare
             Next movimento
         End If
         Dim debito_fin_netto As Double = 0
-        If Not IsNothing(m_capitalizzazioni_debitori(trimestre.anno - 1900, trimestre.quarto - 1)) Then
+        If Not IsNothing(m_capitalizzazioni_debitori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Then
             Dim movimento As riga_movimenti
-            For Each movimento In m_capitalizzazioni_debitori(trimestre.anno - 1900, trimestre.quarto - 1)
+            For Each movimento In m_capitalizzazioni_debitori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)
                 debito_fin_netto = debito_fin_netto - movimento.avere + movimento.dare
             Next movimento
         End If
         Dim cms_totale As Double = 0
-        If Not IsNothing(m_capitalizzazioni_CMS(trimestre.anno - 1900, trimestre.quarto - 1)) Then
+        If Not IsNothing(m_capitalizzazioni_CMS(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Then
             Dim movimento As riga_movimenti
-            For Each movimento In m_capitalizzazioni_CMS(trimestre.anno - 1900, trimestre.quarto - 1)
+            For Each movimento In m_capitalizzazioni_CMS(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)
                 cms_totale = cms_totale - movimento.avere + movimento.dare
             Next movimento
         End If
         Dim altre_spese As Double = 0
-        If Not IsNothing(m_capitalizzazioni_spese(trimestre.anno - 1900, trimestre.quarto - 1)) Then
+        If Not IsNothing(m_capitalizzazioni_spese(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Then
             Dim movimento As riga_movimenti
-            For Each movimento In m_capitalizzazioni_spese(trimestre.anno - 1900, trimestre.quarto - 1)
+            For Each movimento In m_capitalizzazioni_spese(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)
                 altre_spese = altre_spese + movimento.avere - movimento.dare
             Next movimento
         End If
 
         ' converte se necessario valuta capitalizzazioni
-        If m_capitalizzazioni_valuta(trimestre.anno - 1900, trimestre.quarto - 1) = 1 And trimestre.tipo_valuta = 0 Then
+        If m_capitalizzazioni_valuta(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = 1 And trimestre.tipo_valuta = 0 Then
             ' Conversion happens only when the stored currency of the recalculated movements
             ' differs from the quarter's tipo_valuta. Quarters whose two currencies match are left
             ' as they are.
@@ -176,7 +176,7 @@ Partial Public Class calcolatore_banca
             riga_valori_competenza.Converti_Euro2Lira(debito_fin_netto)
             riga_valori_competenza.Converti_Euro2Lira(cms_totale)
             riga_valori_competenza.Converti_Euro2Lira(altre_spese)
-        ElseIf m_capitalizzazioni_valuta(trimestre.anno - 1900, trimestre.quarto - 1) = 0 And trimestre.tipo_valuta = 1 Then
+        ElseIf m_capitalizzazioni_valuta(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = 0 And trimestre.tipo_valuta = 1 Then
             riga_valori_competenza.Converti_Lira2Euro(credito_fin_netto)
             riga_valori_competenza.Converti_Lira2Euro(debito_fin_netto)
             riga_valori_competenza.Converti_Lira2Euro(cms_totale)

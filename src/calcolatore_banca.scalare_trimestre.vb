@@ -17,7 +17,7 @@ Partial Public Class calcolatore_banca
         If IsNothing(l_trimestre) Then Exit Sub
         ' Quarters are stored by year - 1900 and quarter - 1, so quarter 3 of 2001 is slot (101,
         ' 2). A quarter with no calculated list leaves the grid as it was.
-        If IsNothing(m_scalare_trimestre(l_trimestre.anno - 1900, l_trimestre.quarto - 1)) Then Exit Sub
+        If IsNothing(m_scalare_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1)) Then Exit Sub
 
         m_DataGrid = l_DataGrid
         m_tipo_valuta = l_tipo_valuta
@@ -149,7 +149,7 @@ Partial Public Class calcolatore_banca
 
         End With 'm_DataGrid
 
-        Dim list_max_sc As List(Of riga_scalare) = m_scalare_trimestre(l_trimestre.anno - 1900, l_trimestre.quarto - 1)
+        Dim list_max_sc As List(Of riga_scalare) = m_scalare_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1)
         comparatore.data_confronto = dati_trimestre.data_inizio_contabile(l_trimestre.anno, l_trimestre.quarto)
 
         Dim index_a As Integer = 0
@@ -358,7 +358,7 @@ Partial Public Class calcolatore_banca
 
         End If
 
-        If n_b = list_max_sc.Count - 1 And Not m_postergati_trimestre(l_trimestre.anno - 1900, l_trimestre.quarto - 1) = 0 Then
+        If n_b = list_max_sc.Count - 1 And Not m_postergati_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1) = 0 Then
 
             computa_periodi_postergazione_competenza = True
 
@@ -402,7 +402,7 @@ Partial Public Class calcolatore_banca
                 Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 ' This amount is stored in euro like the calculated balances, so it is converted
                 ' only when showing lire.
-                valintermedi_postergati = m_postergati_trimestre(l_trimestre.anno - 1900, l_trimestre.quarto - 1)
+                valintermedi_postergati = m_postergati_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1)
                 If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(valintermedi_postergati)
                 Scrivi_cella(valintermedi_postergati, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)
                 cmp_valintermedi_postergati += valintermedi_postergati

@@ -93,10 +93,10 @@ Partial Public Class calcolatore_banca
             ' (99, 1). A year before 1900 or past the array bounds throws. The payment date is
             ' the value date of the first booked movement, or the end of the capitalisation
             ' period when there is none.
-            If Not IsNothing(Me.m_capitalizzazioni_debitori(competenza.anno_capital - 1900, competenza.quarto_capital - 1)) _
-                AndAlso Me.m_capitalizzazioni_debitori(competenza.anno_capital - 1900, competenza.quarto_capital - 1).Count > 0 Then
+            If Not IsNothing(Me.m_capitalizzazioni_debitori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)) _
+                AndAlso Me.m_capitalizzazioni_debitori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1).Count > 0 Then
 
-                pl_data_pagamento = Me.m_capitalizzazioni_debitori(competenza.anno_capital - 1900, competenza.quarto_capital - 1)(0).valuta
+                pl_data_pagamento = Me.m_capitalizzazioni_debitori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)(0).valuta
 
             Else
                 pl_data_pagamento = data_fine_capitalizzazione(competenza.anno_capital, competenza.quarto_capital)
@@ -110,10 +110,10 @@ Partial Public Class calcolatore_banca
             ' is False for credit interest.
             pl_dettagli_interesse_precedente_extra = Nothing
 
-            If Not IsNothing(Me.m_capitalizzazioni_creditori(competenza.anno_capital - 1900, competenza.quarto_capital - 1)) _
-                       AndAlso Me.m_capitalizzazioni_creditori(competenza.anno_capital - 1900, competenza.quarto_capital - 1).Count > 0 Then
+            If Not IsNothing(Me.m_capitalizzazioni_creditori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)) _
+                       AndAlso Me.m_capitalizzazioni_creditori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1).Count > 0 Then
 
-                pl_data_pagamento = Me.m_capitalizzazioni_creditori(competenza.anno_capital - 1900, competenza.quarto_capital - 1)(0).valuta
+                pl_data_pagamento = Me.m_capitalizzazioni_creditori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)(0).valuta
 
             Else
                 pl_data_pagamento = data_fine_capitalizzazione(competenza.anno_capital, competenza.quarto_capital)
@@ -126,10 +126,10 @@ Partial Public Class calcolatore_banca
             pl_dettagli_interesse_precedente = competenza.dettagli_CMS
             pl_dettagli_interesse_precedente_extra = competenza.dettagli_CMS_extra
 
-            If Not IsNothing(Me.m_capitalizzazioni_CMS(competenza.anno_capital - 1900, competenza.quarto_capital - 1)) _
-                                AndAlso Me.m_capitalizzazioni_CMS(competenza.anno_capital - 1900, competenza.quarto_capital - 1).Count > 0 Then
+            If Not IsNothing(Me.m_capitalizzazioni_CMS(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)) _
+                                AndAlso Me.m_capitalizzazioni_CMS(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1).Count > 0 Then
 
-                pl_data_pagamento = Me.m_capitalizzazioni_CMS(competenza.anno_capital - 1900, competenza.quarto_capital - 1)(0).valuta
+                pl_data_pagamento = Me.m_capitalizzazioni_CMS(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)(0).valuta
 
             Else
                 pl_data_pagamento = data_fine_capitalizzazione(competenza.anno_capital, competenza.quarto_capital)

@@ -386,16 +386,16 @@ Partial Public Class calcolatore_banca
 
             'chiusura
             'CREDITORI
-            If IsNothing(m_capitalizzazioni_creditori(x - 1900, y - 1)) = False Then
+            If IsNothing(m_capitalizzazioni_creditori(x - ANNO_OFFSET, y - 1)) = False Then
                 row_val = True
                 'workaround
-                If (m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
-                    Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(x - 1900, y - 1))
-                ElseIf (m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
-                    Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(x - 1900, y - 1))
+                If (m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
+                    Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(x - ANNO_OFFSET, y - 1))
+                ElseIf (m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
+                    Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(x - ANNO_OFFSET, y - 1))
                 End If
 
-                For Each rec_creditore In m_capitalizzazioni_creditori(x - 1900, y - 1)
+                For Each rec_creditore In m_capitalizzazioni_creditori(x - ANNO_OFFSET, y - 1)
                     originario_chiusura_dare = originario_chiusura_dare + rec_creditore.dare
                     originario_chiusura_avere = originario_chiusura_avere + rec_creditore.avere
                     saldo_chiusura_dare = saldo_chiusura_dare + (rec_creditore.avere - rec_creditore.dare)
@@ -403,15 +403,15 @@ Partial Public Class calcolatore_banca
             End If
 
             'DEBITORI
-            If IsNothing(m_capitalizzazioni_debitori(x - 1900, y - 1)) = False Then
+            If IsNothing(m_capitalizzazioni_debitori(x - ANNO_OFFSET, y - 1)) = False Then
                 row_val = True
                 'workaround
-                If (m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
-                    Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(x - 1900, y - 1))
-                ElseIf (m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
-                    Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(x - 1900, y - 1))
+                If (m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
+                    Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(x - ANNO_OFFSET, y - 1))
+                ElseIf (m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
+                    Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(x - ANNO_OFFSET, y - 1))
                 End If
-                For Each rec_debitore In m_capitalizzazioni_debitori(x - 1900, y - 1)
+                For Each rec_debitore In m_capitalizzazioni_debitori(x - ANNO_OFFSET, y - 1)
                     cumulatore_chiusura_dare = cumulatore_chiusura_dare + rec_debitore.dare
                     cumulatore_chiusura_avere = cumulatore_chiusura_avere + rec_debitore.avere
                     saldo_chiusura_dare = saldo_chiusura_dare + (rec_debitore.avere - rec_debitore.dare)
@@ -419,15 +419,15 @@ Partial Public Class calcolatore_banca
             End If
 
             'infragruppo
-            If IsNothing(m_capitalizzazioni_CMS(x - 1900, y - 1)) = False Then
+            If IsNothing(m_capitalizzazioni_CMS(x - ANNO_OFFSET, y - 1)) = False Then
                 row_val = True
                 'workaround
-                If (m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
-                    Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(x - 1900, y - 1))
-                ElseIf (m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
-                    Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(x - 1900, y - 1))
+                If (m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
+                    Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(x - ANNO_OFFSET, y - 1))
+                ElseIf (m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
+                    Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(x - ANNO_OFFSET, y - 1))
                 End If
-                For Each rec_cms_creditore In m_capitalizzazioni_CMS(x - 1900, y - 1)
+                For Each rec_cms_creditore In m_capitalizzazioni_CMS(x - ANNO_OFFSET, y - 1)
                     infragruppo_cms_chiusura_dare = infragruppo_cms_chiusura_dare + rec_cms_creditore.dare
                     infragruppo_cms_chiusura_avere = infragruppo_cms_chiusura_avere + rec_cms_creditore.avere
                     saldo_chiusura_dare = saldo_chiusura_dare + (rec_cms_creditore.avere - rec_cms_creditore.dare)
@@ -435,15 +435,15 @@ Partial Public Class calcolatore_banca
             End If
 
             'spese etc
-            If IsNothing(m_capitalizzazioni_spese(x - 1900, y - 1)) = False Then
+            If IsNothing(m_capitalizzazioni_spese(x - ANNO_OFFSET, y - 1)) = False Then
                 row_val = True
                 'workaround
-                If (m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
-                    Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(x - 1900, y - 1))
-                ElseIf (m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
-                    Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(x - 1900, y - 1))
+                If (m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.lira) And (l_tipo_valuta = tipo_valuta.euro) Then
+                    Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(x - ANNO_OFFSET, y - 1))
+                ElseIf (m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.euro) And (l_tipo_valuta = tipo_valuta.lira) Then
+                    Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(x - ANNO_OFFSET, y - 1))
                 End If
-                For Each rec_riga_spese_chiusura In m_capitalizzazioni_spese(x - 1900, y - 1)
+                For Each rec_riga_spese_chiusura In m_capitalizzazioni_spese(x - ANNO_OFFSET, y - 1)
                     spese_chiusura_dare = spese_chiusura_dare + rec_riga_spese_chiusura.dare
                     spese_chiusura_avere = spese_chiusura_avere + rec_riga_spese_chiusura.avere
                     saldo_chiusura_dare = saldo_chiusura_dare + (rec_riga_spese_chiusura.avere - rec_riga_spese_chiusura.dare)
@@ -496,10 +496,10 @@ Partial Public Class calcolatore_banca
             ' The stored currency flag for this quarter is set to the display currency. The next
             ' call compares against this new value when it decides whether to convert the stored
             ' groups again.
-            If m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
-                m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.euro
-            ElseIf m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
-                m_capitalizzazioni_valuta(x - 1900, y - 1) = tipo_valuta.lira
+            If m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro Then
+                m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.euro
+            ElseIf m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira Then
+                m_capitalizzazioni_valuta(x - ANNO_OFFSET, y - 1) = tipo_valuta.lira
             End If
 
             ' stampa dettaglio saldi chiusura

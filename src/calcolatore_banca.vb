@@ -393,10 +393,10 @@ Partial Public Class calcolatore_banca
                                           ByVal l_quarto As Byte) As Boolean
     ' True when at least one of the four capitalisation lists exists for the quarter. l_quarto
     ' must be 1 to 4 and l_anno 1900 to 2100, otherwise the array index throws.
-    Return Not (IsNothing(m_capitalizzazioni_debitori(l_anno - 1900, l_quarto - 1)) _
-          And IsNothing(m_capitalizzazioni_creditori(l_anno - 1900, l_quarto - 1)) _
-          And IsNothing(m_capitalizzazioni_CMS(l_anno - 1900, l_quarto - 1)) _
-          And IsNothing(m_capitalizzazioni_spese(l_anno - 1900, l_quarto - 1)))
+    Return Not (IsNothing(m_capitalizzazioni_debitori(l_anno - ANNO_OFFSET, l_quarto - 1)) _
+          And IsNothing(m_capitalizzazioni_creditori(l_anno - ANNO_OFFSET, l_quarto - 1)) _
+          And IsNothing(m_capitalizzazioni_CMS(l_anno - ANNO_OFFSET, l_quarto - 1)) _
+          And IsNothing(m_capitalizzazioni_spese(l_anno - ANNO_OFFSET, l_quarto - 1)))
   End Function
 
 #Region "Calcolo banca: procedure di capitalizzazione"
@@ -877,10 +877,10 @@ Partial Public Class calcolatore_banca
         ' The cell is cloned before its amounts are overwritten, so the object stored there
         ' before, and any other reference to it, keeps its old values. A positive amount goes to
         ' dare and a negative one to avere as its magnitude: -1250 gives dare 0, avere 1250.
-        If Not IsNothing(m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori)) Then
-          m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori) = _
-            m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori).Clone()
-          With m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori)
+        If Not IsNothing(m_competenze(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.debitori)) Then
+          m_competenze(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.debitori) = _
+            m_competenze(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.debitori).Clone()
+          With m_competenze(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.debitori)
             If importo_intra_finale >= 0 Then
               .dare = importo_intra_finale
               .avere = 0
@@ -891,10 +891,10 @@ Partial Public Class calcolatore_banca
           End With
         End If
 
-        If Not IsNothing(m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori)) Then
-          m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori) = _
-            m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori).Clone()
-          With m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.debitori)
+        If Not IsNothing(m_competenze_extra(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.debitori)) Then
+          m_competenze_extra(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.debitori) = _
+            m_competenze_extra(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.debitori).Clone()
+          With m_competenze_extra(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.debitori)
             If importo_extra_finale >= 0 Then
               .dare = importo_extra_finale
               .avere = 0
@@ -931,10 +931,10 @@ Partial Public Class calcolatore_banca
                              competenza_globale_DebCMS.dettagli_CMS_extra.interessi_competenza, _
                            importo_intra_finale, importo_extra_finale, True)
 
-        If Not IsNothing(m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS)) Then
-          m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS) = _
-            m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS).Clone()
-          With m_competenze(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS)
+        If Not IsNothing(m_competenze(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.CMS)) Then
+          m_competenze(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.CMS) = _
+            m_competenze(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.CMS).Clone()
+          With m_competenze(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.CMS)
             If importo_intra_finale >= 0 Then
               .dare = importo_intra_finale
               .avere = 0
@@ -945,10 +945,10 @@ Partial Public Class calcolatore_banca
           End With
         End If
 
-        If Not IsNothing(m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS)) Then
-          m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS) = _
-            m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS).Clone()
-          With m_competenze_extra(anno_trimestre_corrente - 1900, quarto_trimestre_corrente - 1, indice_competenza.CMS)
+        If Not IsNothing(m_competenze_extra(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.CMS)) Then
+          m_competenze_extra(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.CMS) = _
+            m_competenze_extra(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.CMS).Clone()
+          With m_competenze_extra(anno_trimestre_corrente - ANNO_OFFSET, quarto_trimestre_corrente - 1, indice_competenza.CMS)
             If importo_extra_finale >= 0 Then
               .dare = importo_extra_finale
               .avere = 0
@@ -1136,7 +1136,7 @@ Partial Public Class calcolatore_banca
             End If
             m_movimenti_enucleanti.Add(riga)
             dati_trimestre.trova_trimestre_solare(movimento.valuta, anno_enucleato, quarto_enucleato)
-            m_competenze_enucleate(anno_enucleato - 1900, quarto_enucleato - 1) += movimento.rettifica_ricalcolo
+            m_competenze_enucleate(anno_enucleato - ANNO_OFFSET, quarto_enucleato - 1) += movimento.rettifica_ricalcolo
             m_competenze_enucleate_totali += movimento.rettifica_ricalcolo
           End If
         Next
@@ -1218,7 +1218,7 @@ Partial Public Class calcolatore_banca
           If Not IsNothing(trimestre.competenza_globale_DebCMS_calcolo_banca) Then dati_competenze.Converti_Euro2Lira(trimestre.competenza_globale_DebCMS_calcolo_banca)
           If Not IsNothing(trimestre.competenza_globale_Cred_calcolo_banca) Then dati_competenze.Converti_Euro2Lira(trimestre.competenza_globale_Cred_calcolo_banca)
           trimestre.Aggiorna_valuta_dati_usura_calcolo_banca(tipo_valuta.lira)
-          riga_valori_competenza.Converti_Euro2Lira(m_competenze_enucleate(trimestre.anno - 1900, trimestre.quarto - 1))
+          riga_valori_competenza.Converti_Euro2Lira(m_competenze_enucleate(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1))
         End If
       Next
 
@@ -1263,9 +1263,9 @@ Partial Public Class calcolatore_banca
         dati_trimestre.Finalizza_conto(movimenti, scalare, postergati, data_finale, 1)
 
         If index_trimestre < lista_trimestri.Count Then
-          m_scalare_trimestre(lista_trimestri(index_trimestre).anno - 1900, lista_trimestri(index_trimestre).quarto - 1) = scalare
-          m_postergati_trimestre(lista_trimestri(index_trimestre).anno - 1900, lista_trimestri(index_trimestre).quarto - 1) = postergati
-          m_saldo_finale_trimestre(lista_trimestri(index_trimestre).anno - 1900, lista_trimestri(index_trimestre).quarto - 1) = scalare(scalare.Count - 1).saldi
+          m_scalare_trimestre(lista_trimestri(index_trimestre).anno - ANNO_OFFSET, lista_trimestri(index_trimestre).quarto - 1) = scalare
+          m_postergati_trimestre(lista_trimestri(index_trimestre).anno - ANNO_OFFSET, lista_trimestri(index_trimestre).quarto - 1) = postergati
+          m_saldo_finale_trimestre(lista_trimestri(index_trimestre).anno - ANNO_OFFSET, lista_trimestri(index_trimestre).quarto - 1) = scalare(scalare.Count - 1).saldi
         Else
           m_scalare_complessivo = scalare
           m_postergati_complessivi = postergati

@@ -147,7 +147,7 @@ Partial Public Class dati_conto
                     End If
                     ' The check comes after the add so that the last updated quarter itself is
                     ' included.
-                    If ianno + 1900 = m_anno_ultimo_aggiornamento And iquarto + 1 = m_quarto_ultimo_aggiornamento Then Exit Do
+                    If ianno + ANNO_OFFSET = m_anno_ultimo_aggiornamento And iquarto + 1 = m_quarto_ultimo_aggiornamento Then Exit Do
                     If iquarto = 3 Then
                         ianno += 1
                         iquarto = 0
@@ -213,7 +213,7 @@ Partial Public Class dati_conto
         Dim proceed As Boolean = True
         ' Starts from the last updated quarter. The counters are advanced before the first test,
         ' so only quarters strictly after the last update are examined.
-        ianno = m_anno_ultimo_aggiornamento - 1900
+        ianno = m_anno_ultimo_aggiornamento - ANNO_OFFSET
         iquarto = m_quarto_ultimo_aggiornamento - 1
         Do While proceed
             'aggiorno i contatori
@@ -275,7 +275,7 @@ Partial Public Class dati_conto
             End If
             ' The walk ends at the first failure or after the last updated quarter has been
             ' checked, so quarters after the last update never affect the result.
-            If incosistente = False Or (ianno + 1900 = m_anno_ultimo_aggiornamento And iquarto + 1 = m_quarto_ultimo_aggiornamento) Then Exit Do
+            If incosistente = False Or (ianno + ANNO_OFFSET = m_anno_ultimo_aggiornamento And iquarto + 1 = m_quarto_ultimo_aggiornamento) Then Exit Do
             If iquarto = 3 Then
                 ianno += 1
                 iquarto = 0
@@ -445,9 +445,9 @@ Partial Public Class dati_conto
         End If
         ' lquarto is 1 to 4 as in the other public methods. The cell is set to Nothing after
         ' disposal, so get_trimestre returns Nothing afterwards.
-        If IsNothing(m_lista_trimestri(lanno - 1900, lquarto - 1)) = False Then
-            m_lista_trimestri(lanno - 1900, lquarto - 1).Dispose()
-            m_lista_trimestri(lanno - 1900, lquarto - 1) = Nothing
+        If IsNothing(m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1)) = False Then
+            m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1).Dispose()
+            m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1) = Nothing
         End If
     End Sub
     ''' <summary>
@@ -461,7 +461,7 @@ Partial Public Class dati_conto
         If disposed Then
             Throw New ObjectDisposedException(Me.GetType().ToString(), "dati_conto.get_trimestre(): This object has been disposed.")
         End If
-        Return m_lista_trimestri(lanno - 1900, lquarto - 1)
+        Return m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1)
     End Function
     ''' <summary>
     ''' Ritornano le istanze di tutti i trimestri allocati in memoria per il conto corrente.
@@ -508,11 +508,11 @@ Partial Public Class dati_conto
         End If
         ' Any quarter already in the slot is disposed and replaced. References held elsewhere to
         ' the old instance then point to a disposed object.
-        If IsNothing(m_lista_trimestri(lanno - 1900, lquarto - 1)) = False Then
-            m_lista_trimestri(lanno - 1900, lquarto - 1).Dispose()
+        If IsNothing(m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1)) = False Then
+            m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1).Dispose()
         End If
-        m_lista_trimestri(lanno - 1900, lquarto - 1) = New dati_trimestre(lanno, lquarto, default_trimestre)
-        Return m_lista_trimestri(lanno - 1900, lquarto - 1)
+        m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1) = New dati_trimestre(lanno, lquarto, default_trimestre)
+        Return m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1)
     End Function
     ''' <summary>
     ''' Ritorna l'aliquota fiscale del trimestre richiesto.
@@ -525,8 +525,8 @@ Partial Public Class dati_conto
         If disposed Then
             Throw New ObjectDisposedException(Me.GetType().ToString(), "dati_conto.get_aliquota_fiscale_trimestre(): This object has been disposed.")
         End If
-        If IsNothing(m_lista_trimestri(lanno - 1900, lquarto - 1)) = False Then
-            Return m_lista_trimestri(lanno - 1900, lquarto - 1).aliquota_fiscale
+        If IsNothing(m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1)) = False Then
+            Return m_lista_trimestri(lanno - ANNO_OFFSET, lquarto - 1).aliquota_fiscale
         Else
             ' For an unallocated quarter a temporary instance is built only to read the default
             ' aliquota fiscale for that anno and quarto, then disposed.
@@ -1177,7 +1177,7 @@ Partial Public Class dati_conto
         ' Walks every quarter up to 2100 Q4, skipping unallocated cells, so a gap between quarters
         ' keeps the running balance unchanged.
         Do While loc_anno < 2100 OrElse (loc_anno = 2100 And loc_quarto <= 4)
-            ptr_trimestre = m_lista_trimestri(loc_anno - 1900, loc_quarto - 1)
+            ptr_trimestre = m_lista_trimestri(loc_anno - ANNO_OFFSET, loc_quarto - 1)
             If IsNothing(ptr_trimestre) = False Then
                 ' saldo_fin is carried in euro. For a lira quarter it is converted to lira before
                 ' being stored as that quarter's opening balance.
@@ -2350,12 +2350,12 @@ non_multiline_nota_conto:
                                     Loop While String.Compare(auxline.Trim, "FINE_TRIMESTRE", True) <> 0
                                 Else
                                     'aggiungo il trimestre al conto, eliminando l'istanza eventualmente gia' caricata'
-                                    If IsNothing(m_lista_trimestri(loc_trimestre_caricato.anno - 1900, loc_trimestre_caricato.quarto - 1)) = False Then
+                                    If IsNothing(m_lista_trimestri(loc_trimestre_caricato.anno - ANNO_OFFSET, loc_trimestre_caricato.quarto - 1)) = False Then
                                         ' A quarter that appears twice in the file replaces the
                                         ' earlier one, which is disposed.
-                                        m_lista_trimestri(loc_trimestre_caricato.anno - 1900, loc_trimestre_caricato.quarto - 1).Dispose()
+                                        m_lista_trimestri(loc_trimestre_caricato.anno - ANNO_OFFSET, loc_trimestre_caricato.quarto - 1).Dispose()
                                     End If
-                                    m_lista_trimestri(loc_trimestre_caricato.anno - 1900, loc_trimestre_caricato.quarto - 1) = loc_trimestre_caricato
+                                    m_lista_trimestri(loc_trimestre_caricato.anno - ANNO_OFFSET, loc_trimestre_caricato.quarto - 1) = loc_trimestre_caricato
                                     loc_trimestre_caricato = Nothing
                                     auxline = FileReader.ReadLine
                                     row_index += 1
@@ -2523,12 +2523,12 @@ non_multiline_nota_conto:
                     ' quarter is created with default values.
                     Call dati_trimestre.trova_trimestre_solare(movimento.data,
                                                               anno, stagione)
-                    If IsNothing(m_lista_trimestri(anno - 1900, stagione - 1)) = True Then
-                        m_lista_trimestri(anno - 1900, stagione - 1) = New dati_trimestre(anno, stagione)
+                    If IsNothing(m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1)) = True Then
+                        m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1) = New dati_trimestre(anno, stagione)
                     End If
-                    posizione_cm_trim(anno - 1900, stagione - 1) += 1
-                    movimento.posizione = posizione_cm_trim(anno - 1900, stagione - 1)
-                    m_lista_trimestri(anno - 1900, stagione - 1).Aggiungi_movimento(movimento, tmp_eq_res)
+                    posizione_cm_trim(anno - ANNO_OFFSET, stagione - 1) += 1
+                    movimento.posizione = posizione_cm_trim(anno - ANNO_OFFSET, stagione - 1)
+                    m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1).Aggiungi_movimento(movimento, tmp_eq_res)
                     movimento = Nothing
                 End If
             Loop
@@ -2677,15 +2677,15 @@ non_multiline_nota_conto:
                             ' the quarter of their valuta.
                             Call dati_trimestre.trova_trimestre_solare(competenza.decorrenza,
                                                                       anno, stagione)
-                            If IsNothing(m_lista_trimestri(anno - 1900, stagione - 1)) = True Then
-                                m_lista_trimestri(anno - 1900, stagione - 1) = New dati_trimestre(anno, stagione)
+                            If IsNothing(m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1)) = True Then
+                                m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1) = New dati_trimestre(anno, stagione)
                             End If
                             ' A condition with limite equal to Long.MaxValue takes the currency
                             ' type of its quarter in place of the parse mode.
                             If competenza.limite = Long.MaxValue Then
-                                type_spesa = m_lista_trimestri(anno - 1900, stagione - 1).tipo_valuta
+                                type_spesa = m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1).tipo_valuta
                             End If
-                            m_lista_trimestri(anno - 1900, stagione - 1).Aggiungi_riga_competenza(competenza, type_spesa)
+                            m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1).Aggiungi_riga_competenza(competenza, type_spesa)
                             competenza = Nothing
                         End If
                     Else
@@ -2708,12 +2708,12 @@ non_multiline_nota_conto:
                         Else
                             Call dati_trimestre.trova_trimestre_solare(movimento.valuta,
                                                                       anno, stagione)
-                            If IsNothing(m_lista_trimestri(anno - 1900, stagione - 1)) = True Then
-                                m_lista_trimestri(anno - 1900, stagione - 1) = New dati_trimestre(anno, stagione)
+                            If IsNothing(m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1)) = True Then
+                                m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1) = New dati_trimestre(anno, stagione)
                             End If
-                            m_lista_trimestri(anno - 1900, stagione - 1).Aggiungi_riga_cartacea(movimento, type_spesa, True,
-                                                                                                posizione_cm_trim(anno - 1900, stagione - 1))
-                            posizione_cm_trim(anno - 1900, stagione - 1) += 1
+                            m_lista_trimestri(anno - ANNO_OFFSET, stagione - 1).Aggiungi_riga_cartacea(movimento, type_spesa, True,
+                                                                                                posizione_cm_trim(anno - ANNO_OFFSET, stagione - 1))
+                            posizione_cm_trim(anno - ANNO_OFFSET, stagione - 1) += 1
                             movimento = Nothing
                         End If
                     End If
@@ -2830,7 +2830,7 @@ non_multiline_nota_conto:
 
         'trimestri allocati e non vuoti fino a (anno, quarto), in ordine temporale; le celle possono contenere
         'trimestri gia' distrutti, che risultano vuoti
-        For loc_indice = 0 To (anno - 1900) * 4 + quarto - 1
+        For loc_indice = 0 To (anno - ANNO_OFFSET) * 4 + quarto - 1
             ptr_trimestre = m_lista_trimestri(loc_indice \ 4, loc_indice Mod 4)
             If IsNothing(ptr_trimestre) = False AndAlso ptr_trimestre.IsEmpty = False Then loc_trimestri.Add(ptr_trimestre)
         Next
@@ -2914,9 +2914,9 @@ non_multiline_nota_conto:
                         End If
                         If Math.Abs(postergati) > 100000 Then
                             If ptr_trimestre.quarto = 4 Then
-                                ptr_successivo = If(ptr_trimestre.anno < 2100, m_lista_trimestri(ptr_trimestre.anno + 1 - 1900, 0), Nothing)
+                                ptr_successivo = If(ptr_trimestre.anno < 2100, m_lista_trimestri(ptr_trimestre.anno + 1 - ANNO_OFFSET, 0), Nothing)
                             Else
-                                ptr_successivo = m_lista_trimestri(ptr_trimestre.anno - 1900, ptr_trimestre.quarto)
+                                ptr_successivo = m_lista_trimestri(ptr_trimestre.anno - ANNO_OFFSET, ptr_trimestre.quarto)
                             End If
                             If IsNothing(ptr_successivo) = False AndAlso loc_trimestri.Contains(ptr_successivo) AndAlso
                                 ptr_successivo.tipo_inserimento = INS_SCALARE AndAlso ptr_successivo.lista_scalare.Count > 0 Then
@@ -2949,13 +2949,13 @@ non_multiline_nota_conto:
                     End If
                 End If
                 aggiungi_liste_costi_competenze(ptr_trimestre)
-                m_lista_trimestri_consistenti(ptr_trimestre.anno - 1900, ptr_trimestre.quarto - 1) = ptr_trimestre.IsConsistente
+                m_lista_trimestri_consistenti(ptr_trimestre.anno - ANNO_OFFSET, ptr_trimestre.quarto - 1) = ptr_trimestre.IsConsistente
             Next
             genera_stringa_postergati(msg_1, msg_2, msg_3, msg_4, silent)
 
             If loc_errore = "" Then
                 'i trimestri successivi con dati restano da aggiornare
-                For loc_indice = (anno - 1900) * 4 + quarto To m_lista_trimestri.Length - 1
+                For loc_indice = (anno - ANNO_OFFSET) * 4 + quarto To m_lista_trimestri.Length - 1
                     ptr_trimestre = m_lista_trimestri(loc_indice \ 4, loc_indice Mod 4)
                     If IsNothing(ptr_trimestre) = False AndAlso ptr_trimestre.IsEmpty = False Then ptr_trimestre.CommittDaContoAggiornato()
                 Next

@@ -1606,14 +1606,14 @@ Partial Public Class dati_ricalcolo
 		' ANNO is kept as an offset from 1900 and QUARTO is zero-based. Every comparison and
 		' label adds 1900 and 1 back. Example: ANNO_START 2005, QUARTO_START 1 gives ANNO 105,
 		' QUARTO 0, shown as "1-2005".
-		ANNO = ANNO_START - 1900
+		ANNO = ANNO_START - ANNO_OFFSET
 		QUARTO = QUARTO_START - 1
 		p1 = True
 		' The loop ends after QUARTO_END of ANNO_END, or as soon as a row finds no list with
 		' periods left (p1 stays False).
 		While p1 And _
-			(ANNO + 1900 < ANNO_END Or _
-			(ANNO + 1900 = ANNO_END And QUARTO + 1 <= QUARTO_END))
+			(ANNO + ANNO_OFFSET < ANNO_END Or _
+			(ANNO + ANNO_OFFSET = ANNO_END And QUARTO + 1 <= QUARTO_END))
 
 			' A row is added before it is known whether any list still has a period. The last
 			' row added can therefore stay empty, with no quarter label.
@@ -1647,7 +1647,7 @@ Partial Public Class dati_ricalcolo
 				l_DataGrid.Rows(i).Cells(j).Style.Alignment = ALLINEAMENTO_DEFAULT
 
 				'avvia avanzamento
-				If comparatore.ComparaPeriodi(ANNO + 1900, QUARTO + 1, lista_periodi_Creditori(lcrr).anno_finale, lista_periodi_Creditori(lcrr).quarto_finale) >= 0 Then
+				If comparatore.ComparaPeriodi(ANNO + ANNO_OFFSET, QUARTO + 1, lista_periodi_Creditori(lcrr).anno_finale, lista_periodi_Creditori(lcrr).quarto_finale) >= 0 Then
 					lcrr = lcrr + 1
 				End If
 			End If
@@ -1672,7 +1672,7 @@ Partial Public Class dati_ricalcolo
 				l_DataGrid.Rows(i).Cells(j).Style.Alignment = ALLINEAMENTO_DEFAULT
 
 				'avvia avanzamento
-				If comparatore.ComparaPeriodi(ANNO + 1900, QUARTO + 1, lista_periodi_Debitori(ldbb).anno_finale, lista_periodi_Debitori(ldbb).quarto_finale) >= 0 Then
+				If comparatore.ComparaPeriodi(ANNO + ANNO_OFFSET, QUARTO + 1, lista_periodi_Debitori(ldbb).anno_finale, lista_periodi_Debitori(ldbb).quarto_finale) >= 0 Then
 					ldbb = ldbb + 1
 				End If
 			End If
@@ -1693,7 +1693,7 @@ Partial Public Class dati_ricalcolo
 				l_DataGrid.Rows(i).Cells(j).Style.Alignment = ALLINEAMENTO_DEFAULT
 
 				'avvia avanzamento
-				If comparatore.ComparaPeriodi(ANNO + 1900, QUARTO + 1, lista_periodi_CMS(lcms).anno_finale, lista_periodi_CMS(lcms).quarto_finale) >= 0 Then
+				If comparatore.ComparaPeriodi(ANNO + ANNO_OFFSET, QUARTO + 1, lista_periodi_CMS(lcms).anno_finale, lista_periodi_CMS(lcms).quarto_finale) >= 0 Then
 					lcms = lcms + 1
 				End If
 			End If
@@ -1714,14 +1714,14 @@ Partial Public Class dati_ricalcolo
 				l_DataGrid.Rows(i).Cells(j).Style.Alignment = ALLINEAMENTO_DEFAULT
 
 				'avvia avanzamento
-				If comparatore.ComparaPeriodi(ANNO + 1900, QUARTO + 1, lista_periodi_Spese(lspe).anno_finale, lista_periodi_Spese(lspe).quarto_finale) >= 0 Then
+				If comparatore.ComparaPeriodi(ANNO + ANNO_OFFSET, QUARTO + 1, lista_periodi_Spese(lspe).anno_finale, lista_periodi_Spese(lspe).quarto_finale) >= 0 Then
 					lspe = lspe + 1
 				End If
 			End If
 
 			If p1 Then
 				j = 0
-				l_DataGrid.Rows(i).Cells(j).Value = (QUARTO + 1).ToString & "-" & (ANNO + 1900).ToString
+				l_DataGrid.Rows(i).Cells(j).Value = (QUARTO + 1).ToString & "-" & (ANNO + ANNO_OFFSET).ToString
 				l_DataGrid.Rows(i).Cells(j).Style.Alignment = ALLINEAMENTO_DEFAULT
 			End If
 
@@ -3721,12 +3721,12 @@ Partial Public Class dati_ricalcolo
 		Dim l_anno As Integer
 		Dim l_quarto As Byte
 		calcolatore_banca.trova_trimestre_capitalizzazione(l_ultima_data_possibile, l_anno_fine, l_quarto_fine)
-		Dim n_fine As Integer = Math.Min((l_anno_fine - 1900) * 4 + l_quarto_fine - 1, 200 * 4 + 3)
+		Dim n_fine As Integer = Math.Min((l_anno_fine - ANNO_OFFSET) * 4 + l_quarto_fine - 1, 200 * 4 + 3)
 		dati_trimestre.trova_trimestre_solare(lsoglia_passaggio_creditori, l_anno, l_quarto)
-		Dim n_banca As Integer = (l_anno - 1900) * 4 + l_quarto - 1
+		Dim n_banca As Integer = (l_anno - ANNO_OFFSET) * 4 + l_quarto - 1
 		' semplice dopo il 31/12/2013, annuale dalla riforma art. 120 TUB (in vigore dal 1/10/2016)
-		Dim n_2013 As Integer = (2013 - 1900) * 4 + 3
-		Dim n_TUB As Integer = (2016 - 1900) * 4 + 2
+		Dim n_2013 As Integer = (2013 - ANNO_OFFSET) * 4 + 3
+		Dim n_TUB As Integer = (2016 - ANNO_OFFSET) * 4 + 2
 
 		Dim ante() As tipo_capitalizzazione = {ante_creditori, ante_debitori, ante_CMS, ante_spese}
 		Dim post() As tipo_capitalizzazione = {post_creditori, post_debitori, post_CMS, post_spese}
@@ -3738,7 +3738,7 @@ Partial Public Class dati_ricalcolo
 		For c As Integer = 0 To 3
 			liste(c) = New List(Of dati_periodo)
 			dati_trimestre.trova_trimestre_solare(soglia(c), l_anno, l_quarto)
-			Dim n_soglia As Integer = Math.Min((l_anno - 1900) * 4 + l_quarto - 1, n_fine)
+			Dim n_soglia As Integer = Math.Min((l_anno - ANNO_OFFSET) * 4 + l_quarto - 1, n_fine)
 			Dim n As Integer = 0
 			While n <= n_fine
 				' tratto di capitalizzazione omogenea in cui cade il trimestre n: nessun periodo lo scavalca
@@ -3790,11 +3790,11 @@ Partial Public Class dati_ricalcolo
 				Dim l_periodo As New dati_periodo
 				With l_periodo
 					.saldo_scalare_finale = 0
-					.anno_iniziale = n \ 4 + 1900
+					.anno_iniziale = n \ 4 + ANNO_OFFSET
 					.quarto_iniziale = CByte(n Mod 4 + 1)
-					.anno_finale = n_end \ 4 + 1900
+					.anno_finale = n_end \ 4 + ANNO_OFFSET
 					.quarto_finale = CByte(n_end Mod 4 + 1)
-					.anno_capital = n_cap \ 4 + 1900
+					.anno_capital = n_cap \ 4 + ANNO_OFFSET
 					.quarto_capital = CByte(n_cap Mod 4 + 1)
 					' TUB: gli interessi debitori annuali sono addebitati il 1 marzo dell'anno successivo
 					If TUB AndAlso c = 1 Then .forced_date = New Date(.anno_capital + 1, 3, 1)

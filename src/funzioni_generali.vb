@@ -36,8 +36,8 @@ Module funzioni_generali
                 ' Integer. The final factor is always the initial one times
                 ' FATTORE_ORDINE_OPERAZIONE_LUT. For example, i = 124 and j = 2 give 202430 as the
                 ' initial value and 202430000000 as the final value.
-                FATTORE_ORDINE_FINALE_LUT(i, j) = (j + 1) * 10000000L + (i + 1900) * 100000000L
-                FATTORE_ORDINE_INIZIALE_LUT(i, j) = (j + 1) * 10L + (i + 1900) * 100L
+                FATTORE_ORDINE_FINALE_LUT(i, j) = (j + 1) * 10000000L + (i + ANNO_OFFSET) * 100000000L
+                FATTORE_ORDINE_INIZIALE_LUT(i, j) = (j + 1) * 10L + (i + ANNO_OFFSET) * 100L
             Next
         Next
 

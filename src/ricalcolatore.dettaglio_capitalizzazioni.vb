@@ -335,18 +335,18 @@ Partial Public Class ricalcolatore
 
             'creditori
             'da competenze
-            If IsNothing(m_capitalizzazioni_creditori(anno_ric - 1900, quarto_ric - 1)) = False Then
+            If IsNothing(m_capitalizzazioni_creditori(anno_ric - ANNO_OFFSET, quarto_ric - 1)) = False Then
 
                 ' The stored recalculated list is converted to the requested currency here. The
                 ' quarter's flag is switched further down, so a later call with the same currency
                 ' does not convert it a second time.
-                If m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
-                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(anno_ric - 1900, quarto_ric - 1))
-                ElseIf m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
-                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(anno_ric - 1900, quarto_ric - 1))
+                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
+                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(anno_ric - ANNO_OFFSET, quarto_ric - 1))
+                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
+                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(anno_ric - ANNO_OFFSET, quarto_ric - 1))
                 End If
 
-                For Each riga In m_capitalizzazioni_creditori(anno_ric - 1900, quarto_ric - 1)
+                For Each riga In m_capitalizzazioni_creditori(anno_ric - ANNO_OFFSET, quarto_ric - 1)
                     If riga.avere <> 0 Or riga.dare <> 0 Then
                         ' The same sign rule as the bank side applies: credit interest is summed
                         ' as avere minus dare.
@@ -366,15 +366,15 @@ Partial Public Class ricalcolatore
 
             'debitori
             'da competenze
-            If IsNothing(m_capitalizzazioni_debitori(anno_ric - 1900, quarto_ric - 1)) = False Then
+            If IsNothing(m_capitalizzazioni_debitori(anno_ric - ANNO_OFFSET, quarto_ric - 1)) = False Then
 
-                If m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
-                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(anno_ric - 1900, quarto_ric - 1))
-                ElseIf m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
-                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(anno_ric - 1900, quarto_ric - 1))
+                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
+                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(anno_ric - ANNO_OFFSET, quarto_ric - 1))
+                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
+                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(anno_ric - ANNO_OFFSET, quarto_ric - 1))
                 End If
 
-                For Each riga In m_capitalizzazioni_debitori(anno_ric - 1900, quarto_ric - 1)
+                For Each riga In m_capitalizzazioni_debitori(anno_ric - ANNO_OFFSET, quarto_ric - 1)
                     If riga.avere <> 0 Or riga.dare <> 0 Then
                         totale_dare_capitalizzazioni_titolo_ric_debitori += riga.dare - riga.avere
                         esistenza_movimenti_ricalcolo_trimestre = True
@@ -389,15 +389,15 @@ Partial Public Class ricalcolatore
             End If
 
             'CMS
-            If IsNothing(m_capitalizzazioni_CMS(anno_ric - 1900, quarto_ric - 1)) = False Then
+            If IsNothing(m_capitalizzazioni_CMS(anno_ric - ANNO_OFFSET, quarto_ric - 1)) = False Then
 
-                If m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
-                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(anno_ric - 1900, quarto_ric - 1))
-                ElseIf m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
-                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(anno_ric - 1900, quarto_ric - 1))
+                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
+                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(anno_ric - ANNO_OFFSET, quarto_ric - 1))
+                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
+                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(anno_ric - ANNO_OFFSET, quarto_ric - 1))
                 End If
 
-                For Each riga In m_capitalizzazioni_CMS(anno_ric - 1900, quarto_ric - 1)
+                For Each riga In m_capitalizzazioni_CMS(anno_ric - ANNO_OFFSET, quarto_ric - 1)
                     If riga.avere <> 0 Or riga.dare <> 0 Then
                         totale_dare_capitalizzazioni_titolo_ric_CMS += riga.dare - riga.avere
                         esistenza_movimenti_ricalcolo_trimestre = True
@@ -411,23 +411,23 @@ Partial Public Class ricalcolatore
                 Next
             End If
 
-            If IsNothing(m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1)) = False Then
+            If IsNothing(m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)) = False Then
 
-                If m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
-                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1))
-                ElseIf m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
-                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1))
+                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
+                    riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1))
+                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
+                    riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1))
                 End If
 
                 ' The split into spese and rettifica rows happens only when the quarter has
                 ' exactly one spese row. With several rows they are listed unchanged, and the bank
                 ' rettifiche are not taken out.
-                If m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1).Count = 1 Then
+                If m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1).Count = 1 Then
                     ' The code works on a clone, so the stored list keeps its amounts for later
                     ' calls. flag_ordine is set explicitly: spese row n, interest rettifica n + 1,
                     ' CMS rettifica n + 2. This fixes their order after the sort.
-                    riga = m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1)(0).Clone
-                    riga.flag_ordine = m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1)(0).flag_ordine
+                    riga = m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)(0).Clone
+                    riga.flag_ordine = m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)(0).flag_ordine
                     ' The bank's rettifiche for this quarter are taken out of the single
                     ' recalculated spese row here and shown again as rows of their own below, so
                     ' the quarter's net dare minus avere does not change. Example: spese dare 50,
@@ -481,8 +481,8 @@ Partial Public Class ricalcolatore
                     ' The rettifica rows are cloned from the stored, unadjusted spese row, so they
                     ' carry its dates and nota. Only their amounts, description and nota wording
                     ' change.
-                    Dim riga_rettifica_int As riga_movimenti = m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1)(0).Clone
-                    riga_rettifica_int.flag_ordine = m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1)(0).flag_ordine + 1
+                    Dim riga_rettifica_int As riga_movimenti = m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)(0).Clone
+                    riga_rettifica_int.flag_ordine = m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)(0).flag_ordine + 1
                     riga_rettifica_int.dare = totale_rettifiche_interessi_creditori
                     riga_rettifica_int.avere = totale_rettifiche_interessi_debitori
 
@@ -508,8 +508,8 @@ Partial Public Class ricalcolatore
                         globale_dare_ric_trimestre += riga_rettifica_int.dare
                     End If
 
-                    Dim riga_rettifica_cms As riga_movimenti = m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1)(0).Clone
-                    riga_rettifica_cms.flag_ordine = m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1)(0).flag_ordine + 2
+                    Dim riga_rettifica_cms As riga_movimenti = m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)(0).Clone
+                    riga_rettifica_cms.flag_ordine = m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)(0).flag_ordine + 2
                     riga_rettifica_cms.dare = totale_rettifiche_usura_chimica_dare
                     riga_rettifica_cms.avere = totale_rettifiche_usura_chimica
 
@@ -535,7 +535,7 @@ Partial Public Class ricalcolatore
 
                 Else
 
-                    For Each riga In m_capitalizzazioni_spese(anno_ric - 1900, quarto_ric - 1)
+                    For Each riga In m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)
                         If riga.avere <> 0 Or riga.dare <> 0 Then
                             totale_dare_capitalizzazioni_titolo_ric_spese += riga.dare - riga.avere
                             esistenza_movimenti_ricalcolo_trimestre = True
@@ -645,10 +645,10 @@ Partial Public Class ricalcolatore
             ' This flag may change only after all four categories of the quarter have been
             ' converted; changing it earlier would leave the later categories in the old currency.
             ' It changes even when every list of the quarter is Nothing.
-            If m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
-                m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 1
-            ElseIf m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
-                m_capitalizzazioni_valuta(anno_ric - 1900, quarto_ric - 1) = 0
+            If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
+                m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1
+            ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
+                m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0
             End If
 
 

@@ -159,10 +159,10 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
         ' Arrays are indexed from 1900 and by quarter minus one: quarter 3 of 2001 reads element
         ' (101, 2). A year before 1900 or a quarter of 0 falls outside the arrays.
-        deb_trimestre = m_capitalizzazioni_debitori(l_anno - 1900, l_quarto - 1)
-        cr_trimestre = m_capitalizzazioni_creditori(l_anno - 1900, l_quarto - 1)
-        CMS_trimestre = m_capitalizzazioni_CMS(l_anno - 1900, l_quarto - 1)
-        spese_trimestre = m_capitalizzazioni_spese(l_anno - 1900, l_quarto - 1)
+        deb_trimestre = m_capitalizzazioni_debitori(l_anno - ANNO_OFFSET, l_quarto - 1)
+        cr_trimestre = m_capitalizzazioni_creditori(l_anno - ANNO_OFFSET, l_quarto - 1)
+        CMS_trimestre = m_capitalizzazioni_CMS(l_anno - ANNO_OFFSET, l_quarto - 1)
+        spese_trimestre = m_capitalizzazioni_spese(l_anno - ANNO_OFFSET, l_quarto - 1)
 
 
         ' Must be set before the bold font is built from it. It must also be set before any
@@ -282,7 +282,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
 
         ' Convert to displayed currency (m_capitalizzazioni_valuta altrimenti viene convertita d'ufficio)
-        If m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = 1 And m_tipo_valuta = 0 Then
+        If m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 1 And m_tipo_valuta = 0 Then
             If Not IsNothing(cr_trimestre) Then
                 riga_movimenti.Converti_Euro2Lira(cr_trimestre)
             End If
@@ -299,9 +299,9 @@ Partial Public Class ricalcolatore : Implements IDisposable
                 riga_movimenti.Converti_Euro2Lira(spese_trimestre)
             End If
 
-            m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = 0
+            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 0
 
-        ElseIf m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = 0 And m_tipo_valuta = 1 Then
+        ElseIf m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 0 And m_tipo_valuta = 1 Then
             If Not IsNothing(cr_trimestre) Then
                 riga_movimenti.Converti_Lira2Euro(cr_trimestre)
             End If
@@ -318,7 +318,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
                 riga_movimenti.Converti_Lira2Euro(spese_trimestre)
             End If
 
-            m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = 1
+            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 1
 
         End If
 

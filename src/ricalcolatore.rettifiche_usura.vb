@@ -519,7 +519,7 @@ Partial Public Class ricalcolatore
                                             Optional ByVal avere_in_riduzione As Int64 = 0) As riga_movimenti
         ' The correcting entry is only returned. The caller has to post it.
         Dim movimento_rettifica As riga_movimenti = New riga_movimenti
-        Dim data_rettifica As Date = calcolatore_banca.data_fine_capitalizzazione(I + 1900, CByte(J + 1))
+        Dim data_rettifica As Date = calcolatore_banca.data_fine_capitalizzazione(I + ANNO_OFFSET, CByte(J + 1))
 
         movimento_rettifica.SetAllData(data_rettifica, data_rettifica, 0, avere_in_conto, tipo_operazione.storno_avere, tipo_rimessa.mai, 0, 0, _
                                        riga_movimenti.CalcolaDataDisponibilità(data_rettifica, data_rettifica, tipo_operazione.storno_avere), _

@@ -35,10 +35,10 @@ Partial Public Class ricalcolatore
         ' Indexed by (anno - 1900, quarto - 1), so quarto must be 1 to 4 and anno must fall within
         ' the array bounds, or an IndexOutOfRangeException is thrown. A Nothing list means no
         ' recalculated movements of that kind.
-        esiste_dato = Not IsNothing(m_capitalizzazioni_debitori(trimestre.anno - 1900, trimestre.quarto - 1)) Or _
-            Not IsNothing(m_capitalizzazioni_creditori(trimestre.anno - 1900, trimestre.quarto - 1)) Or _
-            Not IsNothing(m_capitalizzazioni_CMS(trimestre.anno - 1900, trimestre.quarto - 1)) Or _
-            Not IsNothing(m_capitalizzazioni_spese(trimestre.anno - 1900, trimestre.quarto - 1))
+        esiste_dato = Not IsNothing(m_capitalizzazioni_debitori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Or _
+            Not IsNothing(m_capitalizzazioni_creditori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Or _
+            Not IsNothing(m_capitalizzazioni_CMS(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Or _
+            Not IsNothing(m_capitalizzazioni_spese(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1))
         ' Bank entries are checked only when no recalculated list exists. The list must hold at
         ' least one entry per tipo_competenza value.
         If Not esiste_dato Then
@@ -86,29 +86,29 @@ Partial Public Class ricalcolatore
         ' dare minus avere. A positive value is therefore a credit for the first two and a charge
         ' for the other two. The rows below rely on these signs.
         importo_creditori = 0
-        If Not IsNothing(m_capitalizzazioni_creditori(trimestre.anno - 1900, trimestre.quarto - 1)) Then
-            For Each m In m_capitalizzazioni_creditori(trimestre.anno - 1900, trimestre.quarto - 1)
+        If Not IsNothing(m_capitalizzazioni_creditori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Then
+            For Each m In m_capitalizzazioni_creditori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)
                 importo_creditori = importo_creditori + m.avere - m.dare
             Next
         End If
 
         importo_spese_dirimpetto = 0
-        If Not IsNothing(m_capitalizzazioni_debitori(trimestre.anno - 1900, trimestre.quarto - 1)) Then
-            For Each m In m_capitalizzazioni_debitori(trimestre.anno - 1900, trimestre.quarto - 1)
+        If Not IsNothing(m_capitalizzazioni_debitori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Then
+            For Each m In m_capitalizzazioni_debitori(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)
                 importo_spese_dirimpetto = importo_spese_dirimpetto - m.avere + m.dare
             Next
         End If
 
         poste_attive = 0
-        If Not IsNothing(m_capitalizzazioni_CMS(trimestre.anno - 1900, trimestre.quarto - 1)) Then
-            For Each m In m_capitalizzazioni_CMS(trimestre.anno - 1900, trimestre.quarto - 1)
+        If Not IsNothing(m_capitalizzazioni_CMS(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Then
+            For Each m In m_capitalizzazioni_CMS(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)
                 poste_attive = poste_attive - m.avere + m.dare
             Next
         End If
 
         poste_buone = 0
-        If Not IsNothing(m_capitalizzazioni_spese(trimestre.anno - 1900, trimestre.quarto - 1)) Then
-            For Each m In m_capitalizzazioni_spese(trimestre.anno - 1900, trimestre.quarto - 1)
+        If Not IsNothing(m_capitalizzazioni_spese(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Then
+            For Each m In m_capitalizzazioni_spese(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)
                 poste_buone = poste_buone + m.avere - m.dare
             Next
         End If
@@ -116,13 +116,13 @@ Partial Public Class ricalcolatore
         ' Conversion runs only when the currency recorded for the recalculated quarter differs
         ' from the quarter's own currency. When the currencies match, the four amounts are left
         ' untouched.
-        If m_capitalizzazioni_valuta(trimestre.anno - 1900, trimestre.quarto - 1) = tipo_valuta.lira And _
+        If m_capitalizzazioni_valuta(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = tipo_valuta.lira And _
             trimestre.tipo_valuta = tipo_valuta.euro Then
             riga_valori_competenza.Converti_Euro2Lira(importo_creditori)
             riga_valori_competenza.Converti_Euro2Lira(importo_spese_dirimpetto)
             riga_valori_competenza.Converti_Euro2Lira(poste_attive)
             riga_valori_competenza.Converti_Euro2Lira(poste_buone)
-        ElseIf m_capitalizzazioni_valuta(trimestre.anno - 1900, trimestre.quarto - 1) = tipo_valuta.euro And _
+        ElseIf m_capitalizzazioni_valuta(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = tipo_valuta.euro And _
             trimestre.tipo_valuta = tipo_valuta.lira Then
             riga_valori_competenza.Converti_Lira2Euro(importo_creditori)
             riga_valori_competenza.Converti_Lira2Euro(importo_spese_dirimpetto)

@@ -39,43 +39,43 @@ Partial Public Class ricalcolatore
         If IsNothing(l_DataGrid) Then Exit Sub
 
         'Assegna le competenze disponibili
-        If Not IsNothing(m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(0) = m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(0) = Nothing
+        If Not IsNothing(m_competenze_banca(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(0) = m_competenze_banca(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(0) = Nothing
         ' Every store here and below is indexed by year minus 1900 and quarter minus one. For
         ' example, year 2004, quarter 2 reads slot (104, 1). An l_quarto of 0 gives index -1 and
         ' throws.
-        If Not IsNothing(m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(1) = m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(1) = Nothing
-        If Not IsNothing(m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(2) = m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(2) = Nothing
-        If Not IsNothing(m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(3) = m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(3) = Nothing
+        If Not IsNothing(m_competenze_banca_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(1) = m_competenze_banca_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(1) = Nothing
+        If Not IsNothing(m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(2) = m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(2) = Nothing
+        If Not IsNothing(m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori)) Then competenze_disponibili(3) = m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori).Clone Else competenze_disponibili(3) = Nothing
 
         'Assegna le competenze CMS
-        If Not IsNothing(m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(0) = m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(0) = Nothing
-        If Not IsNothing(m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(1) = m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(1) = Nothing
-        If Not IsNothing(m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(2) = m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(2) = Nothing
-        If Not IsNothing(m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(3) = m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(3) = Nothing
+        If Not IsNothing(m_competenze_banca(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(0) = m_competenze_banca(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(0) = Nothing
+        If Not IsNothing(m_competenze_banca_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(1) = m_competenze_banca_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(1) = Nothing
+        If Not IsNothing(m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(2) = m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(2) = Nothing
+        If Not IsNothing(m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS)) Then competenze_disponibili_cms(3) = m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS).Clone Else competenze_disponibili_cms(3) = Nothing
 
         'Assegna le spese/storni bancarie
-        If Not IsNothing(m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(0) = m_competenze_banca(l_anno - 1900, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(0) = Nothing
-        If Not IsNothing(m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(1) = m_competenze_banca_extra(l_anno - 1900, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(1) = Nothing
-        If Not IsNothing(m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(2) = m_competenze(l_anno - 1900, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(2) = Nothing
-        If Not IsNothing(m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(3) = m_competenze_extra(l_anno - 1900, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(3) = Nothing
+        If Not IsNothing(m_competenze_banca(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(0) = m_competenze_banca(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(0) = Nothing
+        If Not IsNothing(m_competenze_banca_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(1) = m_competenze_banca_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(1) = Nothing
+        If Not IsNothing(m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(2) = m_competenze(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(2) = Nothing
+        If Not IsNothing(m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese)) Then competenze_disponibili_storni(3) = m_competenze_extra(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese).Clone Else competenze_disponibili_storni(3) = Nothing
 
         'Assegna l'ammontare dei valori iniziali nella contabilità
-        valore_iniziale(0) = m_competenze_banca_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)
+        valore_iniziale(0) = m_competenze_banca_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori)
         ' Initial values are read whether or not the matching entry exists. The vertical blocks
         ' use the recalculated initial values even when the recalculated entry is Nothing.
-        valore_iniziale(1) = m_competenze_banca_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)
-        valore_iniziale(2) = m_competenze_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)
-        valore_iniziale(3) = m_competenze_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.debitori)
+        valore_iniziale(1) = m_competenze_banca_extra_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori)
+        valore_iniziale(2) = m_competenze_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori)
+        valore_iniziale(3) = m_competenze_extra_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.debitori)
 
         'Assegna l'ammontare dei valori iniziali nella contabilità
-        valore_iniziale_cms(0) = m_competenze_banca_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)
-        valore_iniziale_cms(1) = m_competenze_banca_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)
-        valore_iniziale_cms(2) = m_competenze_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)
-        valore_iniziale_cms(3) = m_competenze_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.CMS)
-        valore_iniziale_storni(0) = m_competenze_banca_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.spese)
-        valore_iniziale_storni(1) = m_competenze_banca_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.spese)
-        valore_iniziale_storni(2) = m_competenze_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.spese)
-        valore_iniziale_storni(3) = m_competenze_extra_iniziale(l_anno - 1900, l_quarto - 1, indice_competenza.spese)
+        valore_iniziale_cms(0) = m_competenze_banca_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS)
+        valore_iniziale_cms(1) = m_competenze_banca_extra_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS)
+        valore_iniziale_cms(2) = m_competenze_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS)
+        valore_iniziale_cms(3) = m_competenze_extra_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.CMS)
+        valore_iniziale_storni(0) = m_competenze_banca_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese)
+        valore_iniziale_storni(1) = m_competenze_banca_extra_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese)
+        valore_iniziale_storni(2) = m_competenze_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese)
+        valore_iniziale_storni(3) = m_competenze_extra_iniziale(l_anno - ANNO_OFFSET, l_quarto - 1, indice_competenza.spese)
 
         'Converte l'ammontare dei valori iniziali nella contabilità nella valuta richiesta
         If l_tipo_valuta = tipo_valuta.lira Then
@@ -826,21 +826,21 @@ Partial Public Class ricalcolatore
                 'ex sentenza: valori iniziali delle competenze ricalcolate
                 If m_calcola_extra Then
                     For q As Integer = 0 To 2
-                        If Not IsNothing(m_competenze(trimestre.anno - 1900, trimestre.quarto - 1, q)) Then
-                            m_competenze_iniziale(trimestre.anno - 1900, trimestre.quarto - 1, q) = m_competenze(trimestre.anno - 1900, trimestre.quarto - 1, q).dare - m_competenze(trimestre.anno - 1900, trimestre.quarto - 1, q).avere
+                        If Not IsNothing(m_competenze(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1, q)) Then
+                            m_competenze_iniziale(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1, q) = m_competenze(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1, q).dare - m_competenze(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1, q).avere
                         End If
-                        If Not IsNothing(m_competenze_extra(trimestre.anno - 1900, trimestre.quarto - 1, q)) Then
-                            m_competenze_extra_iniziale(trimestre.anno - 1900, trimestre.quarto - 1, q) = m_competenze_extra(trimestre.anno - 1900, trimestre.quarto - 1, q).dare - m_competenze_extra(trimestre.anno - 1900, trimestre.quarto - 1, q).avere
+                        If Not IsNothing(m_competenze_extra(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1, q)) Then
+                            m_competenze_extra_iniziale(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1, q) = m_competenze_extra(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1, q).dare - m_competenze_extra(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1, q).avere
                         End If
                     Next
                     'competenze negative (rettifiche): la parte oltre il residuo dei trimestri precedenti va subito in conto
                     If m_parametri.abilita_controllo_rettifiche Then
                         For Each lato As riga_movimenti(,,) In {m_competenze_extra, m_competenze}
                             For q As Integer = 0 To 2
-                                Dim c As riga_movimenti = lato(trimestre.anno - 1900, trimestre.quarto - 1, q)
+                                Dim c As riga_movimenti = lato(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1, q)
                                 If IsNothing(c) OrElse c.avere - c.dare <= 0 Then Continue For
-                                Dim avere_in_conto As Long = c.avere - c.dare - Math.Max(Calcola_Residuo_Rettifica(lato, trimestre.anno - 1900, CByte(trimestre.quarto - 1), q), 0)
-                                If avere_in_conto > 0 Then m_movimenti_complessivi.Add(Paga_Residuo_Rettifica(c, avere_in_conto, trimestre.anno - 1900, CByte(trimestre.quarto - 1)))
+                                Dim avere_in_conto As Long = c.avere - c.dare - Math.Max(Calcola_Residuo_Rettifica(lato, trimestre.anno - ANNO_OFFSET, CByte(trimestre.quarto - 1), q), 0)
+                                If avere_in_conto > 0 Then m_movimenti_complessivi.Add(Paga_Residuo_Rettifica(c, avere_in_conto, trimestre.anno - ANNO_OFFSET, CByte(trimestre.quarto - 1)))
                             Next
                         Next
                     End If
@@ -901,13 +901,13 @@ Partial Public Class ricalcolatore
                     Next
                     trimestre.Aggiorna_valuta_dati_usura_ricalcolo(VALUTA_LIRE)
                     For c As Integer = 0 To 3
-                        If Not IsNothing(capitalizzazioni(c)(trimestre.anno - 1900, trimestre.quarto - 1)) Then
+                        If Not IsNothing(capitalizzazioni(c)(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1)) Then
                             'copie: le stesse righe restano in euro nelle competenze (ex sentenza)
-                            capitalizzazioni(c)(trimestre.anno - 1900, trimestre.quarto - 1) = capitalizzazioni(c)(trimestre.anno - 1900, trimestre.quarto - 1).ConvertAll(Function(r) r.Clone)
-                            riga_movimenti.Converti_Euro2Lira(capitalizzazioni(c)(trimestre.anno - 1900, trimestre.quarto - 1))
+                            capitalizzazioni(c)(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = capitalizzazioni(c)(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1).ConvertAll(Function(r) r.Clone)
+                            riga_movimenti.Converti_Euro2Lira(capitalizzazioni(c)(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1))
                         End If
                     Next
-                    m_capitalizzazioni_valuta(trimestre.anno - 1900, trimestre.quarto - 1) = VALUTA_LIRE
+                    m_capitalizzazioni_valuta(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = VALUTA_LIRE
                 End If
             Next
 
@@ -964,9 +964,9 @@ Partial Public Class ricalcolatore
                     m_scalare_complessivo = l_scalare
                     m_postergati_complessivi = postergati
                 Else
-                    m_scalare_trimestre(lista_trimestri(k).anno - 1900, lista_trimestri(k).quarto - 1) = l_scalare
-                    m_postergati_trimestre(lista_trimestri(k).anno - 1900, lista_trimestri(k).quarto - 1) = postergati
-                    m_saldo_finale_trimestre(lista_trimestri(k).anno - 1900, lista_trimestri(k).quarto - 1) = l_scalare(l_scalare.Count - 1).saldi
+                    m_scalare_trimestre(lista_trimestri(k).anno - ANNO_OFFSET, lista_trimestri(k).quarto - 1) = l_scalare
+                    m_postergati_trimestre(lista_trimestri(k).anno - ANNO_OFFSET, lista_trimestri(k).quarto - 1) = postergati
+                    m_saldo_finale_trimestre(lista_trimestri(k).anno - ANNO_OFFSET, lista_trimestri(k).quarto - 1) = l_scalare(l_scalare.Count - 1).saldi
                 End If
             Next
 
@@ -1024,7 +1024,7 @@ Partial Public Class ricalcolatore
     ''' La rimessa pagante e' quella del conto ricalcolato, e le competenze ridotte si riportano nelle loro copie in conto (l_in_conto).
     ''' </summary>
     Private Sub Gestisci_rimesse_solutorie(ByVal l_trimestre As dati_trimestre, ByVal l_lista_fidi As List(Of riga_condizioni_competenza), ByVal l_in_conto As Dictionary(Of riga_movimenti, riga_movimenti))
-        Dim currI As Integer = l_trimestre.anno - 1900
+        Dim currI As Integer = l_trimestre.anno - ANNO_OFFSET
         Dim currJ As Byte = CByte(l_trimestre.quarto - 1)
         Dim pagabili() As Boolean = {m_parametri.paga_debitori, m_parametri.paga_CMS, m_parametri.paga_spese}
         For Each originale As riga_movimenti In m_movimenti_complessivi.ToArray
@@ -1313,7 +1313,7 @@ Partial Public Class ricalcolatore
                 Call Me.scrivi_competenza(l_trimestre.competenza_globale_CMS_ricalcolo, l_tipo, True, Nothing)
             Else
                 Call Me.scrivi_competenza(l_trimestre.competenza_globale_Cred_ricalcolo, l_tipo, _
-                    True, CObj(Me.m_dettagli_creditori(l_trimestre.anno - 1900, l_trimestre.quarto - 1)))
+                    True, CObj(Me.m_dettagli_creditori(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1)))
             End If
         Else
             ' Summary mode: the quarter label goes in the first row and all types go through
@@ -1384,8 +1384,8 @@ Partial Public Class ricalcolatore
         Dim l_quarto As Byte = QUARTO
         Do While comparatore.ComparaPeriodi(l_anno, l_quarto, ANNO_END, QUARTO_END) <= 0 AndAlso l_anno <= 2100
             Dim dettagli() As dati_creditori = {New dati_creditori, New dati_creditori}
-            If Not IsNothing(l_dettagli_banca) Then dettagli(0) = l_dettagli_banca(l_anno - 1900, l_quarto - 1)
-            dettagli(1) = m_dettagli_creditori(l_anno - 1900, l_quarto - 1)
+            If Not IsNothing(l_dettagli_banca) Then dettagli(0) = l_dettagli_banca(l_anno - ANNO_OFFSET, l_quarto - 1)
+            dettagli(1) = m_dettagli_creditori(l_anno - ANNO_OFFSET, l_quarto - 1)
             If dettagli(0).interessi_lordi <> 0 OrElse dettagli(0).ritenuta_fiscale <> 0 OrElse dettagli(0).data_capital <> Nothing OrElse _
                dettagli(1).interessi_lordi <> 0 OrElse dettagli(1).ritenuta_fiscale <> 0 OrElse dettagli(1).data_capital <> Nothing Then
                 trovato = True

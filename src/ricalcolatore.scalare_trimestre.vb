@@ -32,7 +32,7 @@ Partial Public Class ricalcolatore
             End If
             ' These exits come before the grid is cleared, so a missing grid, calculation or
             ' quarter leaves the previous content on screen and shows no message.
-            If IsNothing(m_scalare_trimestre(l_trimestre.anno - 1900, l_trimestre.quarto - 1)) Then
+            If IsNothing(m_scalare_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1)) Then
                 Exit Sub
             End If
 
@@ -170,7 +170,7 @@ Partial Public Class ricalcolatore
             '******************************************************************************
             '
             ' propongo l'aggiornamento delle colonne : devo distinguere se ho i dati ad una o a due colonne
-            Dim elenco_riga_scalare As List(Of riga_scalare) = m_scalare_trimestre(l_trimestre.anno - 1900, l_trimestre.quarto - 1)
+            Dim elenco_riga_scalare As List(Of riga_scalare) = m_scalare_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1)
 
             'imposto la data di confronto ad inizio trimestre
             comparatore.data_confronto = dati_trimestre.data_inizio_contabile(l_trimestre.anno, l_trimestre.quarto)
@@ -372,7 +372,7 @@ Partial Public Class ricalcolatore
 
             ' Each postponed amount is shown only when it is nonzero.
             Dim visualizza_postergati_scalare As Boolean = (indice_ultima_nota_banca = l_trimestre.lista_scalare.Count - 1) And (l_trimestre.postergati_scalare <> 0)
-            Dim visualizza_postergati_competenza As Boolean = (indice_ultima_nota_ricalcolato = elenco_riga_scalare.Count - 1) And (m_postergati_trimestre(l_trimestre.anno - 1900, l_trimestre.quarto - 1) <> 0)
+            Dim visualizza_postergati_competenza As Boolean = (indice_ultima_nota_ricalcolato = elenco_riga_scalare.Count - 1) And (m_postergati_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1) <> 0)
 
             ' ora aggiungo i postergati 
             rate = 0.0
@@ -408,7 +408,7 @@ Partial Public Class ricalcolatore
                     ' nothing on this row.
                     m_col_index = 7
                     Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
-                    postergati_valuta = m_postergati_trimestre(l_trimestre.anno - 1900, l_trimestre.quarto - 1)
+                    postergati_valuta = m_postergati_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1)
                     If l_tipo_valuta = 0 Then ' 0 significa lire
                         riga_valori_competenza.Converti_Euro2Lira(postergati_valuta)
                     End If

@@ -111,8 +111,8 @@ Partial Public Class ricalcolatore
             ' The capitalisation tables are indexed by year − 1900 and quarter − 1, so a period
             ' outside the array bounds throws. The value date is the first entry's valuta when the
             ' period has entries, otherwise the computed end of the capitalisation period.
-            If Not IsNothing(Me.m_capitalizzazioni_debitori(competenza.anno_capital - 1900, competenza.quarto_capital - 1)) AndAlso Me.m_capitalizzazioni_debitori(competenza.anno_capital - 1900, competenza.quarto_capital - 1).Count > 0 Then
-                l_valuta = Me.m_capitalizzazioni_debitori(competenza.anno_capital - 1900, competenza.quarto_capital - 1)(0).valuta
+            If Not IsNothing(Me.m_capitalizzazioni_debitori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)) AndAlso Me.m_capitalizzazioni_debitori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1).Count > 0 Then
+                l_valuta = Me.m_capitalizzazioni_debitori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)(0).valuta
             Else
                 l_valuta = calcolatore_banca.data_fine_capitalizzazione(competenza.anno_capital, competenza.quarto_capital)
             End If
@@ -120,8 +120,8 @@ Partial Public Class ricalcolatore
             l_valori = competenza.interessi_creditori
             l_interessi = competenza.dettagli_creditori
             l_interessi_extra = Nothing
-            If Not IsNothing(Me.m_capitalizzazioni_creditori(competenza.anno_capital - 1900, competenza.quarto_capital - 1)) AndAlso Me.m_capitalizzazioni_creditori(competenza.anno_capital - 1900, competenza.quarto_capital - 1).Count > 0 Then
-                l_valuta = Me.m_capitalizzazioni_creditori(competenza.anno_capital - 1900, competenza.quarto_capital - 1)(0).valuta
+            If Not IsNothing(Me.m_capitalizzazioni_creditori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)) AndAlso Me.m_capitalizzazioni_creditori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1).Count > 0 Then
+                l_valuta = Me.m_capitalizzazioni_creditori(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)(0).valuta
             Else
                 l_valuta = calcolatore_banca.data_fine_capitalizzazione(competenza.anno_capital, competenza.quarto_capital)
             End If
@@ -129,8 +129,8 @@ Partial Public Class ricalcolatore
             l_valori = competenza.cms
             l_interessi = competenza.dettagli_cms
             l_interessi_extra = competenza.dettagli_cms_extra
-            If Not IsNothing(Me.m_capitalizzazioni_CMS(competenza.anno_capital - 1900, competenza.quarto_capital - 1)) AndAlso Me.m_capitalizzazioni_CMS(competenza.anno_capital - 1900, competenza.quarto_capital - 1).Count > 0 Then
-                l_valuta = Me.m_capitalizzazioni_CMS(competenza.anno_capital - 1900, competenza.quarto_capital - 1)(0).valuta
+            If Not IsNothing(Me.m_capitalizzazioni_CMS(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)) AndAlso Me.m_capitalizzazioni_CMS(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1).Count > 0 Then
+                l_valuta = Me.m_capitalizzazioni_CMS(competenza.anno_capital - ANNO_OFFSET, competenza.quarto_capital - 1)(0).valuta
             Else
                 l_valuta = calcolatore_banca.data_fine_capitalizzazione(competenza.anno_capital, competenza.quarto_capital)
             End If

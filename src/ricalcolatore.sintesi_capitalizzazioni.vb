@@ -499,7 +499,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
                         l_spese_avere = 0
                         l_spese_dare = 0
 
-                        If (Not IsNothing(m_capitalizzazioni_creditori(l_anno - 1900, l_quarto - 1))) Then
+                        If (Not IsNothing(m_capitalizzazioni_creditori(l_anno - ANNO_OFFSET, l_quarto - 1))) Then
 
                             l_da_scrivere = True
 
@@ -507,13 +507,13 @@ Partial Public Class ricalcolatore : Implements IDisposable
                             ' m_capitalizzazioni_valuta, not on the bank quarter's currency. Both
                             ' indices are year - 1900 and quarter - 1, so quarter 3 of 2001 is
                             ' (101, 2).
-                            If (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
-                                Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(l_anno - 1900, l_quarto - 1))
-                            ElseIf (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
-                                Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(l_anno - 1900, l_quarto - 1))
+                            If (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
+                                Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(l_anno - ANNO_OFFSET, l_quarto - 1))
+                            ElseIf (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
+                                Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(l_anno - ANNO_OFFSET, l_quarto - 1))
                             End If
 
-                            For Each l_riga_mov In m_capitalizzazioni_creditori(l_anno - 1900, l_quarto - 1)
+                            For Each l_riga_mov In m_capitalizzazioni_creditori(l_anno - ANNO_OFFSET, l_quarto - 1)
 
                                 l_creditori_dare += l_riga_mov.dare
                                 l_creditori_avere += l_riga_mov.avere
@@ -524,17 +524,17 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                         End If
 
-                        If (Not IsNothing(m_capitalizzazioni_debitori(l_anno - 1900, l_quarto - 1))) Then
+                        If (Not IsNothing(m_capitalizzazioni_debitori(l_anno - ANNO_OFFSET, l_quarto - 1))) Then
 
                             l_da_scrivere = True
 
-                            If (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
-                                Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(l_anno - 1900, l_quarto - 1))
-                            ElseIf (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
-                                Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(l_anno - 1900, l_quarto - 1))
+                            If (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
+                                Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(l_anno - ANNO_OFFSET, l_quarto - 1))
+                            ElseIf (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
+                                Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(l_anno - ANNO_OFFSET, l_quarto - 1))
                             End If
 
-                            For Each l_riga_mov In m_capitalizzazioni_debitori(l_anno - 1900, l_quarto - 1)
+                            For Each l_riga_mov In m_capitalizzazioni_debitori(l_anno - ANNO_OFFSET, l_quarto - 1)
 
                                 l_debitori_dare += l_riga_mov.dare
                                 l_debitori_avere += l_riga_mov.avere
@@ -545,18 +545,18 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                         End If
 
-                        If (Not IsNothing(m_capitalizzazioni_CMS(l_anno - 1900, l_quarto - 1))) Then
+                        If (Not IsNothing(m_capitalizzazioni_CMS(l_anno - ANNO_OFFSET, l_quarto - 1))) Then
 
                             l_da_scrivere = True
 
-                            If (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
-                                Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(l_anno - 1900, l_quarto - 1))
-                            ElseIf (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
-                                Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(l_anno - 1900, l_quarto - 1))
+                            If (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
+                                Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(l_anno - ANNO_OFFSET, l_quarto - 1))
+                            ElseIf (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
+                                Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(l_anno - ANNO_OFFSET, l_quarto - 1))
                             End If
 
 
-                            For Each l_riga_mov In m_capitalizzazioni_CMS(l_anno - 1900, l_quarto - 1)
+                            For Each l_riga_mov In m_capitalizzazioni_CMS(l_anno - ANNO_OFFSET, l_quarto - 1)
 
                                 l_cms_dare += l_riga_mov.dare
                                 l_cms_avere += l_riga_mov.avere
@@ -567,17 +567,17 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
                         End If
 
-                        If (Not IsNothing(m_capitalizzazioni_spese(l_anno - 1900, l_quarto - 1))) Then
+                        If (Not IsNothing(m_capitalizzazioni_spese(l_anno - ANNO_OFFSET, l_quarto - 1))) Then
 
                             l_da_scrivere = True
 
-                            If (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
-                                Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(l_anno - 1900, l_quarto - 1))
-                            ElseIf (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
-                                Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(l_anno - 1900, l_quarto - 1))
+                            If (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
+                                Call riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(l_anno - ANNO_OFFSET, l_quarto - 1))
+                            ElseIf (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
+                                Call riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(l_anno - ANNO_OFFSET, l_quarto - 1))
                             End If
 
-                            For Each l_riga_mov In m_capitalizzazioni_spese(l_anno - 1900, l_quarto - 1)
+                            For Each l_riga_mov In m_capitalizzazioni_spese(l_anno - ANNO_OFFSET, l_quarto - 1)
 
                                 l_spese_dare += l_riga_mov.dare
                                 l_spese_avere += l_riga_mov.avere
@@ -759,10 +759,10 @@ Partial Public Class ricalcolatore : Implements IDisposable
                         ' through the conversion tests, because each test reads it. Switching it
                         ' earlier would skip the lists that follow. Once it matches l_tipo_valuta,
                         ' a later refresh in the same currency takes neither conversion branch.
-                        If (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
-                            m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.euro
-                        ElseIf (m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
-                            m_capitalizzazioni_valuta(l_anno - 1900, l_quarto - 1) = tipo_valuta.lira
+                        If (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.lira And l_tipo_valuta = tipo_valuta.euro) Then
+                            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.euro
+                        ElseIf (m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.euro And l_tipo_valuta = tipo_valuta.lira) Then
+                            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = tipo_valuta.lira
                         End If
 
                         ' RIGA 44

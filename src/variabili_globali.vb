@@ -99,7 +99,7 @@ Public Class dati_calcolo_banca
         ' One single-quarter period per quarter from 1900 Q1 up to and including the end quarter.
         ' l_quarto_corrente is a 0-based cursor, so the stored quarter is cursor + 1.
         While (True)
-            If (comparatore.ComparaPeriodi((l_anno_corrente + 1900), CByte(l_quarto_corrente + 1), l_anno_fine, l_quarto_iniziale) > 0) Then
+            If (comparatore.ComparaPeriodi((l_anno_corrente + ANNO_OFFSET), CByte(l_quarto_corrente + 1), l_anno_fine, l_quarto_iniziale) > 0) Then
                 Exit While
             End If
             ' This caps the walk at year 2100, so a later end date yields a list that stops there
@@ -111,7 +111,7 @@ Public Class dati_calcolo_banca
             Dim l_periodo As New dati_periodo
             With l_periodo
                 .saldo_scalare_finale = 0
-                .anno_iniziale = l_anno_corrente + 1900
+                .anno_iniziale = l_anno_corrente + ANNO_OFFSET
                 .quarto_iniziale = CByte(l_quarto_corrente + 1)
                 .anno_finale = .anno_iniziale
                 .quarto_finale = .quarto_iniziale
@@ -146,7 +146,7 @@ Public Class dati_calcolo_banca
         ' result is yearly periods for 1900–2009, then 2010 Q1–Q2, then one period per quarter
         ' from 2010 Q3 to 2012 Q3.
         While (True)
-            If (comparatore.ComparaPeriodi((l_anno_corrente + 1900), CByte(l_quarto_corrente + 1), l_anno_fine, l_quarto_iniziale) > 0) Then
+            If (comparatore.ComparaPeriodi((l_anno_corrente + ANNO_OFFSET), CByte(l_quarto_corrente + 1), l_anno_fine, l_quarto_iniziale) > 0) Then
                 Exit While
             End If
             If l_anno_corrente > 200 Then
@@ -158,9 +158,9 @@ Public Class dati_calcolo_banca
                 .saldo_scalare_finale = 0
 
                 ' qui comparo con la data in cui il tasso creditori diventa variabile
-                If (l_anno_corrente + 1900) < l_anno_partenza_creditori Then
+                If (l_anno_corrente + ANNO_OFFSET) < l_anno_partenza_creditori Then
                     ' anno in cui il cursore è minore della data di switch del tasso creditori
-                    .anno_iniziale = l_anno_corrente + 1900
+                    .anno_iniziale = l_anno_corrente + ANNO_OFFSET
                     ' Before the switch year, each year is a single period from Q1 to Q4,
                     ' capitalized in Q4.
                     .quarto_iniziale = 1
@@ -171,7 +171,7 @@ Public Class dati_calcolo_banca
 
                     l_anno_corrente += 1
                     l_quarto_corrente = 0
-                ElseIf (l_anno_corrente + 1900 = l_anno_partenza_creditori And CByte(l_quarto_corrente + 1) <= l_quarto_partenza_creditori) Then
+                ElseIf (l_anno_corrente + ANNO_OFFSET = l_anno_partenza_creditori And CByte(l_quarto_corrente + 1) <= l_quarto_partenza_creditori) Then
 
                     ' anno di confine tra i due tassi, qui controllo anche se la data capitalizzazione coincide o meno con l'ultimo trimestre allo stato precedente
                     .anno_iniziale = l_anno_partenza_creditori
@@ -202,7 +202,7 @@ Public Class dati_calcolo_banca
 
                 Else
                     ' anni successivi al periodo variabile del tasso creditori, creo un nuovo periodo, solo se sono al trimestre in questione
-                    .anno_iniziale = l_anno_corrente + 1900
+                    .anno_iniziale = l_anno_corrente + ANNO_OFFSET
                     ' After the switch, each quarter is its own period, capitalized in that same
                     ' quarter.
                     .quarto_iniziale = CByte(l_quarto_corrente + 1)
