@@ -329,7 +329,7 @@ Public Class Form_banca_conto
                 ' Aggiorna griglia movimenti complessivi
                 m_calcolatore_banca.Aggiorna_Griglia_Movimenti_Complessivi( _
                                                         Me.movimenti_DataGrid, _
-                                                        1, 1900, 1, _
+                                                        VALUTA_EURO, 1900, 1, _
                                                         2100, 4)
 
                 ' Abilitazione pulsanti
@@ -381,7 +381,7 @@ Public Class Form_banca_conto
 
                 ' Aggiorna griglia Scalare complessivo
                 m_calcolatore_banca.Aggiorna_Griglia_Scalare_Complessivo(Me.scalare_DataGrid, _
-                                                      1, _
+                                                      VALUTA_EURO, _
                                                       1900, _
                                                       1, _
                                                       2100, _
@@ -473,7 +473,7 @@ Public Class Form_banca_conto
                 ' Aggiorna griglia delle capitalizzazioni (sintesi)
                 m_calcolatore_banca.Aggiorna_Griglia_Sintesi_Capitalizzazioni( _
                                                         Me.capital_sintesi_DataGrid, _
-                                                        1, 1900, 1, _
+                                                        VALUTA_EURO, 1900, 1, _
                                                         2100, 4)
 
                 ' Abilitazione pulsanti
@@ -519,7 +519,7 @@ Public Class Form_banca_conto
             Me.enucleate_Label.Show()
             Me.enucleate_TextBox.Show()
             ' binding con il gestore del textbox enucleato
-            m_enucleate_TextBox.Bind(1, True)
+            m_enucleate_TextBox.Bind(VALUTA_EURO, True)
             ' The enucleated competences total is shown only when the calculator reports an
             ' enucleated calculation; otherwise the label and textbox stay hidden.
             m_enucleate_TextBox.value = m_calcolatore_banca.competenze_enucleate_totali
@@ -592,7 +592,7 @@ Public Class Form_banca_conto
                                                   Handles capital_sintesi_DataGrid.CellFormatting
         ' Called through the class rather than m_calcolatore_banca, so formatting does not depend
         ' on the instance passed to the constructor. The four grids share the same call pattern.
-        calcolatore_banca.DataGrid_CellFormatting(Me.capital_sintesi_DataGrid, 1, sender, e)
+        calcolatore_banca.DataGrid_CellFormatting(Me.capital_sintesi_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     ''' <summary>
@@ -603,7 +603,7 @@ Public Class Form_banca_conto
     Private Sub capital_sintesi_DataGrid_CellMouseEnter(ByVal sender As System.Object, _
                                                   ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) _
                                                   Handles capital_sintesi_DataGrid.CellMouseEnter
-        calcolatore_banca.DataGrid_CellMouseEnter(Me.capital_sintesi_DataGrid, 1, sender, e)
+        calcolatore_banca.DataGrid_CellMouseEnter(Me.capital_sintesi_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     ''' <summary>
@@ -614,7 +614,7 @@ Public Class Form_banca_conto
     Private Sub capitalizzazioni_DataGrid_CellFormatting(ByVal sender As System.Object, _
                                                   ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) _
                                                   Handles capitalizzazioni_DataGrid.CellFormatting
-        calcolatore_banca.DataGrid_CellFormatting(Me.capitalizzazioni_DataGrid, 1, sender, e)
+        calcolatore_banca.DataGrid_CellFormatting(Me.capitalizzazioni_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     ''' <summary>
@@ -625,7 +625,7 @@ Public Class Form_banca_conto
     Private Sub capitalizzazioni_DataGrid_CellMouseEnter(ByVal sender As System.Object, _
                                                   ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) _
                                                   Handles capitalizzazioni_DataGrid.CellMouseEnter
-        calcolatore_banca.DataGrid_CellMouseEnter(Me.capitalizzazioni_DataGrid, 1, sender, e)
+        calcolatore_banca.DataGrid_CellMouseEnter(Me.capitalizzazioni_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     ''' <summary>
@@ -636,7 +636,7 @@ Public Class Form_banca_conto
     Private Sub movimenti_DataGrid_CellFormatting(ByVal sender As System.Object, _
                                                   ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) _
                                                   Handles movimenti_DataGrid.CellFormatting
-        calcolatore_banca.DataGrid_CellFormatting(Me.movimenti_DataGrid, 1, sender, e)
+        calcolatore_banca.DataGrid_CellFormatting(Me.movimenti_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     ''' <summary>
@@ -647,7 +647,7 @@ Public Class Form_banca_conto
     Private Sub movimenti_DataGrid_CellMouseEnter(ByVal sender As System.Object, _
                                                   ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) _
                                                   Handles movimenti_DataGrid.CellMouseEnter
-        calcolatore_banca.DataGrid_CellMouseEnter(Me.movimenti_DataGrid, 1, sender, e)
+        calcolatore_banca.DataGrid_CellMouseEnter(Me.movimenti_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     ''' <summary>
@@ -658,7 +658,7 @@ Public Class Form_banca_conto
     Private Sub scalare_DataGrid_CellFormatting(ByVal sender As System.Object, _
                                                   ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) _
                                                   Handles scalare_DataGrid.CellFormatting
-        calcolatore_banca.DataGrid_CellFormatting(Me.scalare_DataGrid, 1, sender, e)
+        calcolatore_banca.DataGrid_CellFormatting(Me.scalare_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     ''' <summary>
@@ -669,7 +669,7 @@ Public Class Form_banca_conto
     Private Sub scalare_DataGrid_CellMouseEnter(ByVal sender As System.Object, _
                                                   ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) _
                                                   Handles scalare_DataGrid.CellMouseEnter
-        calcolatore_banca.DataGrid_CellMouseEnter(Me.scalare_DataGrid, 1, sender, e)
+        calcolatore_banca.DataGrid_CellMouseEnter(Me.scalare_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
 #End Region

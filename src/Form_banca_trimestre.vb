@@ -295,7 +295,7 @@ Public Class Form_banca_trimestre
             ' the nearest later one.
             If m_calcolatore_banca.IsCalcolato And m_calcolatore_banca.trimestre_capitalizzato(m_anno, m_quarto) Then
                 If m_anno < 2002 Then
-                    m_tipo_valuta = 0
+                    m_tipo_valuta = VALUTA_LIRE
                     ' 1900 Q1 has nothing before it, so the backward scan is skipped there. The
                     ' scan checks 1900 Q1 last and then stops. For example, 2001 Q2 tries 2001 Q1,
                     ' then 2000 Q4, then 2000 Q3, and so on.
@@ -308,7 +308,7 @@ Public Class Form_banca_trimestre
                         Loop Until index = 1900 And index2 = 1
                     End If
                 Else
-                    m_tipo_valuta = 1
+                    m_tipo_valuta = VALUTA_EURO
                     ' This mirrors the backward scan, bounded by 2100 Q4, which is the year
                     ' Maximum set in Load.
                     If m_anno < 2100 Or (m_anno = 2100 And m_quarto < 4) Then
@@ -320,7 +320,7 @@ Public Class Form_banca_trimestre
                         Loop Until index = 2100 And index2 = 4
                     End If
                 End If
-                If m_tipo_valuta = 0 Then
+                If m_tipo_valuta = VALUTA_LIRE Then
                     Label_valuta.Text = "Lira"
                 Else
                     Label_valuta.Text = "Euro"
@@ -355,13 +355,13 @@ Public Class Form_banca_trimestre
         Else
             nothingLabel.Hide()
             ' A value of 1 is shown as scalare entry, and any other value as movimenti.
-            If m_trimestre.tipo_inserimento = 1 Then
+            If m_trimestre.tipo_inserimento = INS_SCALARE Then
                 Label_inserimento.Text = "Conto scalare"
             Else
                 Label_inserimento.Text = "Conto movimenti"
             End If
             m_tipo_valuta = m_trimestre.tipo_valuta
-            If m_tipo_valuta = 0 Then
+            If m_tipo_valuta = VALUTA_LIRE Then
                 Label_valuta.Text = "Lira"
             Else
                 Label_valuta.Text = "Euro"

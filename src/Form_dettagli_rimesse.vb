@@ -130,7 +130,7 @@ Public Class Form_dettagli_rimesse
 
             ' The history view has no quarter currency, so it uses code 1, which the quarter
             ' branch labels "Euro".
-            m_tipo_valuta = 1
+            m_tipo_valuta = VALUTA_EURO
 
         Else
             ' altrimenti se giusto, abilita e imposta
@@ -159,7 +159,7 @@ Public Class Form_dettagli_rimesse
             ' This must be set before the grid is filled, because the formatting and mouse-enter
             ' handlers read it for every cell.
             m_tipo_valuta = ltrimestre.tipo_valuta
-            If m_tipo_valuta = 0 Then
+            If m_tipo_valuta = VALUTA_LIRE Then
                 Label_valuta.Text = "Lira"
             Else
                 Label_valuta.Text = "Euro"
@@ -170,7 +170,7 @@ Public Class Form_dettagli_rimesse
             inserimento_name_label.Visible = True
             Label_inserimento.Visible = True
             ' Only 1 means "Conto scalare"; every other value is shown as "Conto movimenti".
-            If ltrimestre.tipo_inserimento = 1 Then
+            If ltrimestre.tipo_inserimento = INS_SCALARE Then
                 Label_inserimento.Text = "Conto scalare"
             Else
                 Label_inserimento.Text = "Conto movimenti"

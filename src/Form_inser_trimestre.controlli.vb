@@ -304,7 +304,7 @@ Partial Public Class Form_inser_trimestre
             End If
 
             ' 1 is additive; committ_data writes 1 or 0 with the same meaning.
-            If m_trimestre.tipo_rettifiche_coincidenti = 1 Then
+            If m_trimestre.tipo_rettifiche_coincidenti = dati_trimestre.AGGIUNTA_RETTIFICHE_ADDIVITIVE Then
                 rettifiche_additive_RadioButton.Checked = True
             Else
                 rettifiche_incrementali_RadioButton.Checked = True
@@ -429,7 +429,7 @@ Partial Public Class Form_inser_trimestre
 
         Form_principale.FILE_SAVED = False
 
-        If tipo_inserimento = 1 Then
+        If tipo_inserimento = INS_SCALARE Then
             Dim m_tipo_data_operazione_scalare As tipo_data_scalare
             If inizio_trimestre_data_scalare_RadioButton.Checked Then
                 m_tipo_data_operazione_scalare = tipo_data_scalare.inizio_trimestre
@@ -448,8 +448,8 @@ Partial Public Class Form_inser_trimestre
 
             Dim m_tipo_rettifiche_coincidenti As Byte
             If rettifiche_additive_RadioButton.Checked Then
-                m_tipo_rettifiche_coincidenti = 1
-            Else : m_tipo_rettifiche_coincidenti = 0
+                m_tipo_rettifiche_coincidenti = dati_trimestre.AGGIUNTA_RETTIFICHE_ADDIVITIVE
+            Else : m_tipo_rettifiche_coincidenti = dati_trimestre.AGGIUNTA_RETTIFICHE_SOSTITUTIVE
             End If
 
             committ_data = m_trimestre.CommittDaScalareInserimento(tipo_valuta, m_postergati_TextBox.value, m_tipo_data_operazione_scalare, DateTimePicker.Value, m_data_disponibilita_scalare, m_tipo_rettifiche_coincidenti, _
@@ -475,7 +475,7 @@ Partial Public Class Form_inser_trimestre
                     ' SelectionChangeCommitted fires after the index has changed, so the combo
                     ' already shows lire. Pending edits were typed in euro and are saved with
                     ' index 1 before CambiaValuta converts the whole quarter.
-                    If Not committ_data(tipo_inserimento_ComboBox.SelectedIndex, 1) Then
+                    If Not committ_data(tipo_inserimento_ComboBox.SelectedIndex, VALUTA_EURO) Then
                         'visualizza messaggio di errore
                         MsgBox("L'aggiornamento preventivo dei dati modificati nel presente conto non è andato a buon fine. Alcuni dati potrebbero essere andati persi.", MsgBoxStyle.Critical, MSG0x0000)
                         GoTo undo_changes
@@ -515,7 +515,7 @@ undo_changes:
 
                     ' Same as the lire branch in reverse: pending edits are saved in lire (index
                     ' 0) before the conversion to euro.
-                    If Not committ_data(tipo_inserimento_ComboBox.SelectedIndex, 0) Then
+                    If Not committ_data(tipo_inserimento_ComboBox.SelectedIndex, VALUTA_LIRE) Then
                         'visualizza messaggio di errore
                         MsgBox("L'aggiornamento preventivo dei dati modificati nel presente conto non è andato a buon fine. Alcuni dati potrebbero essere andati persi.", MsgBoxStyle.Critical, MSG0x0000)
                         GoTo undo_changes2
@@ -566,7 +566,7 @@ undo_changes2:
 
                     ' The combo already reads 0 here, so the pending edits still belong to the
                     ' scalar entry and are saved with mode 1 before the conversion.
-                    If Not committ_data(1, Valuta_ComboBox.SelectedIndex) Then 'metodo di utilizzo non precisato, si suppone inserimento
+                    If Not committ_data(INS_SCALARE, Valuta_ComboBox.SelectedIndex) Then 'metodo di utilizzo non precisato, si suppone inserimento
 
                         'visualizza messaggio di errore
                         MsgBox("L'aggiornamento preventivo dei dati modificati nel presente conto scalare non è andato a buon fine. Alcuni dati potrebbero essere andati persi.", MsgBoxStyle.Critical, MSG0x0000)
@@ -606,7 +606,7 @@ undo_changes2:
 
                     ' Likewise, the pending edits belong to the movements entry and are saved with
                     ' mode 0.
-                    If Not committ_data(0, Valuta_ComboBox.SelectedIndex) Then
+                    If Not committ_data(INS_MOVIMENTI, Valuta_ComboBox.SelectedIndex) Then
 
                         'visualizza messaggio di errore
                         MsgBox("L'aggiornamento preventivo dei dati modificati nel presente conto movimenti non è andato a buon fine. Alcuni dati potrebbero essere andati persi.", MsgBoxStyle.Critical, MSG0x0000)

@@ -287,7 +287,7 @@ Partial Public Class Form_parametri_ricalcolo
             ' Pending edits are committed under the old currency first, so CambiaValuta also
             ' converts them instead of them being saved later in the wrong unit.
             If Me.modified_controls Then
-                If Not Me.committ_data(1) Then
+                If Not Me.committ_data(VALUTA_EURO) Then
                     MsgBox("L'aggiornamento preventivo dei dati modificati nel presente conto non è andato a buon fine. Alcuni dati potrebbero essere andati persi.", MsgBoxStyle.Critical, MSG0x0000)
                     Valuta_ComboBox.SelectedIndex = 1
                     Aggiorna_controlli()
@@ -310,7 +310,7 @@ Partial Public Class Form_parametri_ricalcolo
                 Exit Sub
             End If
             If Me.modified_controls Then
-                If Not Me.committ_data(0) Then
+                If Not Me.committ_data(VALUTA_LIRE) Then
                     MsgBox("L'aggiornamento preventivo dei dati modificati nel presente conto non è andato a buon fine. Alcuni dati potrebbero essere andati persi.", MsgBoxStyle.Critical, MSG0x0000)
                     Valuta_ComboBox.SelectedIndex = 0
                     Aggiorna_controlli()

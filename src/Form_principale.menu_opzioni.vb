@@ -140,11 +140,11 @@ Partial Public Class Form_principale
       Next
 
       'Stampa il riepilogo delle capitalizzazioni
-      m_tipo_valuta = 1     'serve per disegnare le linee intere
+      m_tipo_valuta = VALUTA_EURO     'serve per disegnare le linee intere
       tempGrd = New forms.DataGridView
       ' The range Q1 1900 to Q4 2100 spans every quarter, so the summary covers the whole account.
       ' The currency type 1 matches the m_tipo_valuta set just above.
-      m_ricalcolatore.Aggiorna_Griglia_Sintesi_Capitalizzazioni(tempGrd, 1, 1900, 1, 2100, 4)
+      m_ricalcolatore.Aggiorna_Griglia_Sintesi_Capitalizzazioni(tempGrd, VALUTA_EURO, 1900, 1, 2100, 4)
       AppendDatagrid(estrattoGRD, tempGrd, False, "Riepilogo capitalizzazioni (sintesi)", primo_giro)
       tempGrd = Nothing
 
@@ -173,7 +173,7 @@ Partial Public Class Form_principale
          End If
       End If
       If msg = MsgBoxResult.Yes Then 'Disegna la tabella
-         m_ricalcolatore.Aggiorna_Griglia_Confronto_Creditori(tempGrd, 1, m_calcolatore_banca.dettagli_creditori, m_calcolatore_banca.credito_imposta, 1900, 1, 2100, 4)
+         m_ricalcolatore.Aggiorna_Griglia_Confronto_Creditori(tempGrd, VALUTA_EURO, m_calcolatore_banca.dettagli_creditori, m_calcolatore_banca.credito_imposta, 1900, 1, 2100, 4)
          AppendDatagrid(estrattoGRD, tempGrd, False, "Confronto interessi creditori", primo_giro)
       End If
       ' Released even when the comparison was not drawn.
@@ -281,9 +281,9 @@ Partial Public Class Form_principale
       ' Any failure inside the loop skips both summary sections.
       If conto_riuscito Then
          'Disegna le capitalizzazioni totali
-         m_tipo_valuta = 1     'serve per disegnare le linee intere
+         m_tipo_valuta = VALUTA_EURO     'serve per disegnare le linee intere
          tempGrd = New forms.DataGridView
-         m_ricalcolatore.Aggiorna_Griglia_Sintesi_Capitalizzazioni(tempGrd, 1, 1900, 1, 2100, 4)
+         m_ricalcolatore.Aggiorna_Griglia_Sintesi_Capitalizzazioni(tempGrd, VALUTA_EURO, 1900, 1, 2100, 4)
          conto_riuscito = AppendDatagridToFile(nome_file, tempGrd, False, "Riepilogo capitalizzazioni (sintesi)")
          tempGrd = Nothing
 
@@ -307,7 +307,7 @@ Partial Public Class Form_principale
             End If
          End If
          If msg = MsgBoxResult.Yes Then 'Disegna la tabella
-            m_ricalcolatore.Aggiorna_Griglia_Confronto_Creditori(tempGrd, 1, m_calcolatore_banca.dettagli_creditori, m_calcolatore_banca.credito_imposta, 1900, 1, 2100, 4)
+            m_ricalcolatore.Aggiorna_Griglia_Confronto_Creditori(tempGrd, VALUTA_EURO, m_calcolatore_banca.dettagli_creditori, m_calcolatore_banca.credito_imposta, 1900, 1, 2100, 4)
             conto_riuscito = AppendDatagridToFile(nome_file, tempGrd, False, "Confronto interessi creditori")
             tempGrd = Nothing
             If Not conto_riuscito Then GoTo uscita

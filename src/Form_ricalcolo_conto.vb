@@ -294,7 +294,7 @@ Public Class Form_ricalcolo_conto
         ' same visibility to decide whether save and print are enabled.
         griglia_movimenti_Label.Hide()
 
-        Call m_ricalcolatore.Aggiorna_Griglia_Movimenti_Complessivi(movimenti_DataGrid, 1, 1900, 1, 2100, 4)
+        Call m_ricalcolatore.Aggiorna_Griglia_Movimenti_Complessivi(movimenti_DataGrid, VALUTA_EURO, 1900, 1, 2100, 4)
         ' The label sits on the selected page, so the buttons enabled here are the ones for the
         ' tab being loaded.
         Salva_Button.Enabled = True
@@ -332,7 +332,7 @@ Public Class Form_ricalcolo_conto
         End If
         griglia_scalare_Label.Hide()
 
-        Call m_ricalcolatore.Aggiorna_Griglia_Scalare_Complessivo(scalare_DataGrid, 1, 1900, 1, 2100, 4)
+        Call m_ricalcolatore.Aggiorna_Griglia_Scalare_Complessivo(scalare_DataGrid, VALUTA_EURO, 1900, 1, 2100, 4)
         Salva_Button.Enabled = True
         stampa_Button.Enabled = True
 
@@ -366,7 +366,7 @@ Public Class Form_ricalcolo_conto
         End If
         griglia_Capital_Label.Hide()
 
-        Call m_ricalcolatore.Aggiorna_Griglia_Dettaglio_Capitalizzazioni(capitalizzazioni_DataGrid, 1, 1900, 1, 2100, 4)
+        Call m_ricalcolatore.Aggiorna_Griglia_Dettaglio_Capitalizzazioni(capitalizzazioni_DataGrid, VALUTA_EURO, 1900, 1, 2100, 4)
         Salva_Button.Enabled = True
         stampa_Button.Enabled = True
 
@@ -400,7 +400,7 @@ Public Class Form_ricalcolo_conto
         End If
         griglia_Capital_sintesi_Label.Hide()
 
-        Call m_ricalcolatore.Aggiorna_Griglia_Sintesi_Capitalizzazioni(capital_sintesi_DataGrid, 1, 1900, 1, 2100, 4)
+        Call m_ricalcolatore.Aggiorna_Griglia_Sintesi_Capitalizzazioni(capital_sintesi_DataGrid, VALUTA_EURO, 1900, 1, 2100, 4)
         Salva_Button.Enabled = True
         stampa_Button.Enabled = True
 
@@ -433,7 +433,7 @@ Public Class Form_ricalcolo_conto
             Exit Sub
         End If
         griglia_disponibile_Label.Hide()
-        Call m_ricalcolatore.Aggiorna_Griglia_Disponibile_Complessivo(disponibile_DataGrid, 1, 1900, 1, 2100, 4)
+        Call m_ricalcolatore.Aggiorna_Griglia_Disponibile_Complessivo(disponibile_DataGrid, VALUTA_EURO, 1900, 1, 2100, 4)
         Salva_Button.Enabled = True
         stampa_Button.Enabled = True
 
@@ -470,7 +470,7 @@ Public Class Form_ricalcolo_conto
         griglia_rimesse_Label.Hide()
 
         'cacoliamo anche gli indici delle rimesse che iniziatizzerà la variabile membro rimesse
-        Call m_ricalcolatore.Aggiorna_Griglia_Rimesse_Solutorie(rimesse_DataGrid, 1, m_indici_rimesse, 0, 0)
+        Call m_ricalcolatore.Aggiorna_Griglia_Rimesse_Solutorie(rimesse_DataGrid, VALUTA_EURO, m_indici_rimesse, 0, 0)
         'abilitiamo o disabilitiamo sulla base del fatto che sono state rilevate rimesse o meno
         If IsNothing(m_indici_rimesse) OrElse m_indici_rimesse.Count = 0 Then
             ' With no rimesse found, the details form would have nothing to show. The tab-change
@@ -534,7 +534,7 @@ Public Class Form_ricalcolo_conto
         griglia_creditori_Label.Hide()
         ' dettagli_creditori and credito_imposta are read from the bank calculator. This is why
         ' its calculation must be done, and not in the enucleato state, before this call.
-        Call m_ricalcolatore.Aggiorna_Griglia_Confronto_Creditori(creditori_datagrid, 1, m_calcolatore_banca.dettagli_creditori, m_calcolatore_banca.credito_imposta, 1900, 1, 2100, 4)
+        Call m_ricalcolatore.Aggiorna_Griglia_Confronto_Creditori(creditori_datagrid, VALUTA_EURO, m_calcolatore_banca.dettagli_creditori, m_calcolatore_banca.credito_imposta, 1900, 1, 2100, 4)
         Salva_Button.Enabled = True
         stampa_Button.Enabled = True
 
@@ -669,59 +669,59 @@ Public Class Form_ricalcolo_conto
     ''' the same second argument, so colouring follows one rule across every tab.
     ''' </summary>
     Private Sub capital_sintesi_DataGrid_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles capital_sintesi_DataGrid.CellFormatting
-        Call calcolatore_banca.DataGrid_CellFormatting(capital_sintesi_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellFormatting(capital_sintesi_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub capital_sintesi_DataGrid_CellMouseEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles capital_sintesi_DataGrid.CellMouseEnter
-        Call calcolatore_banca.DataGrid_CellMouseEnter(capital_sintesi_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellMouseEnter(capital_sintesi_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub capitalizzazioni_DataGrid_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles capitalizzazioni_datagrid.CellFormatting
-        Call calcolatore_banca.DataGrid_CellFormatting(capitalizzazioni_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellFormatting(capitalizzazioni_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub capitalizzazioni_DataGrid_CellMouseEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles capitalizzazioni_DataGrid.CellMouseEnter
-        Call calcolatore_banca.DataGrid_CellMouseEnter(capitalizzazioni_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellMouseEnter(capitalizzazioni_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub movimenti_DataGrid_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles movimenti_datagrid.CellFormatting
-        Call calcolatore_banca.DataGrid_CellFormatting(movimenti_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellFormatting(movimenti_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub movimenti_DataGrid_CellMouseEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles movimenti_DataGrid.CellMouseEnter
-        Call calcolatore_banca.DataGrid_CellMouseEnter(movimenti_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellMouseEnter(movimenti_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub scalare_DataGrid_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles scalare_datagrid.CellFormatting
-        Call calcolatore_banca.DataGrid_CellFormatting(scalare_DataGrid, 1, sender, e)  'il parametro di ingresso non è necessariamente uno ma vale tutta la riga
+        Call calcolatore_banca.DataGrid_CellFormatting(scalare_DataGrid, VALUTA_EURO, sender, e)  'il parametro di ingresso non è necessariamente uno ma vale tutta la riga
     End Sub
 
     Private Sub scalare_DataGrid_CellMouseEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles scalare_DataGrid.CellMouseEnter
-        Call calcolatore_banca.DataGrid_CellMouseEnter(scalare_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellMouseEnter(scalare_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub disponibile_DataGrid_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles disponibile_datagrid.CellFormatting
-        Call calcolatore_banca.DataGrid_CellFormatting(disponibile_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellFormatting(disponibile_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub disponibile_DataGrid_CellMouseEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles disponibile_DataGrid.CellMouseEnter
-        Call calcolatore_banca.DataGrid_CellMouseEnter(disponibile_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellMouseEnter(disponibile_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub rimesse_DataGrid_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles rimesse_DataGrid.CellFormatting
-        Call calcolatore_banca.DataGrid_CellFormatting(rimesse_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellFormatting(rimesse_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub rimesse_DataGrid_CellMouseEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles rimesse_DataGrid.CellMouseEnter
-        Call calcolatore_banca.DataGrid_CellMouseEnter(rimesse_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellMouseEnter(rimesse_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub creditori_DataGrid_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles creditori_DataGrid.CellFormatting
-        Call calcolatore_banca.DataGrid_CellFormatting(creditori_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellFormatting(creditori_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
     Private Sub creditori_DataGrid_CellMouseEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles creditori_DataGrid.CellMouseEnter
-        Call calcolatore_banca.DataGrid_CellMouseEnter(creditori_DataGrid, 1, sender, e)
+        Call calcolatore_banca.DataGrid_CellMouseEnter(creditori_DataGrid, VALUTA_EURO, sender, e)
     End Sub
 
 #End Region 'GESTIONE BACKCOLOR COLORI GRIGLIE

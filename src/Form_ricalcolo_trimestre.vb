@@ -403,7 +403,7 @@ Public Class Form_ricalcolo_trimestre
                 ' Euro, and the walk goes forwards. Example: 1999 Q2 empty, 1998 Q4 entered: the
                 ' walk checks 1999 Q1, then 1998 Q4 and takes its tipo_valuta.
                 If m_anno < 2002 Then
-                    m_tipo_valuta = 0
+                    m_tipo_valuta = VALUTA_LIRE
                     ' At 1900 Q1 there is no earlier quarter, so the walk is skipped and the
                     ' default stays.
                     If m_anno > 1900 Or (m_anno = 1900 And m_quarto > 1) Then
@@ -425,7 +425,7 @@ Public Class Form_ricalcolo_trimestre
                         End While
                     End If
                 Else
-                    m_tipo_valuta = 1
+                    m_tipo_valuta = VALUTA_EURO
                     ' At 2100 Q4 there is no later quarter, so the walk is skipped and the default
                     ' stays.
                     If m_anno < 2100 Or (m_anno = 2100 And m_quarto < 4) Then
@@ -446,7 +446,7 @@ Public Class Form_ricalcolo_trimestre
                         End While
                     End If
                 End If
-                If m_tipo_valuta = 0 Then
+                If m_tipo_valuta = VALUTA_LIRE Then
                     Me.Label_valuta.Text = "Lira"
                 Else
                     Me.Label_valuta.Text = "Euro"
@@ -490,7 +490,7 @@ Public Class Form_ricalcolo_trimestre
             Me.nothingLabel.Hide()
             ' tipo_inserimento 1 is shown as conto scalare; any other value is shown as conto
             ' movimenti.
-            If m_trimestre.tipo_inserimento = 1 Then
+            If m_trimestre.tipo_inserimento = INS_SCALARE Then
                 Me.Label_inserimento.Text = "Conto scalare"
             Else
                 Me.Label_inserimento.Text = "Conto movimenti"
@@ -499,7 +499,7 @@ Public Class Form_ricalcolo_trimestre
             ' Every CellFormatting and CellMouseEnter handler reads m_tipo_valuta, so it must hold
             ' this quarter's currency before the grids repaint.
             m_tipo_valuta = m_trimestre.tipo_valuta
-            If m_tipo_valuta = 0 Then
+            If m_tipo_valuta = VALUTA_LIRE Then
                 Me.Label_valuta.Text = "Lira"
             Else
                 Me.Label_valuta.Text = "Euro"

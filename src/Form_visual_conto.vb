@@ -307,7 +307,7 @@ msg:            MsgBox("Il salvataggio dei dati delle competenze non è andato a
         TabControl.Hide()
 
         postergati_Label.Text = "Valuta postergata al " + dati_trimestre.data_fine_solare(m_conto.anno_ultimo_aggiornamento, m_conto.quarto_ultimo_aggiornamento).ToString(variabili_globali.DTFI.ShortDatePattern)
-        m_postergati_TextBox.Bind(1, True)
+        m_postergati_TextBox.Bind(VALUTA_EURO, True)
         m_postergati_TextBox.value = m_conto.postergati_scalare
 
         m_scalare_datagrid.Use(False)
@@ -324,7 +324,7 @@ msg:            MsgBox("Il salvataggio dei dati delle competenze non è andato a
 
         End If
 
-        m_iniziale_TextBox.Bind(1, True)
+        m_iniziale_TextBox.Bind(VALUTA_EURO, True)
         ' The initial balance is always shown as 0, not taken from m_conto.
         m_iniziale_TextBox.value = 0
 
@@ -337,7 +337,7 @@ msg:            MsgBox("Il salvataggio dei dati delle competenze non è andato a
             finale_Label.Text = "Saldo finale al " + dati_trimestre.data_fine_solare(m_conto.anno_ultimo_aggiornamento, m_conto.quarto_ultimo_aggiornamento).ToString(variabili_globali.DTFI.ShortDatePattern)
 
             m_finale_TextBox.Show()
-            m_finale_TextBox.Bind(1, True)
+            m_finale_TextBox.Bind(VALUTA_EURO, True)
             m_finale_TextBox.value = m_conto.saldo_finale_movimenti
 
         Else

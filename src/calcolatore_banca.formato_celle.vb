@@ -58,7 +58,7 @@ Partial Public Class calcolatore_banca
 #End If
                     ' A value of 0 means whole lire with no decimals. Any other value means euros
                     ' with two decimals.
-                    If l_tipo_valuta = 0 Then
+                    If l_tipo_valuta = VALUTA_LIRE Then
                         testo = FormatNumber(CLng(e.Value), 0, TriState.True, TriState.False, TriState.True)
                     Else
                         testo = FormatNumber(funzioni_generali.Scala_arrotonda_EURO(CLng(e.Value)), 2, TriState.True, TriState.False, TriState.True)
@@ -70,7 +70,7 @@ Partial Public Class calcolatore_banca
 #If DEBUG Then
                     Debug.WriteLine("Formatting for generic import")
 #End If
-                    If l_tipo_valuta = 0 Then
+                    If l_tipo_valuta = VALUTA_LIRE Then
                         ' In lire the figure is shown in thousands: 2,500,000 becomes 2,500. In
                         ' euros it is shown in millions: the same value becomes 2.5 before
                         ' Arrotonda.
@@ -111,7 +111,7 @@ Partial Public Class calcolatore_banca
                     If l_valore = Long.MaxValue Then
                         testo = "Nessun limite"
                     Else
-                        If l_tipo_valuta = 0 Then
+                        If l_tipo_valuta = VALUTA_LIRE Then
                             testo = FormatNumber(l_valore, 0, TriState.True, TriState.False, TriState.True)
                         Else
                             testo = FormatNumber(funzioni_generali.Scala_arrotonda_EURO(CLng(e.Value)), 2, TriState.True, TriState.False, TriState.True)

@@ -150,7 +150,7 @@ Partial Public Class calcolatore_banca
         ' Caso 1: dati acquisiti in valuta non compatibile con quella richiesta dall'utente
         ' in questo caso effettua un cambio di valuta forzato in quanto a questo punto del programma
         ' il mantenimento dell'identità è inutile (anzi forviante)
-        If m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 1 And m_tipo_valuta = 0 Then
+        If m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = VALUTA_EURO And m_tipo_valuta = VALUTA_LIRE Then
             If IsNothing(l_test) = False Then riga_movimenti.Converti_Euro2Lira(l_test)
             If IsNothing(l_debitori) = False Then riga_movimenti.Converti_Euro2Lira(l_debitori)
             If IsNothing(l_cms) = False Then riga_movimenti.Converti_Euro2Lira(l_cms)
@@ -159,14 +159,14 @@ Partial Public Class calcolatore_banca
             ' Recording the new currency for this quarter stops the next redisplay in the same
             ' currency from converting the lists again; the conversions run on the lists held in
             ' the quarterly arrays.
-            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 0
-        ElseIf m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 0 And m_tipo_valuta = 1 Then
+            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = VALUTA_LIRE
+        ElseIf m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = VALUTA_LIRE And m_tipo_valuta = VALUTA_EURO Then
             If IsNothing(l_test) = False Then riga_movimenti.Converti_Lira2Euro(l_test)
             If IsNothing(l_debitori) = False Then riga_movimenti.Converti_Lira2Euro(l_debitori)
             If IsNothing(l_cms) = False Then riga_movimenti.Converti_Lira2Euro(l_cms)
             If IsNothing(l_spese) = False Then riga_movimenti.Converti_Lira2Euro(l_spese)
 
-            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 1
+            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = VALUTA_EURO
         End If
 
         ' *** CAPITALIZZAZIONE CREDITORE ***

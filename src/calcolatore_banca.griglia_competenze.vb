@@ -147,7 +147,7 @@ Partial Public Class calcolatore_banca
 
         Dim j As Integer
         ' Converto i dati in lire
-        If Me.m_tipo_valuta = 0 Then
+        If Me.m_tipo_valuta = VALUTA_LIRE Then
             For j = 0 To 1 Step 1
                 If IsNothing(righe_ins(j)) = False Then
                     Call riga_movimenti.Converti_Euro2Lira(righe_ins(j))

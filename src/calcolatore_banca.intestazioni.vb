@@ -10,7 +10,7 @@ Partial Public Class calcolatore_banca
         Scrivi_cella("DECORRENZA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Scrivi_cella("TASSO (%)", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Dim num_debit As String
-        If tipo_valuta = 0 Then
+        If tipo_valuta = VALUTA_LIRE Then
             ' For tipo_valuta 0 the header reads "NUMERI DEBITORI / 1000"; any other value omits
             ' the divisor.
             num_debit = "NUMERI DEBITORI / " & (1000L).ToString
@@ -30,7 +30,7 @@ Partial Public Class calcolatore_banca
         Scrivi_cella("DECORRENZA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Scrivi_cella("TASSO (%)", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Dim num_cred As String
-        If tipo_valuta = 0 Then
+        If tipo_valuta = VALUTA_LIRE Then
             ' For tipo_valuta 0 the header reads "NUMERI CREDITORI / 1000"; any other value omits
             ' the divisor.
             num_cred = "NUMERI CREDITORI / " & (1000L).ToString

@@ -224,7 +224,7 @@ Partial Public Class calcolatore_banca : Implements IDisposable
             If stampa_conto = True Then
                 ' è preso in considerazione movimento del conto
 
-                If l_tipo_valuta = 1 Then
+                If l_tipo_valuta = VALUTA_EURO Then
                     ' euro
                     r_conto = m_conto.lista_movimenti(i_finito_toll)
                 Else
@@ -256,7 +256,7 @@ Partial Public Class calcolatore_banca : Implements IDisposable
             Dim r_movimento As riga_movimenti
             If stampa_dare_avere = True Then
                 ' è preso in considerazione movimento complessivo
-                If l_tipo_valuta = 1 Then
+                If l_tipo_valuta = VALUTA_EURO Then
                     ' euro
                     r_movimento = m_movimenti_complessivi(j_finito_toll)
                 Else

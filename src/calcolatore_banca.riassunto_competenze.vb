@@ -168,7 +168,7 @@ Partial Public Class calcolatore_banca
         End If
 
         ' converte se necessario valuta capitalizzazioni
-        If m_capitalizzazioni_valuta(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = 1 And trimestre.tipo_valuta = 0 Then
+        If m_capitalizzazioni_valuta(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = VALUTA_EURO And trimestre.tipo_valuta = VALUTA_LIRE Then
             ' Conversion happens only when the stored currency of the recalculated movements
             ' differs from the quarter's tipo_valuta. Quarters whose two currencies match are left
             ' as they are.
@@ -176,7 +176,7 @@ Partial Public Class calcolatore_banca
             riga_valori_competenza.Converti_Euro2Lira(debito_fin_netto)
             riga_valori_competenza.Converti_Euro2Lira(cms_totale)
             riga_valori_competenza.Converti_Euro2Lira(altre_spese)
-        ElseIf m_capitalizzazioni_valuta(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = 0 And trimestre.tipo_valuta = 1 Then
+        ElseIf m_capitalizzazioni_valuta(trimestre.anno - ANNO_OFFSET, trimestre.quarto - 1) = VALUTA_LIRE And trimestre.tipo_valuta = VALUTA_EURO Then
             riga_valori_competenza.Converti_Lira2Euro(credito_fin_netto)
             riga_valori_competenza.Converti_Lira2Euro(debito_fin_netto)
             riga_valori_competenza.Converti_Lira2Euro(cms_totale)

@@ -137,7 +137,7 @@ Partial Public Class calcolatore_banca
         Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' saldi
         Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)      ' giorni
         ' The "/ 1000" header appears only when the currency type is 0.
-        If l_tipo_valuta = 0 Then
+        If l_tipo_valuta = VALUTA_LIRE Then
             Scrivi_cella("NUMERI DEBITORI / " & CLng(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' debitori
             Scrivi_cella("NUMERI CREDITORI / " & CLng(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)   ' creditori
         Else
@@ -150,7 +150,7 @@ Partial Public Class calcolatore_banca
         Scrivi_cella("DATA VALUTA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)   ' data valuta
         Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' saldi
         Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)      ' giorni
-        If l_tipo_valuta = 0 Then
+        If l_tipo_valuta = VALUTA_LIRE Then
             Scrivi_cella("NUMERI DEBITORI / " & CLng(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' debitori
             Scrivi_cella("NUMERI CREDITORI / " & CLng(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)   ' creditori
         Else
@@ -229,7 +229,7 @@ Partial Public Class calcolatore_banca
             If data_banca Then
                 vuota_banca = False ' il conto banca è stato trovato...
                 ' carico il rigo corrente nella griglia
-                If l_tipo_valuta = 1 Then
+                If l_tipo_valuta = VALUTA_EURO Then
                     miniscalare = m_conto.lista_scalare(ultima_riga_conto_scalare)
                     l_debitori = miniscalare.debitori
                     l_creditori = miniscalare.creditori
@@ -256,7 +256,7 @@ Partial Public Class calcolatore_banca
             ElseIf Not vuota_banca Then
                 ' accantonamneto mancante...
                 l_accantonamenti = Data_mancanti_banca
-                If l_tipo_valuta = 0 Then
+                If l_tipo_valuta = VALUTA_LIRE Then
                     riga_valori_competenza.Converti_Euro2Lira(l_accantonamenti)
                 End If
                 Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)   ' data valuta
@@ -272,7 +272,7 @@ Partial Public Class calcolatore_banca
             If data_calcolato Then
                 vuota_calcolato = False ' il conto calcolato è stato trovato...
                 ' carico il rigo corrente nella griglia
-                If l_tipo_valuta = 1 Then
+                If l_tipo_valuta = VALUTA_EURO Then
                     miniscalare = m_scalare_complessivo(ultima_riga_scalare_complessivo)
                     l_debitori = miniscalare.debitori
                     l_creditori = miniscalare.creditori
@@ -297,7 +297,7 @@ Partial Public Class calcolatore_banca
             ElseIf Not vuota_calcolato Then
                 ' accantonamneto mancante...
                 l_accantonamenti = Data_mancanti_calcolato
-                If l_tipo_valuta = 0 Then
+                If l_tipo_valuta = VALUTA_LIRE Then
                     riga_valori_competenza.Converti_Euro2Lira(l_accantonamenti)
                 End If
                 Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)   ' data valuta
@@ -317,7 +317,7 @@ Partial Public Class calcolatore_banca
                 ' The denominator is converted the same way as the difference, so both parts of
                 ' the ratio are in the same unit.
                 denominatore = Data_mancanti_banca
-                If l_tipo_valuta = 0 Then
+                If l_tipo_valuta = VALUTA_LIRE Then
                     riga_valori_competenza.Converti_Euro2Lira(differenza_interessi)
                     riga_valori_competenza.Converti_Euro2Lira(denominatore)
                 End If
@@ -359,7 +359,7 @@ Partial Public Class calcolatore_banca
             If data_banca Then
                 Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 l_accantonamenti = m_conto.postergati_scalare
-                If l_tipo_valuta = 0 Then
+                If l_tipo_valuta = VALUTA_LIRE Then
                     riga_valori_competenza.Converti_Euro2Lira(l_accantonamenti)
                 End If
                 Scrivi_cella(l_accantonamenti, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)        ' saldo
@@ -375,7 +375,7 @@ Partial Public Class calcolatore_banca
                 m_col_index = 7
                 Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 l_accantonamenti = m_postergati_complessivi
-                If l_tipo_valuta = 0 Then
+                If l_tipo_valuta = VALUTA_LIRE Then
                     riga_valori_competenza.Converti_Euro2Lira(l_accantonamenti)
                 End If
                 Scrivi_cella(l_accantonamenti, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)        ' saldo

@@ -123,7 +123,7 @@ Partial Public Class calcolatore_banca
             Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             ' With display type 0 the numeri columns are labelled as divided by 1000.
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 Scrivi_cella("NUMERI DEBITORI / " & 1000L.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 Scrivi_cella("NUMERI CREDITORI / " & 1000L.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Else
@@ -135,7 +135,7 @@ Partial Public Class calcolatore_banca
             Scrivi_cella("DATA VALUTA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 Scrivi_cella("NUMERI DEBITORI / " & 1000L.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 Scrivi_cella("NUMERI CREDITORI / " & 1000L.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Else
@@ -179,9 +179,9 @@ Partial Public Class calcolatore_banca
                 If l_trimestre.lista_scalare(index_a).valuta <= list_max_sc(index_b).valuta Then
                     saldo_count = True
                     saldo_banca = l_trimestre.lista_scalare(index_a).saldi
-                    If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 0 Then
+                    If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_LIRE Then
                         riga_scalare.Converti_Euro2Lira(saldo_banca)
-                    ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 1 Then
+                    ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_EURO Then
                         riga_scalare.Converti_Lira2Euro(saldo_banca)
                     End If
                 End If
@@ -192,20 +192,20 @@ Partial Public Class calcolatore_banca
                     ' without checking a stored type, so its values are held in euro. The bank
                     ' list is converted only when its own tipo_valuta differs from the display
                     ' type.
-                    If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(saldo_competenza)
+                    If l_tipo_valuta = VALUTA_LIRE Then riga_valori_competenza.Converti_Euro2Lira(saldo_competenza)
                 End If
             ElseIf index_a <= n_a Then
                 saldo_count = True
                 saldo_banca = l_trimestre.lista_scalare(index_a).saldi
-                If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 0 Then
+                If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_LIRE Then
                     riga_scalare.Converti_Euro2Lira(saldo_banca)
-                ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 1 Then
+                ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_EURO Then
                     riga_scalare.Converti_Lira2Euro(saldo_banca)
                 End If
             ElseIf index_b <= n_b Then
                 saldo_banca_count = True
                 saldo_competenza = list_max_sc(index_b).saldi
-                If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(saldo_competenza)
+                If l_tipo_valuta = VALUTA_LIRE Then riga_valori_competenza.Converti_Euro2Lira(saldo_competenza)
             End If
 
             If Not saldo_count And Not saldo_banca_count Then Exit Do 'condizione di uscita dal loop
@@ -223,7 +223,7 @@ Partial Public Class calcolatore_banca
 
                 With l_trimestre.lista_scalare(index_a)
 
-                    If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 0 Then
+                    If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_LIRE Then
                         ' Conversion works on a clone and on local copies of debitori and
                         ' creditori, so the entry in l_trimestre.lista_scalare is not the object
                         ' that gets converted.
@@ -233,7 +233,7 @@ Partial Public Class calcolatore_banca
                         riga_scalare.Converti_Euro2Lira(n)
                         riga_scalare.Converti_Euro2Lira(d)
                         riga_scalare.Converti_Euro2Lira(c)
-                    ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 1 Then
+                    ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_EURO Then
                         n = .Clone
                         d = .debitori
                         c = .creditori
@@ -282,7 +282,7 @@ Partial Public Class calcolatore_banca
 
                 With list_max_sc(index_b) 'la banca opera dal 7° gg lavorativo
 
-                    If l_tipo_valuta = 1 Then
+                    If l_tipo_valuta = VALUTA_EURO Then
                         n = list_max_sc(index_b)
                         d = .debitori
                         c = .creditori
@@ -382,9 +382,9 @@ Partial Public Class calcolatore_banca
 
                 Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 valintermedi_postergati = l_trimestre.postergati_scalare
-                If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 0 Then
+                If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_LIRE Then
                     riga_scalare.Converti_Euro2Lira(valintermedi_postergati)
-                ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 1 Then
+                ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_EURO Then
                     riga_scalare.Converti_Lira2Euro(valintermedi_postergati)
                 End If
                 Scrivi_cella(valintermedi_postergati, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)
@@ -403,7 +403,7 @@ Partial Public Class calcolatore_banca
                 ' This amount is stored in euro like the calculated balances, so it is converted
                 ' only when showing lire.
                 valintermedi_postergati = m_postergati_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1)
-                If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(valintermedi_postergati)
+                If l_tipo_valuta = VALUTA_LIRE Then riga_valori_competenza.Converti_Euro2Lira(valintermedi_postergati)
                 Scrivi_cella(valintermedi_postergati, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)
                 cmp_valintermedi_postergati += valintermedi_postergati
 
@@ -555,7 +555,7 @@ Partial Public Class calcolatore_banca
                     If IsNothing(.Value) = True Then
                         tooltip_col &= "nothing"
                     Else
-                        If l_tipo_valuta = 0 Then
+                        If l_tipo_valuta = VALUTA_LIRE Then
                             tooltip_col &= CDbl(.Value).ToString
                         Else
                             Dim valore As Double = CDbl(.Value)
@@ -570,7 +570,7 @@ Partial Public Class calcolatore_banca
                     If IsNothing(.Value) = True Then
                         tooltip_col &= "nothing"
                     Else
-                        If l_tipo_valuta = 0 Then
+                        If l_tipo_valuta = VALUTA_LIRE Then
                             tooltip_col &= CLng(.Value).ToString
                         Else
                             Dim valore As Double = CDbl(.Value)
@@ -586,7 +586,7 @@ Partial Public Class calcolatore_banca
                     ElseIf CLng(.Value) = Long.MaxValue Then
                         tooltip_col &= "limite massimo consentito"
                     Else
-                        If l_tipo_valuta = 0 Then
+                        If l_tipo_valuta = VALUTA_LIRE Then
                             tooltip_col &= CLng(.Value).ToString
                         Else
                             Dim valore As Double = CDbl(.Value)

@@ -783,7 +783,7 @@ Partial Public Class calcolatore_banca
             lista_trimestri(index_trimestre).Imposta_dati_usura_calcolo_banca( _
                             interessi_competenza, _
                             postergati_periodo, _
-                            1, _
+                            VALUTA_EURO, _
                             True, _
                             spese_usura_trimestre_convertite, _
                             -somma_spese_usura)
@@ -795,7 +795,7 @@ Partial Public Class calcolatore_banca
                 lista_trimestri(index_trimestre_temp).Imposta_dati_usura_calcolo_banca( _
                                 interessi_competenza, _
                                 postergati_periodo, _
-                                1, _
+                                VALUTA_EURO, _
                                 False, _
                                 0, _
                                 0)
@@ -1111,7 +1111,7 @@ Partial Public Class calcolatore_banca
       'le capitalizzazioni sono calcolate in euro
       For i As Integer = 0 To 200
         For j As Integer = 0 To 3
-          m_capitalizzazioni_valuta(i, j) = 1
+          m_capitalizzazioni_valuta(i, j) = VALUTA_EURO
         Next
       Next
 
@@ -1167,8 +1167,8 @@ Partial Public Class calcolatore_banca
           riga_valori_competenza.Converti_Lira2Euro(rettifica_interessi)
           riga_valori_competenza.Converti_Lira2Euro(rettifica_CMS)
         End If
-        trimestre.Imposta_dati_usura_calcolo_banca_rettifica_banca_interessi(rettifica_interessi, 1)
-        trimestre.Imposta_dati_usura_calcolo_banca_rettifica_banca_CMS(rettifica_CMS, 1)
+        trimestre.Imposta_dati_usura_calcolo_banca_rettifica_banca_interessi(rettifica_interessi, VALUTA_EURO)
+        trimestre.Imposta_dati_usura_calcolo_banca_rettifica_banca_CMS(rettifica_CMS, VALUTA_EURO)
         trimestre.spese_intra_calcolo_banca = 0
         trimestre.spese_extra_calcolo_banca = 0
       Next

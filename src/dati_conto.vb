@@ -899,7 +899,7 @@ Partial Public Class dati_conto
             ' With rettifiche_coincidenti 0 the incoming rettifiche replace the old ones and only
             ' the difference feeds the movement. Otherwise they are added: the movement gets the
             ' incoming values and the stored row gets the sum.
-            If rettifiche_coincidenti = 0 Then
+            If rettifiche_coincidenti = dati_trimestre.AGGIUNTA_RETTIFICHE_SOSTITUTIVE Then
                 rettifica_banca = ptr_scalare.rettifica_banca - m_lista_scalare(last_ind_scalare).rettifica_banca
                 rettifica_ricalcolo = ptr_scalare.rettifica_ricalcolo - m_lista_scalare(last_ind_scalare).rettifica_ricalcolo
             Else
@@ -2501,13 +2501,13 @@ non_multiline_nota_conto:
                 movimento = New riga_movimenti
                 ' Each line is parsed in mode 0 and, if that fails, again in mode 1. tmp_eq_res
                 ' records which mode succeeded and is passed on with the movement.
-                traduzione_ok = movimento.load_in_sequenza(auxline, 0, last_trovato_message)
+                traduzione_ok = movimento.load_in_sequenza(auxline, VALUTA_LIRE, last_trovato_message)
                 tmp_eq_res = 0
                 If traduzione_ok = False Then
                     movimento = Nothing
                     movimento = New riga_movimenti
                     'secondo tentativo di lettura
-                    traduzione_ok = movimento.load_in_sequenza(auxline, 1, last_trovato_message)
+                    traduzione_ok = movimento.load_in_sequenza(auxline, VALUTA_EURO, last_trovato_message)
                     tmp_eq_res = 1
                 End If
                 If traduzione_ok = False Then
@@ -2657,13 +2657,13 @@ non_multiline_nota_conto:
                         competenza = New riga_condizioni_competenza
                         ' Two parse modes as for the movements; type_spesa records the one that
                         ' succeeded. The first line after the tag is not logged when unreadable.
-                        traduzione_ok = competenza.load_in_sequenza(auxline, 0, type_competenza, numeric, last_trovato_message)
+                        traduzione_ok = competenza.load_in_sequenza(auxline, VALUTA_LIRE, type_competenza, numeric, last_trovato_message)
                         type_spesa = 0
                         If traduzione_ok = False Then
                             competenza = Nothing
                             competenza = New riga_condizioni_competenza
                             'secondo tentativo di lettura'
-                            traduzione_ok = competenza.load_in_sequenza(auxline, 1, type_competenza, numeric, last_trovato_message)
+                            traduzione_ok = competenza.load_in_sequenza(auxline, VALUTA_EURO, type_competenza, numeric, last_trovato_message)
                             type_spesa = 1
                         End If
                         If traduzione_ok = False Then
@@ -2690,13 +2690,13 @@ non_multiline_nota_conto:
                         End If
                     Else
                         movimento = New riga_movimenti
-                        traduzione_ok = movimento.load_in_sequenza_cartacea(auxline, 0, last_trovato_message)
+                        traduzione_ok = movimento.load_in_sequenza_cartacea(auxline, VALUTA_LIRE, last_trovato_message)
                         type_spesa = 0
                         If traduzione_ok = False Then
                             movimento = Nothing
                             movimento = New riga_movimenti
                             'secondo tentativo di lettura'
-                            traduzione_ok = movimento.load_in_sequenza_cartacea(auxline, 1, last_trovato_message)
+                            traduzione_ok = movimento.load_in_sequenza_cartacea(auxline, VALUTA_EURO, last_trovato_message)
                             type_spesa = 1
                         End If
                         If traduzione_ok = False Then

@@ -92,7 +92,7 @@ Partial Public Class dati_ricalcolo
 
 			Dim rigalira As riga_condizioni_competenza
 			' In lire the clones are converted one by one. In euro they are only cloned.
-			If Me.m_tipo_valuta = 0 Then
+			If Me.m_tipo_valuta = VALUTA_LIRE Then
 				For Each riga In Me.m_lista_fidi
 					rigalira = riga.Clone
 					riga_condizioni_competenza.Converti_Lira2Euro(rigalira)
@@ -516,7 +516,7 @@ Partial Public Class dati_ricalcolo
 		Me.m_conto = l_conto
 
 		' New settings start in euro.
-		Me.m_tipo_valuta = 1
+		Me.m_tipo_valuta = VALUTA_EURO
 		Me.m_ordinamento_data = tipo_ordinamento_data.data_valuta
 		Me.m_ordinamento_disponibili = tipo_saldi_disponibili.prima_avere
 
@@ -636,7 +636,7 @@ Partial Public Class dati_ricalcolo
 				Next
 			End If
 
-			If Me.m_tipo_valuta = 0 AndAlso Me.m_lista_tassi_debito.Count > 0 Then
+			If Me.m_tipo_valuta = VALUTA_LIRE AndAlso Me.m_lista_tassi_debito.Count > 0 Then
 				'converti in lire
 				riga_condizioni_competenza.Converti_Euro2Lira(Me.m_lista_tassi_debito)
 			End If
@@ -655,7 +655,7 @@ Partial Public Class dati_ricalcolo
 				Next
 			End If
 
-			If Me.m_tipo_valuta = 0 AndAlso Me.m_lista_tassi_credito.Count > 0 Then
+			If Me.m_tipo_valuta = VALUTA_LIRE AndAlso Me.m_lista_tassi_credito.Count > 0 Then
 				'converti in lire
 				riga_condizioni_competenza.Converti_Euro2Lira(Me.lista_tassi_credito)
 			End If
@@ -672,7 +672,7 @@ Partial Public Class dati_ricalcolo
 				Next
 			End If
 
-			If Me.m_tipo_valuta = 0 AndAlso Me.m_lista_CMS.Count > 0 Then
+			If Me.m_tipo_valuta = VALUTA_LIRE AndAlso Me.m_lista_CMS.Count > 0 Then
 				riga_condizioni_competenza.Converti_Euro2Lira(Me.lista_CMS)
 			End If
 		End If
@@ -734,7 +734,7 @@ Partial Public Class dati_ricalcolo
 
 			' The conversion runs after the duplicate removal, on the surviving rows only. The
 			' source rows are taken as euro and are converted to lire when tipo_valuta is 0.
-			If Me.m_tipo_valuta = 0 AndAlso Me.m_lista_fidi.Count > 0 Then
+			If Me.m_tipo_valuta = VALUTA_LIRE AndAlso Me.m_lista_fidi.Count > 0 Then
 				riga_condizioni_competenza.Converti_Euro2Lira(Me.m_lista_fidi)
 			End If
 		End If
@@ -1322,7 +1322,7 @@ Partial Public Class dati_ricalcolo
 		' The branch reads tipo_valuta before it is flipped at the end. The conversion
 		' direction therefore depends on the currency the lists are in now, and the flip must
 		' stay after all conversions.
-		If Me.m_tipo_valuta = 0 Then
+		If Me.m_tipo_valuta = VALUTA_LIRE Then
 			'conversione LIRE - > EURO
 			If Not IsNothing(Me.m_lista_storni) Then
 				riga_movimenti.Converti_Lira2Euro(Me.m_lista_storni)
@@ -1336,7 +1336,7 @@ Partial Public Class dati_ricalcolo
 
 		' Costi and fidi follow the same direction as the storni above: lire to euro when
 		' tipo_valuta is 0, euro to lire otherwise.
-		If Me.m_tipo_valuta = 0 Then
+		If Me.m_tipo_valuta = VALUTA_LIRE Then
 			'converti da lire in euro
 
 			If Not IsNothing(Me.m_lista_tassi_debito) Then
@@ -1376,10 +1376,10 @@ Partial Public Class dati_ricalcolo
 		End If
 
 		' Only the values 0 and 1 are toggled. Any other value is left as it is.
-		If Me.m_tipo_valuta = 0 Then
-			Me.m_tipo_valuta = 1
-		ElseIf Me.m_tipo_valuta = 1 Then
-			Me.m_tipo_valuta = 0
+		If Me.m_tipo_valuta = VALUTA_LIRE Then
+			Me.m_tipo_valuta = VALUTA_EURO
+		ElseIf Me.m_tipo_valuta = VALUTA_EURO Then
+			Me.m_tipo_valuta = VALUTA_LIRE
 		End If
 
 		Return True

@@ -473,7 +473,7 @@ Partial Public Class dati_trimestre
     ' Usury amounts are converted only when the stored currency differs from the requested one.
     ' Numbers and the maximum overdraft use riga_scalare's conversion, the amounts use
     ' riga_valori_competenza's. Asking for the same currency changes nothing.
-    If m_dati_usura_calcolo_banca.tipo_valuta = 0 And l_tipo_valuta = 1 Then
+    If m_dati_usura_calcolo_banca.tipo_valuta = VALUTA_LIRE And l_tipo_valuta = VALUTA_EURO Then
       riga_scalare.Converti_Lira2Euro(m_dati_usura_calcolo_banca.numeri_debitori)
       riga_scalare.Converti_Lira2Euro(m_dati_usura_calcolo_banca.massimo_scoperto)
       riga_valori_competenza.Converti_Lira2Euro(m_dati_usura_calcolo_banca.interessi_debitori)
@@ -485,8 +485,8 @@ Partial Public Class dati_trimestre
       riga_valori_competenza.Converti_Lira2Euro(m_dati_usura_calcolo_banca.rettifica_usura_interessi)
       riga_valori_competenza.Converti_Lira2Euro(m_dati_usura_calcolo_banca.rettifica_usura_CMS)
       riga_valori_competenza.Converti_Lira2Euro(m_dati_usura_calcolo_banca.rettifica_usura_spese)
-      m_dati_usura_calcolo_banca.tipo_valuta = 1
-    ElseIf m_dati_usura_calcolo_banca.tipo_valuta = 1 And l_tipo_valuta = 0 Then
+      m_dati_usura_calcolo_banca.tipo_valuta = VALUTA_EURO
+    ElseIf m_dati_usura_calcolo_banca.tipo_valuta = VALUTA_EURO And l_tipo_valuta = VALUTA_LIRE Then
       riga_scalare.Converti_Euro2Lira(m_dati_usura_calcolo_banca.numeri_debitori)
       riga_scalare.Converti_Euro2Lira(m_dati_usura_calcolo_banca.massimo_scoperto)
       riga_valori_competenza.Converti_Euro2Lira(m_dati_usura_calcolo_banca.interessi_debitori)
@@ -498,7 +498,7 @@ Partial Public Class dati_trimestre
       riga_valori_competenza.Converti_Euro2Lira(m_dati_usura_calcolo_banca.rettifica_usura_interessi)
       riga_valori_competenza.Converti_Euro2Lira(m_dati_usura_calcolo_banca.rettifica_usura_CMS)
       riga_valori_competenza.Converti_Euro2Lira(m_dati_usura_calcolo_banca.rettifica_usura_spese)
-      m_dati_usura_calcolo_banca.tipo_valuta = 0
+      m_dati_usura_calcolo_banca.tipo_valuta = VALUTA_LIRE
     End If
   End Sub
   Private Sub Azzera_dati_usura_calcolo_banca()
@@ -731,7 +731,7 @@ Partial Public Class dati_trimestre
     m_dati_usura_ricalcolo.tipo_valuta = l_tipo_valuta
   End Sub
   Public Sub Aggiorna_valuta_dati_usura_ricalcolo(ByVal l_tipo_valuta As Byte)
-    If m_dati_usura_ricalcolo.tipo_valuta = 0 And l_tipo_valuta = 1 Then
+    If m_dati_usura_ricalcolo.tipo_valuta = VALUTA_LIRE And l_tipo_valuta = VALUTA_EURO Then
       riga_scalare.Converti_Lira2Euro(m_dati_usura_ricalcolo.numeri_debitori)
       riga_scalare.Converti_Lira2Euro(m_dati_usura_ricalcolo.massimo_scoperto)
       riga_valori_competenza.Converti_Lira2Euro(m_dati_usura_ricalcolo.interessi_debitori)
@@ -743,8 +743,8 @@ Partial Public Class dati_trimestre
       riga_valori_competenza.Converti_Lira2Euro(m_dati_usura_ricalcolo.rettifica_usura_interessi)
       riga_valori_competenza.Converti_Lira2Euro(m_dati_usura_ricalcolo.rettifica_usura_CMS)
       riga_valori_competenza.Converti_Lira2Euro(m_dati_usura_ricalcolo.rettifica_usura_spese)
-      m_dati_usura_ricalcolo.tipo_valuta = 1
-    ElseIf m_dati_usura_ricalcolo.tipo_valuta = 1 And l_tipo_valuta = 0 Then
+      m_dati_usura_ricalcolo.tipo_valuta = VALUTA_EURO
+    ElseIf m_dati_usura_ricalcolo.tipo_valuta = VALUTA_EURO And l_tipo_valuta = VALUTA_LIRE Then
       riga_scalare.Converti_Euro2Lira(m_dati_usura_ricalcolo.numeri_debitori)
       riga_scalare.Converti_Euro2Lira(m_dati_usura_ricalcolo.massimo_scoperto)
       riga_valori_competenza.Converti_Euro2Lira(m_dati_usura_ricalcolo.interessi_debitori)
@@ -756,7 +756,7 @@ Partial Public Class dati_trimestre
       riga_valori_competenza.Converti_Euro2Lira(m_dati_usura_ricalcolo.rettifica_usura_interessi)
       riga_valori_competenza.Converti_Euro2Lira(m_dati_usura_ricalcolo.rettifica_usura_CMS)
       riga_valori_competenza.Converti_Euro2Lira(m_dati_usura_ricalcolo.rettifica_usura_spese)
-      m_dati_usura_ricalcolo.tipo_valuta = 0
+      m_dati_usura_ricalcolo.tipo_valuta = VALUTA_LIRE
     End If
   End Sub
   Private Sub Azzera_dati_usura_ricalcolo()
@@ -1565,7 +1565,7 @@ Partial Public Class dati_trimestre
       Flush_liste_scalare()
       Reset_competenze_calcolo_banca()
       Reset_competenze_ricalcolo()
-      m_tipo_inserimento = 1
+      m_tipo_inserimento = INS_SCALARE
 
       '----- INIZIALIZZA LISTA TEORICA DI SCALARE -----
       For Each lbinding_scalare In m_scalare_bindingList
@@ -1635,7 +1635,7 @@ Partial Public Class dati_trimestre
       Flush_liste_scalare()
       Reset_competenze_calcolo_banca()
       Reset_competenze_ricalcolo()
-      m_tipo_inserimento = 0
+      m_tipo_inserimento = INS_MOVIMENTI
 
       '----- INIZIALIZZA LISTA DEI MOVIMENTI -----
       For Each lbinding_movimenti In m_movimenti_bindingList
@@ -1682,7 +1682,7 @@ Partial Public Class dati_trimestre
     Reset_competenze_calcolo_banca()
     Reset_competenze_ricalcolo()
     ' Adding a movement switches the quarter to movement input.
-    m_tipo_inserimento = 0
+    m_tipo_inserimento = INS_MOVIMENTI
 
     'verifica la valuta dell'utente
     If Not m_tipo_valuta = lvaluta Then Call CambiaValuta()
@@ -1857,7 +1857,7 @@ Partial Public Class dati_trimestre
         m_saldo_finale_movimenti = m_saldo_finale_movimenti + riga_locale_originale.avere - riga_locale_originale.dare
       Next
       'converte la lista nella valuta locale
-      If m_tipo_valuta = 0 Then
+      If m_tipo_valuta = VALUTA_LIRE Then
         ' Incoming rows are treated as euro. They are converted only when the quarter is held in
         ' lire (tipo_valuta 0).
         Riga_movimenti.Converti_Euro2Lira(m_lista_movimenti)
@@ -1967,7 +1967,7 @@ Partial Public Class dati_trimestre
     If m_lista_scalare.Count > 0 Then Inserisci_riprese_trimestrali(m_lista_scalare, data_fine_solare(m_anno, m_quarto))
     ' Conversion runs after all carry-over rows are inserted, so every row is in the same
     ' currency. The copies taken from the account list are treated as euro.
-    If m_tipo_valuta = 0 Then
+    If m_tipo_valuta = VALUTA_LIRE Then
       Riga_scalare.Converti_Euro2Lira(m_lista_scalare)
       Riga_scalare.Converti_Euro2Lira(m_residui_scalare)
     End If
@@ -2083,7 +2083,7 @@ Partial Public Class dati_trimestre
       End If
     Next
     'lo rende coerente con il tipo_valuta in uso
-    If p_tipo_valuta = 0 Then Riga_scalare.Converti_Euro2Lira(p_postergati_scalare)
+    If p_tipo_valuta = VALUTA_LIRE Then Riga_scalare.Converti_Euro2Lira(p_postergati_scalare)
 
     'test conissione scalare/movimenti
     comparatore.data_confronto = p_data_fine
@@ -2097,7 +2097,7 @@ Partial Public Class dati_trimestre
       'se la data_fine viene usata in modalità estesa allora la data qui considerata termina alla seguente data inizio trimestre meno un giorno
       discrepanza = Math.Abs((p_lista_scalare(l_index_scalare_fine).saldi + p_postergati_scalare) - p_lista_scalare(p_lista_scalare.Count - 1).saldi)
       'si definisce una soglia di discrepanza tollerabile per ciascuna valuta
-      If (p_tipo_valuta = 0 And discrepanza > 100L) Or (p_tipo_valuta = 1 And discrepanza > 100000L) Then
+      If (p_tipo_valuta = VALUTA_LIRE And discrepanza > 100L) Or (p_tipo_valuta = VALUTA_EURO And discrepanza > 100000L) Then
         MsgBox("E' stata riscontrata una discrepanza tra la valuta postergata del conto scalare e quella dei movimenti del trimestre aggiornato.", MsgBoxStyle.Exclamation, stringhe_messaggi.MSG0x0000)
       End If
 
@@ -2200,7 +2200,7 @@ Partial Public Class dati_trimestre
     'operazioni aggiunte in un giorno di "non disponibilità" risentono automaticamente di un slittamento di un giorno della data disponibilità
     'successivamente la data può essere modificata a piacere
     'calcolo della data disponibilità in inserzione senza scalare
-    If p_trimestre.tipo_inserimento = 0 Then
+    If p_trimestre.tipo_inserimento = INS_MOVIMENTI Then
       'in queste operazioni la data disponibilità è calcolata automaticamente dell'applicazione
       For index = 0 To p_lista_movimenti.Count - 1
         p_lista_movimenti(index).SetNonEditableData(Riga_movimenti.CalcolaDataDisponibilità(p_lista_movimenti(index).data, _
@@ -2248,10 +2248,10 @@ Partial Public Class dati_trimestre
     End If
 
     ' Only 0 and 1 are toggled; any other value is left as it is.
-    If m_tipo_inserimento = 0 Then
-      m_tipo_inserimento = 1
-    ElseIf m_tipo_inserimento = 1 Then
-      m_tipo_inserimento = 0
+    If m_tipo_inserimento = INS_MOVIMENTI Then
+      m_tipo_inserimento = INS_SCALARE
+    ElseIf m_tipo_inserimento = INS_SCALARE Then
+      m_tipo_inserimento = INS_MOVIMENTI
     End If
 
     Return True
@@ -2270,7 +2270,7 @@ Partial Public Class dati_trimestre
 
     ' Movements are converted only when valid, but the opening balance and the expenses are
     ' converted in every case.
-    If m_tipo_valuta = 0 Then
+    If m_tipo_valuta = VALUTA_LIRE Then
 
       '----- MODIFICA LISTA DI MOVIMENTI -----
       'movimenti esistono sempre, viceversa scalare può essere non disponibile
@@ -2378,7 +2378,7 @@ Partial Public Class dati_trimestre
 
 
     '----- MODIFICA COMPETENZE CARTACEE -----
-    If m_tipo_valuta = 0 Then
+    If m_tipo_valuta = VALUTA_LIRE Then
       ' Condition and paper lists are converted whenever they exist, whatever their validity.
       If Not IsNothing(m_lista_tassi_debito) Then
         Riga_condizioni_competenza.Converti_Lira2Euro(m_lista_tassi_debito)
@@ -2413,7 +2413,7 @@ Partial Public Class dati_trimestre
     If m_competenze_calcolo_banca_valide Then
       ' Computed interest is converted only while it is flagged valid. Invalid lists are rebuilt
       ' by the next calculation anyway.
-      If m_tipo_valuta = 0 Then
+      If m_tipo_valuta = VALUTA_LIRE Then
         If Not IsNothing(m_lista_competenze_calcolo_banca) Then
           dati_competenze.Converti_Lira2Euro(m_lista_competenze_calcolo_banca)
         End If
@@ -2440,7 +2440,7 @@ Partial Public Class dati_trimestre
     '----- RICALCOLO USURA -----
     '--------------------------
     If m_competenze_ricalcolo_valide Then
-      If m_tipo_valuta = 0 Then
+      If m_tipo_valuta = VALUTA_LIRE Then
         If Not IsNothing(m_lista_competenze_ricalcolo) Then
           dati_competenze.Converti_Lira2Euro(m_lista_competenze_ricalcolo)
         End If
@@ -2470,26 +2470,26 @@ Partial Public Class dati_trimestre
     End If
 
     '----- MODIFICA DATI USURA TRIMESTRALI -----
-    If m_tipo_valuta = 0 And dati_usura_calcolo_banca.tipo_valuta = 0 Then
+    If m_tipo_valuta = VALUTA_LIRE And dati_usura_calcolo_banca.tipo_valuta = VALUTA_LIRE Then
       ' Usury data carry their own currency flag. They are converted only while they still match
       ' the quarter's old currency, so data already moved are not converted twice.
-      Aggiorna_valuta_dati_usura_calcolo_banca(1)
-    ElseIf m_tipo_valuta = 1 And dati_usura_calcolo_banca.tipo_valuta = 1 Then
-      Aggiorna_valuta_dati_usura_calcolo_banca(0)
+      Aggiorna_valuta_dati_usura_calcolo_banca(VALUTA_EURO)
+    ElseIf m_tipo_valuta = VALUTA_EURO And dati_usura_calcolo_banca.tipo_valuta = VALUTA_EURO Then
+      Aggiorna_valuta_dati_usura_calcolo_banca(VALUTA_LIRE)
     End If
 
-    If m_tipo_valuta = 0 And dati_usura_ricalcolo.tipo_valuta = 0 Then
-      Aggiorna_valuta_dati_usura_ricalcolo(1)
-    ElseIf m_tipo_valuta = 1 And dati_usura_ricalcolo.tipo_valuta = 1 Then
-      Aggiorna_valuta_dati_usura_ricalcolo(0)
+    If m_tipo_valuta = VALUTA_LIRE And dati_usura_ricalcolo.tipo_valuta = VALUTA_LIRE Then
+      Aggiorna_valuta_dati_usura_ricalcolo(VALUTA_EURO)
+    ElseIf m_tipo_valuta = VALUTA_EURO And dati_usura_ricalcolo.tipo_valuta = VALUTA_EURO Then
+      Aggiorna_valuta_dati_usura_ricalcolo(VALUTA_LIRE)
     End If
 
     ' ----- MODIFICA LA VALUTA -----
-    If m_tipo_valuta = 0 Then
+    If m_tipo_valuta = VALUTA_LIRE Then
       ' The flip must come last: every branch above reads the old value to choose the direction.
-      m_tipo_valuta = 1
-    ElseIf m_tipo_valuta = 1 Then
-      m_tipo_valuta = 0
+      m_tipo_valuta = VALUTA_EURO
+    ElseIf m_tipo_valuta = VALUTA_EURO Then
+      m_tipo_valuta = VALUTA_LIRE
     End If
 
     Return True
@@ -2863,7 +2863,7 @@ tipo_valuta:
         Return False
       End If
 
-      If m_tipo_valuta = 0 Then
+      If m_tipo_valuta = VALUTA_LIRE Then
         ' Lire are whole numbers with thousands separators, bounded by the fixed limit.
         If Not Long.TryParse(l_stringa, _
                              NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingWhite, _
@@ -2974,7 +2974,7 @@ tipo_valuta:
         Return False
       End If
 
-      If m_tipo_valuta = 0 Then
+      If m_tipo_valuta = VALUTA_LIRE Then
         If Not Long.TryParse(l_stringa, _
                              NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingWhite, _
                              STILE_CULTURA, _
@@ -3548,7 +3548,7 @@ tipo_valuta:
           Return False
         End If
 
-        If m_tipo_valuta = 0 Then
+        If m_tipo_valuta = VALUTA_LIRE Then
           If Not Long.TryParse(l_stringa, _
                                NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingWhite, _
                                STILE_CULTURA, _
@@ -3589,7 +3589,7 @@ tipo_valuta:
             Return False
           End If
 
-          If m_tipo_valuta = 0 Then
+          If m_tipo_valuta = VALUTA_LIRE Then
             If Not Long.TryParse(l_stringa, _
                                  NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingWhite, _
                                  STILE_CULTURA, _
@@ -3765,7 +3765,7 @@ tipo_valuta:
       End If
 
       'scrive il saldo iniziale valido
-      If m_tipo_valuta = 0 Then
+      If m_tipo_valuta = VALUTA_LIRE Then
         FileWriter.WriteLine(FormatNumber(m_saldo_iniziale_movimenti, 0, TriState.True, TriState.False, TriState.True))
       Else
         ' Euro amounts pass through scala_arrotonda_euro and are written with two decimals; lire
@@ -3808,7 +3808,7 @@ tipo_valuta:
       End If
 
       'scrive il saldo iniziale valido
-      If m_tipo_valuta = 0 Then
+      If m_tipo_valuta = VALUTA_LIRE Then
         FileWriter.WriteLine(FormatNumber(m_postergati_scalare, 0, TriState.True, TriState.False, TriState.True))
       Else
         FileWriter.WriteLine(FormatNumber(scala_arrotonda_euro(m_postergati_scalare), 2, TriState.True, TriState.False, TriState.True))
@@ -3911,14 +3911,14 @@ tipo_valuta:
       End If
 
       '----- SCRIVE IL SALDO DELLE SPESE NON RICALCOLABILI -----
-      If m_tipo_valuta = 0 Then
+      If m_tipo_valuta = VALUTA_LIRE Then
         FileWriter.WriteLine(FormatNumber(m_spese_no_ricalcolo, 0, TriState.True, TriState.False, TriState.True))
       Else
         FileWriter.WriteLine(FormatNumber(scala_arrotonda_euro(m_spese_no_ricalcolo), 2, TriState.True, TriState.False, TriState.True))
       End If
 
       '----- SCRIVE IL SALDO DELLE SPESE SOGGETTE A VERIFICA USURA -----
-      If m_tipo_valuta = 0 Then
+      If m_tipo_valuta = VALUTA_LIRE Then
         FileWriter.WriteLine(FormatNumber(m_spese_usura, 0, TriState.True, TriState.False, TriState.True))
       Else
         FileWriter.WriteLine(FormatNumber(scala_arrotonda_euro(m_spese_usura), 2, TriState.True, TriState.False, TriState.True))

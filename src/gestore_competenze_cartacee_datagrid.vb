@@ -42,7 +42,7 @@ Public Class gestore_competenze_cartacee_datagrid
             displayed_competenze_cartacee = m_conto.GetCompetenzeCartaceeBindingList()
             ' Without a quarter, the account's list is shown and amounts are treated as decimal,
             ' so m_tipo_valuta is not 0.
-            m_tipo_valuta = 1
+            m_tipo_valuta = VALUTA_EURO
         Else
             Throw New MissingMemberException("gestore_cartacee_datagrid.Use(): Bind method must be called before at least once.")
         End If
@@ -972,7 +972,7 @@ L1:
                         ' When m_tipo_valuta is 0, amounts are read as whole numbers with no
                         ' decimal point and stored unscaled. Any other value takes the decimal
                         ' branch, scaled by 1,000,000.
-                        If m_tipo_valuta = 0 Then
+                        If m_tipo_valuta = VALUTA_LIRE Then
                             If Int64.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, dare) Then
                                 ' For fixed rows, a parse error jumps to VerificaCompetenza,
                                 ' keeping whatever fields were read so far, and err_msg is not
@@ -1017,7 +1017,7 @@ L1:
                         If index = 1 Then
                             avere = 0
                         Else
-                            If m_tipo_valuta = 0 Then
+                            If m_tipo_valuta = VALUTA_LIRE Then
                                 If Int64.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, avere) Then
                                     If avere > riga_movimenti.MAX_VALUE_LIRA Then
                                         err_msg = "Riga " & righe_lette.ToString & ": valore Avere non valido"

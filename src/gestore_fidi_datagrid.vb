@@ -12,7 +12,7 @@ Public Class gestore_fidi_datagrid
     ''' The list passed in wins over the recalculation data. With neither one, there is nothing to
     ''' bind and the call throws.
     ''' </summary>
-    Public Overloads Overrides Sub Use(Optional ByVal binding_fidi As MyBindingList(Of riga_condizioni_competenza) = Nothing, Optional ByVal l_tipo_valuta As Byte = 1)
+    Public Overloads Overrides Sub Use(Optional ByVal binding_fidi As MyBindingList(Of riga_condizioni_competenza) = Nothing, Optional ByVal l_tipo_valuta As Byte = VALUTA_EURO)
 
         If Not IsNothing(binding_fidi) Then
             m_tipo_valuta = l_tipo_valuta

@@ -102,7 +102,7 @@ Public Class gestore_movimenti_datagrid
             Me.m_tipo_valuta = Me.m_trimestre.tipo_valuta
         ElseIf Not IsNothing(Me.m_conto) Then
             conto_movimenti = Me.m_conto.GetMovimentiBindingList
-            m_tipo_valuta = 1
+            m_tipo_valuta = VALUTA_EURO
         Else
             Throw New MissingMemberException("gestore_movimenti_datagrid.Use(): Bind method must be called before at least once.")
         End If
@@ -489,7 +489,7 @@ Public Class gestore_movimenti_datagrid
     End Function
     'Formatta l'input value in base al tipo di valuta
     Private Function Formatta_Valuta(ByVal value As Long) As String
-        If Me.m_tipo_valuta = 0 Then
+        If Me.m_tipo_valuta = VALUTA_LIRE Then
             'Lire
             Return FormatNumber(value, 0, TriState.True, TriState.False, TriState.True)
         Else
@@ -536,7 +536,7 @@ Public Class gestore_movimenti_datagrid
             msg &= vbCr & "Valuta reale considerata: "
             If IsNothing(Me.m_movimenti_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value) Then
                 msg &= "nothing"
-            ElseIf Me.m_tipo_valuta = 0 Then
+            ElseIf Me.m_tipo_valuta = VALUTA_LIRE Then
                 msg &= CType(Me.m_movimenti_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value, Long).ToString
             Else
                 appo_value = CType(Me.m_movimenti_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value, Double) / 1000000
@@ -646,7 +646,7 @@ Public Class gestore_movimenti_datagrid
             Try
                 Select Case e.ColumnIndex
                     Case Me.m_Idare, Me.m_Iavere, Me.m_IrettBanca, Me.m_IrettRicalc    'COLONNE IMPORTO QUALSIASI
-                        If Me.m_tipo_valuta = 0 Then
+                        If Me.m_tipo_valuta = VALUTA_LIRE Then
                             'LIRE
                             Dim value As Long = CType(e.Value, Long)
                             ' A zero amount is shown blank, with one exception in read-only mode.
@@ -734,7 +734,7 @@ Public Class gestore_movimenti_datagrid
         Try
             Select Case e.ColumnIndex
                 Case Me.m_Idare, Me.m_Iavere, Me.m_IrettBanca, Me.m_IrettRicalc
-                    If Me.m_tipo_valuta = 1 Then
+                    If Me.m_tipo_valuta = VALUTA_EURO Then
                         ' CellParsing never reads e.Value. It trusts m_validated_value, which
                         ' CellValidating filled for this same cell just before. Euro amounts are
                         ' stored as a Long in millionths, e.g. 12.5 becomes 12500000. Lire are
@@ -786,7 +786,7 @@ Public Class gestore_movimenti_datagrid
                         ' An empty dare or avere means 0.
                         If String.IsNullOrEmpty(s_val) Then
                             Me.m_validated_value = 0
-                        ElseIf Me.m_tipo_valuta = 0 Then
+                        ElseIf Me.m_tipo_valuta = VALUTA_LIRE Then
                             'LIRE
                             If Not Long.TryParse(s_val, NumberStyles.AllowLeadingWhite Or _
                                                     NumberStyles.AllowTrailingWhite Or _
@@ -828,7 +828,7 @@ Public Class gestore_movimenti_datagrid
                         If String.IsNullOrEmpty(s_val) Then
                             Me.m_validated_value = 0
                             Exit Sub    'verrà successivamente rilevato come errore di parsing
-                        ElseIf Me.m_tipo_valuta = 0 Then
+                        ElseIf Me.m_tipo_valuta = VALUTA_LIRE Then
                             'LIRE
                             If Not Long.TryParse(s_val, NumberStyles.AllowLeadingWhite Or _
                                                     NumberStyles.AllowTrailingWhite Or _
@@ -1573,7 +1573,7 @@ Public Class gestore_movimenti_datagrid
     'Consente l'inserimento della virgola in valori in LIRE
     Protected Sub m_movimenti_DataGrid_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles m_movimenti_DataGrid.KeyPress
         ' The numeric-pad decimal key becomes DECIMAL_SEPARATOR in both currencies.
-        If Me.m_KeyDown_forced_comma And (Me.m_tipo_valuta = 1 Or True) Then
+        If Me.m_KeyDown_forced_comma And (Me.m_tipo_valuta = VALUTA_EURO Or True) Then
             e.KeyChar = Chr(DECIMAL_SEPARATOR)
         End If
         ' Enter, Esc, Delete and a forced Down produce no character in the editor; KeyDown acts on
@@ -1913,7 +1913,7 @@ RETURN_ERROR:
                 If i = 1 Then
                     'Valore vuoto forse di Issue
                     riga_issue = 0
-                ElseIf Me.m_tipo_valuta = 0 Then
+                ElseIf Me.m_tipo_valuta = VALUTA_LIRE Then
                     'LIRE
                     If Not Long.TryParse(Microsoft.VisualBasic.Left$(riga, i - 1), NumberStyles.AllowLeadingWhite Or _
                                             NumberStyles.AllowTrailingWhite Or _
@@ -1963,7 +1963,7 @@ RETURN_ERROR:
                 If i = 1 Then
                     'Secondo valore vuoto forse di Prestazione
                     riga_Avere = 0
-                ElseIf Me.m_tipo_valuta = 0 Then
+                ElseIf Me.m_tipo_valuta = VALUTA_LIRE Then
                     'LIRE
                     If Not Long.TryParse(Microsoft.VisualBasic.Left$(riga, i - 1), NumberStyles.AllowLeadingWhite Or _
                                             NumberStyles.AllowTrailingWhite Or _
@@ -2043,7 +2043,7 @@ RETURN_ERROR:
                 End If
                 If i = 1 Then
                     riga_rettifica_banca = 0
-                ElseIf Me.m_tipo_valuta = 0 Then
+                ElseIf Me.m_tipo_valuta = VALUTA_LIRE Then
                     'LIRE
                     If Not Long.TryParse(Microsoft.VisualBasic.Left$(riga, i - 1), NumberStyles.AllowLeadingWhite Or _
                                             NumberStyles.AllowTrailingWhite Or _
@@ -2083,7 +2083,7 @@ RETURN_ERROR:
                 End If
                 If i = 1 Then
                     riga_rettifica_ricalcolo = 0
-                ElseIf Me.m_tipo_valuta = 0 Then
+                ElseIf Me.m_tipo_valuta = VALUTA_LIRE Then
                     'LIRE
                     If Not Long.TryParse(Microsoft.VisualBasic.Left$(riga, i - 1), NumberStyles.AllowLeadingWhite Or _
                                             NumberStyles.AllowTrailingWhite Or _

@@ -321,12 +321,12 @@ Partial Public Class gestore_usura_datagrid
         tot_totale = 0
         i = m_ROW_OFFSET
         ' Totals are kept in the currency of the last row read: 0 is lire, 1 is euro.
-        m_tot_valuta = 0 'MARK: Totale Lire
+        m_tot_valuta = VALUTA_LIRE 'MARK: Totale Lire
         Do While i <= m_usura_DataGrid.Rows.Count - 1
             If Not (IsRowEuro(i) Or IsRowLire(i)) Then Exit Do
             ' When the currency changes between rows, every running total is converted before the
             ' next row is added.
-            If IsRowLire(i) And (m_tot_valuta = 1) Then
+            If IsRowLire(i) And (m_tot_valuta = VALUTA_EURO) Then
                 riga_valori_competenza.Converti_Euro2Lira(tot_interessi)
                 riga_valori_competenza.Converti_Euro2Lira(tot_CMS)
                 riga_valori_competenza.Converti_Euro2Lira(tot_spese)
@@ -336,8 +336,8 @@ Partial Public Class gestore_usura_datagrid
                 riga_valori_competenza.Converti_Euro2Lira(tot_rett_spese)
                 riga_valori_competenza.Converti_Euro2Lira(tot_rett_NONann)
                 riga_valori_competenza.Converti_Euro2Lira(tot_totale)
-                m_tot_valuta = 0
-            ElseIf IsRowEuro(i) And (m_tot_valuta = 0) Then
+                m_tot_valuta = VALUTA_LIRE
+            ElseIf IsRowEuro(i) And (m_tot_valuta = VALUTA_LIRE) Then
                 riga_valori_competenza.Converti_Lira2Euro(tot_interessi)
                 riga_valori_competenza.Converti_Lira2Euro(tot_CMS)
                 riga_valori_competenza.Converti_Lira2Euro(tot_spese)
@@ -347,7 +347,7 @@ Partial Public Class gestore_usura_datagrid
                 riga_valori_competenza.Converti_Lira2Euro(tot_rett_spese)
                 riga_valori_competenza.Converti_Lira2Euro(tot_rett_NONann)
                 riga_valori_competenza.Converti_Lira2Euro(tot_totale)
-                m_tot_valuta = 1
+                m_tot_valuta = VALUTA_EURO
             End If
             tot_interessi = tot_interessi + CLng(m_usura_DataGrid.Rows(i).Cells(m_Iinteressi).Value)
             tot_CMS = tot_CMS + CLng(m_usura_DataGrid.Rows(i).Cells(m_ICMS).Value)

@@ -34,7 +34,7 @@ Partial Public Class gestore_usura_datagrid
                     ' Rows that are neither lire nor euro are total rows. In this column they show
                     ' a label instead of a figure.
                     If e.ColumnIndex = m_Iaccscoperto And Not (IsRowEuro(e.RowIndex) Or IsRowLire(e.RowIndex)) Then
-                        If m_tot_valuta = 0 Then
+                        If m_tot_valuta = VALUTA_LIRE Then
                             e.Value = "TOTALI (£)"
                         Else
                             e.Value = "TOTALI (€)"
@@ -50,7 +50,7 @@ Partial Public Class gestore_usura_datagrid
                             Str_value = "Nessun limite"
                         Else
                             If IsRowLire(e.RowIndex) OrElse _
-                                ((Not (IsRowEuro(e.RowIndex))) AndAlso m_tot_valuta = 0) Then
+                                ((Not (IsRowEuro(e.RowIndex))) AndAlso m_tot_valuta = VALUTA_LIRE) Then
                                 Str_value = FormatNumber(value_long, 0, TriState.True, TriState.False, TriState.True)
                             Else
                                 ' Euro rows hold millionths of a euro as a Long, as written by
@@ -85,7 +85,7 @@ Partial Public Class gestore_usura_datagrid
 
                     ' Total rows take their currency from m_tot_valuta.
                     If (IsRowLire(e.RowIndex)) OrElse _
-                        ((Not (IsRowEuro(e.RowIndex))) AndAlso m_tot_valuta = 0) Then
+                        ((Not (IsRowEuro(e.RowIndex))) AndAlso m_tot_valuta = VALUTA_LIRE) Then
                         Dim value_long As Long
 
                         value_long = CLng(e.Value)
@@ -111,7 +111,7 @@ Partial Public Class gestore_usura_datagrid
                             e.Value = ""
                         End If
                     ElseIf (IsRowEuro(e.RowIndex)) OrElse _
-                        ((Not (IsRowLire(e.RowIndex))) AndAlso m_tot_valuta = 1) Then
+                        ((Not (IsRowLire(e.RowIndex))) AndAlso m_tot_valuta = VALUTA_EURO) Then
                         ' Visualizzazione in euro e centesimi di euro
                         Dim value_double As Double
                         value_double = Scala_arrotonda_EURO(CLng(e.Value))

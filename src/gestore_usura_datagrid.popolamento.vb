@@ -265,7 +265,7 @@ Partial Public Class gestore_usura_datagrid
                 dati_ricalcolo.IsExtraFido(m_lista_fidi, data, 0, vale_fido)
                 ' Lire quarters show debit numbers divided by 1000, e.g. 5,000,000 becomes 5000.
                 ' The credit line is converted from euro to lire so it matches the row's currency.
-                If d.tipo_valuta = 0 Then
+                If d.tipo_valuta = VALUTA_LIRE Then
 
                     .Cells.Item(m_Itipovaluta).Value = STRINGA_LIRE
                     .Cells.Item(m_Inumeri).Value = l_dati_trimestrali_numeri.Item(index_competenze).numeri_debitori / 1000
@@ -578,7 +578,7 @@ Partial Public Class gestore_usura_datagrid
                 ' index_competenze counts quarters from 0, while row_index starts at m_ROW_OFFSET.
                 ' The list must stay aligned with m_trimestri.
                 d = m_trimestri.Item(index_competenze)
-                If d.tipo_valuta = 0 Then
+                If d.tipo_valuta = VALUTA_LIRE Then
 
                     .Cells.Item(m_Inumeri).Value = l_dati_trimestrali_numeri.Item(index_competenze).numeri_debitori / 1000
                 Else

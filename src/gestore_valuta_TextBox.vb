@@ -78,9 +78,9 @@ Public Class gestore_valuta_TextBox
         ' The conversion uses the old currency, so it must run before m_tipo_valuta is
         ' overwritten. The first Bind, from 255, converts nothing, and binding to the same
         ' currency leaves the value alone.
-        If Me.m_tipo_valuta = 0 And l_tipo_valuta = 1 Then
+        If Me.m_tipo_valuta = VALUTA_LIRE And l_tipo_valuta = VALUTA_EURO Then
             riga_movimenti.Converti_Lira2Euro(Me.m_value)
-        ElseIf Me.m_tipo_valuta = 1 And l_tipo_valuta = 0 Then
+        ElseIf Me.m_tipo_valuta = VALUTA_EURO And l_tipo_valuta = VALUTA_LIRE Then
             riga_movimenti.Converti_Euro2Lira(Me.m_value)
         End If
 
@@ -99,11 +99,11 @@ Public Class gestore_valuta_TextBox
     End Sub
 
     Private Sub TextBox_Formatting(ByVal value As Long)
-        If Me.m_tipo_valuta = 0 Then '0 = lire
+        If Me.m_tipo_valuta = VALUTA_LIRE Then '0 = lire
             ' Lire show no decimals, with thousands grouped and a minus sign rather than
             ' parentheses for negatives.
             Me.m_TextBox.Text = FormatNumber(value.ToString, 0, TriState.True, TriState.False, TriState.True)
-        ElseIf Me.m_tipo_valuta = 1 Then '1 = euro
+        ElseIf Me.m_tipo_valuta = VALUTA_EURO Then '1 = euro
             Me.m_TextBox.Text = FormatNumber(funzioni_generali.Scala_arrotonda_EURO(value).ToString, 2, TriState.True, TriState.False, TriState.True)
         Else
             Throw New MissingMemberException("gestore_valuta_TextBox.TextBox_Formatting(): Bind method must be called before at least once.")
@@ -130,7 +130,7 @@ Public Class gestore_valuta_TextBox
         Dim local_text As String
 
         'se non si chiama bind prima di aver fatto gc, mi ritrovo in casini curiosi (eccezioni) durante la convalida.
-        If (Not Me.m_tipo_valuta = 0) And (Not Me.m_tipo_valuta = 1) Then
+        If (Not Me.m_tipo_valuta = VALUTA_LIRE) And (Not Me.m_tipo_valuta = VALUTA_EURO) Then
             ' Mono validates every child of a closing form, also a box that the form's mode leaves
             ' unbound (and hidden): it holds nothing to validate.
             If SU_MONO Then Exit Sub
@@ -149,7 +149,7 @@ Public Class gestore_valuta_TextBox
             If Not String.IsNullOrEmpty(local_text) Then
                 'protezione: se l'utente partendo da un default ne toglie una parte e poi prima che la riscriva je "ciappa na cosa" perchè ha cliccato su cancel di un messaggio box su toolbar => stringa vuota.
                 Try
-                    If Me.m_tipo_valuta = 0 Then '0 = lire
+                    If Me.m_tipo_valuta = VALUTA_LIRE Then '0 = lire
                         ' No AllowDecimalPoint, so lire must be whole numbers. Separators follow
                         ' STILE_CULTURA.
                         parse_flag = Long.TryParse(local_text, Globalization.NumberStyles.AllowLeadingSign Or _
@@ -161,7 +161,7 @@ Public Class gestore_valuta_TextBox
                             error_string = "Valore in Lire non corretto"
                             error_flag = True
                         End If
-                    ElseIf Me.m_tipo_valuta = 1 Then '1 = euro
+                    ElseIf Me.m_tipo_valuta = VALUTA_EURO Then '1 = euro
                         parse_flag = Double.TryParse(local_text, Globalization.NumberStyles.AllowDecimalPoint Or _
                                                        Globalization.NumberStyles.AllowLeadingSign Or _
                                                        Globalization.NumberStyles.AllowLeadingWhite Or _
@@ -184,7 +184,7 @@ Public Class gestore_valuta_TextBox
                         ' Cancel keeps the focus in the box until a valid value is typed.
                         e.Cancel = True
                     Else
-                        If Me.m_tipo_valuta = 1 Then '1 = euro
+                        If Me.m_tipo_valuta = VALUTA_EURO Then '1 = euro
                             ' CLng rounds to the nearest millionth of a euro, e.g. 12.5 becomes
                             ' 12500000.
                             tmp_value_tot = CLng(tmp_value_euro * 10 ^ 6)
@@ -222,7 +222,7 @@ Public Class gestore_valuta_TextBox
             End If
 
             local_text = local_text & ControlChars.Cr & "Valuta reale considerata: "
-            If Me.m_tipo_valuta = 0 Then '0 = lire
+            If Me.m_tipo_valuta = VALUTA_LIRE Then '0 = lire
                 local_text = local_text & Me.m_value.ToString
             Else
                 ' Divides back by 10^6 to show euro. This branch is used for any mode other than
@@ -289,7 +289,7 @@ Public Class gestore_valuta_TextBox
     Private Sub m_TextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles m_TextBox.KeyPress
         ' The replacement happens in either currency, since the condition does not depend on
         ' m_tipo_valuta.
-        If Me.m_KeyDown_forced_comma And (Me.m_tipo_valuta = 1 Or True) Then
+        If Me.m_KeyDown_forced_comma And (Me.m_tipo_valuta = VALUTA_EURO Or True) Then
             e.KeyChar = Chr(DECIMAL_SEPARATOR)
         End If
 

@@ -344,7 +344,7 @@ Partial Public Class ricalcolatore
                         comp_globale_deb.somma_competenza(dati_competenze_ricalcolo)
                         ' Imposta i dati di usura.
                         If periodo_temp = index_periodo Then
-                            trimestre.Imposta_dati_usura_ricalcolo_Debitori(dati_competenze_ricalcolo, l_valore_MS, 1)
+                            trimestre.Imposta_dati_usura_ricalcolo_Debitori(dati_competenze_ricalcolo, l_valore_MS, VALUTA_EURO)
                         Else
                             ' Usury data of an earlier period goes to the earlier quarter whose
                             ' year and quarter match the period's end. If no quarter matches, the
@@ -352,7 +352,7 @@ Partial Public Class ricalcolatore
                             ' since the scalar builder resets it on every call.
                             For index_tri_temp As Integer = index_trimestre - 1 To 0 Step -1
                                 If lista_trimestri(index_tri_temp).anno = index_periodo_cont_iniziale_temp And lista_trimestri(index_tri_temp).quarto = l_data_capital_temp Then
-                                    lista_trimestri(index_tri_temp).Imposta_dati_usura_ricalcolo_Debitori(dati_competenze_ricalcolo, l_valore_MS, 1)
+                                    lista_trimestri(index_tri_temp).Imposta_dati_usura_ricalcolo_Debitori(dati_competenze_ricalcolo, l_valore_MS, VALUTA_EURO)
                                     Exit For
                                 End If
                             Next
@@ -369,11 +369,11 @@ Partial Public Class ricalcolatore
                         comp_globale_CMS.somma_competenza(dati_competenze_ricalcolo)
                         ' Imposta i dati di usura.
                         If periodo_temp = index_periodo Then
-                            trimestre.Imposta_dati_usura_ricalcolo_CMS(dati_competenze_ricalcolo, 1)
+                            trimestre.Imposta_dati_usura_ricalcolo_CMS(dati_competenze_ricalcolo, VALUTA_EURO)
                         Else
                             For index_tri_temp As Integer = index_trimestre - 1 To 0 Step -1
                                 If lista_trimestri(index_tri_temp).anno = index_periodo_cont_iniziale_temp And lista_trimestri(index_tri_temp).quarto = l_data_capital_temp Then
-                                    lista_trimestri(index_tri_temp).Imposta_dati_usura_ricalcolo_CMS(dati_competenze_ricalcolo, 1)
+                                    lista_trimestri(index_tri_temp).Imposta_dati_usura_ricalcolo_CMS(dati_competenze_ricalcolo, VALUTA_EURO)
                                     Exit For
                                 End If
                             Next
@@ -452,7 +452,7 @@ Partial Public Class ricalcolatore
                     riga_valori_competenza.Converti_Lira2Euro(spese_usura_intra_periodo)
                 End If
             End If
-            trimestre.Imposta_dati_usura_ricalcolo_Spese(-saldo_globale_spese, -spese_usura_intra_periodo, 1)
+            trimestre.Imposta_dati_usura_ricalcolo_Spese(-saldo_globale_spese, -spese_usura_intra_periodo, VALUTA_EURO)
 
             ' Aggiorna le capitalizzazioni delle spese in base alle nuove competenze.
             ' Mentre capitalizzazione_intra va sempre calcolato, 

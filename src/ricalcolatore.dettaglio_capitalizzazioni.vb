@@ -226,10 +226,10 @@ Partial Public Class ricalcolatore
 
                         ' Type 0 is lire and 1 is euro. Every bank sum and cell below uses the
                         ' converted globale_avere and globale_dare, not the row's own amounts.
-                        If m_conto.get_trimestre(anno_ric, quarto_ric).tipo_valuta = 0 And l_tipo_valuta = 1 Then
+                        If m_conto.get_trimestre(anno_ric, quarto_ric).tipo_valuta = VALUTA_LIRE And l_tipo_valuta = VALUTA_EURO Then
                             riga_movimenti.Converti_Lira2Euro(globale_avere)
                             riga_movimenti.Converti_Lira2Euro(globale_dare)
-                        ElseIf m_conto.get_trimestre(anno_ric, quarto_ric).tipo_valuta = 1 And l_tipo_valuta = 0 Then
+                        ElseIf m_conto.get_trimestre(anno_ric, quarto_ric).tipo_valuta = VALUTA_EURO And l_tipo_valuta = VALUTA_LIRE Then
                             riga_movimenti.Converti_Euro2Lira(globale_avere)
                             riga_movimenti.Converti_Euro2Lira(globale_dare)
                         End If
@@ -340,9 +340,9 @@ Partial Public Class ricalcolatore
                 ' The stored recalculated list is converted to the requested currency here. The
                 ' quarter's flag is switched further down, so a later call with the same currency
                 ' does not convert it a second time.
-                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
+                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_LIRE And l_tipo_valuta = VALUTA_EURO Then
                     riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_creditori(anno_ric - ANNO_OFFSET, quarto_ric - 1))
-                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
+                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_EURO And l_tipo_valuta = VALUTA_LIRE Then
                     riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_creditori(anno_ric - ANNO_OFFSET, quarto_ric - 1))
                 End If
 
@@ -368,9 +368,9 @@ Partial Public Class ricalcolatore
             'da competenze
             If IsNothing(m_capitalizzazioni_debitori(anno_ric - ANNO_OFFSET, quarto_ric - 1)) = False Then
 
-                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
+                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_LIRE And l_tipo_valuta = VALUTA_EURO Then
                     riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_debitori(anno_ric - ANNO_OFFSET, quarto_ric - 1))
-                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
+                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_EURO And l_tipo_valuta = VALUTA_LIRE Then
                     riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_debitori(anno_ric - ANNO_OFFSET, quarto_ric - 1))
                 End If
 
@@ -391,9 +391,9 @@ Partial Public Class ricalcolatore
             'CMS
             If IsNothing(m_capitalizzazioni_CMS(anno_ric - ANNO_OFFSET, quarto_ric - 1)) = False Then
 
-                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
+                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_LIRE And l_tipo_valuta = VALUTA_EURO Then
                     riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_CMS(anno_ric - ANNO_OFFSET, quarto_ric - 1))
-                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
+                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_EURO And l_tipo_valuta = VALUTA_LIRE Then
                     riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_CMS(anno_ric - ANNO_OFFSET, quarto_ric - 1))
                 End If
 
@@ -413,9 +413,9 @@ Partial Public Class ricalcolatore
 
             If IsNothing(m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)) = False Then
 
-                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
+                If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_LIRE And l_tipo_valuta = VALUTA_EURO Then
                     riga_movimenti.Converti_Lira2Euro(m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1))
-                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
+                ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_EURO And l_tipo_valuta = VALUTA_LIRE Then
                     riga_movimenti.Converti_Euro2Lira(m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1))
                 End If
 
@@ -560,7 +560,7 @@ Partial Public Class ricalcolatore
                             ' Storni are converted only when lire are requested, so the list is
                             ' taken to hold euro amounts. Working on the clone leaves the
                             ' parameter list unchanged.
-                            If l_tipo_valuta = 0 Then
+                            If l_tipo_valuta = VALUTA_LIRE Then
                                 riga_movimenti.Converti_Euro2Lira(riga_storno)
                             End If
                             ' Interest rettifiche go into the recalculated debitori total and CMS
@@ -645,10 +645,10 @@ Partial Public Class ricalcolatore
             ' This flag may change only after all four categories of the quarter have been
             ' converted; changing it earlier would leave the later categories in the old currency.
             ' It changes even when every list of the quarter is Nothing.
-            If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0 And l_tipo_valuta = 1 Then
-                m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1
-            ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 1 And l_tipo_valuta = 0 Then
-                m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = 0
+            If m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_LIRE And l_tipo_valuta = VALUTA_EURO Then
+                m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_EURO
+            ElseIf m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_EURO And l_tipo_valuta = VALUTA_LIRE Then
+                m_capitalizzazioni_valuta(anno_ric - ANNO_OFFSET, quarto_ric - 1) = VALUTA_LIRE
             End If
 
 

@@ -282,7 +282,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
 
 
         ' Convert to displayed currency (m_capitalizzazioni_valuta altrimenti viene convertita d'ufficio)
-        If m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 1 And m_tipo_valuta = 0 Then
+        If m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = VALUTA_EURO And m_tipo_valuta = VALUTA_LIRE Then
             If Not IsNothing(cr_trimestre) Then
                 riga_movimenti.Converti_Euro2Lira(cr_trimestre)
             End If
@@ -299,9 +299,9 @@ Partial Public Class ricalcolatore : Implements IDisposable
                 riga_movimenti.Converti_Euro2Lira(spese_trimestre)
             End If
 
-            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 0
+            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = VALUTA_LIRE
 
-        ElseIf m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 0 And m_tipo_valuta = 1 Then
+        ElseIf m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = VALUTA_LIRE And m_tipo_valuta = VALUTA_EURO Then
             If Not IsNothing(cr_trimestre) Then
                 riga_movimenti.Converti_Lira2Euro(cr_trimestre)
             End If
@@ -318,7 +318,7 @@ Partial Public Class ricalcolatore : Implements IDisposable
                 riga_movimenti.Converti_Lira2Euro(spese_trimestre)
             End If
 
-            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = 1
+            m_capitalizzazioni_valuta(l_anno - ANNO_OFFSET, l_quarto - 1) = VALUTA_EURO
 
         End If
 

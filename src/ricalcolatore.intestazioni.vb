@@ -19,7 +19,7 @@ Partial Public Class ricalcolatore
         Dim stringa_tmp As String
         ' Only a tipo_valuta of 0 adds the 1000 divisor to the caption; any other value leaves
         ' the caption bare.
-        If tipo_valuta = 0 Then
+        If tipo_valuta = VALUTA_LIRE Then
             stringa_tmp = "NUMERI DEBITORI / " & (1000 * 1) & ""
         Else
             stringa_tmp = "NUMERI DEBITORI"
@@ -42,7 +42,7 @@ Partial Public Class ricalcolatore
         Scrivi_cella("TASSO (%)", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
 
         Dim stringa_tmp As String
-        If tipo_valuta = 0 Then
+        If tipo_valuta = VALUTA_LIRE Then
             stringa_tmp = "NUMERI CREDITORI / " & (1000 * 1) & ""
         Else
             stringa_tmp = "NUMERI CREDITORI"

@@ -161,7 +161,7 @@ Partial Public Class ricalcolatore
 			If condizione_old Then
 				' Type 1 shows the stored row as it is. Any other type converts a Clone, so the
 				' item in the list is not the one passed to Converti_Euro2Lira.
-				If l_tipo_valuta = 1 Then
+				If l_tipo_valuta = VALUTA_EURO Then
 					riga_corrente_disp = m_conto.lista_movimenti.Item(ultima_pos)
 				Else
 					riga_corrente_disp = m_conto.lista_movimenti.Item(ultima_pos).Clone
@@ -188,7 +188,7 @@ Partial Public Class ricalcolatore
 			' side, which has no RETTIFICA column.
 			m_col_index = 8
 			If condizione_new Then
-				If l_tipo_valuta = 1 Then
+				If l_tipo_valuta = VALUTA_EURO Then
 					riga_corrente_disp = m_movimenti_complessivi.Item(ultima_pos_new)
 				Else
 					riga_corrente_disp = m_movimenti_complessivi.Item(ultima_pos_new).Clone

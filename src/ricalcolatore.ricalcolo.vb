@@ -1394,7 +1394,7 @@ Partial Public Class ricalcolatore
                 For lato As Integer = 0 To 1
                     m_col_index = lato * 7
                     With dettagli(lato)
-                        If l_tipo_valuta = 0 Then
+                        If l_tipo_valuta = VALUTA_LIRE Then
                             riga_valori_competenza.Converti_Euro2Lira(.interessi_lordi)
                             riga_valori_competenza.Converti_Euro2Lira(.ritenuta_fiscale)
                         End If

@@ -128,7 +128,7 @@ Partial Public Class ricalcolatore
                     ' A value of 0 shows amounts in lire. The movement is cloned before conversion
                     ' so the stored movement keeps its euro values. pagato and assorbito were
                     ' copied into locals above, so only those copies are converted.
-                    If (l_tipo_valuta = 0) Then
+                    If (l_tipo_valuta = VALUTA_LIRE) Then
                         l_riga_movimenti = l_riga_rimessa.movimento_originario.Clone()
                         riga_movimenti.Converti_Euro2Lira(l_riga_movimenti)
                         riga_movimenti.Converti_Euro2Lira(l_saldo_disponibile_pagamento)
@@ -310,7 +310,7 @@ Partial Public Class ricalcolatore
                 l_saldo_disponibile_pagamento = l_riga_rimessa.pagato
                 l_saldo_disponibile_assorbimento = l_riga_rimessa.assorbito
 
-                If (l_tipo_valuta = 0) Then
+                If (l_tipo_valuta = VALUTA_LIRE) Then
                     l_riga_movimenti = l_riga_rimessa.movimento_originario.Clone()
                     riga_movimenti.Converti_Euro2Lira(l_riga_movimenti)
                     riga_movimenti.Converti_Euro2Lira(l_saldo_disponibile_pagamento)
@@ -341,7 +341,7 @@ Partial Public Class ricalcolatore
                 Scrivi_cella("", tipo_formato.testo)
                 Scrivi_cella("Saldo disp. banca", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                 l_saldo_euro = l_riga_rimessa.saldo_disponibile_banca
-                If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(l_saldo_euro)
+                If l_tipo_valuta = VALUTA_LIRE Then riga_valori_competenza.Converti_Euro2Lira(l_saldo_euro)
                 ' The sign chooses the column. A non-negative balance goes under avere in column
                 ' 5; a negative one is shown positive under dare in column 4. For example, -1500
                 ' shows as 1500 in column 4.
@@ -363,7 +363,7 @@ Partial Public Class ricalcolatore
                     Scrivi_cella("Saldo disp. rettif.", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                 End If
                 l_saldo_euro = l_riga_rimessa.saldo_disponibile_rettificato
-                If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(l_saldo_euro)
+                If l_tipo_valuta = VALUTA_LIRE Then riga_valori_competenza.Converti_Euro2Lira(l_saldo_euro)
                 If (l_saldo_euro >= 0) Then
                     Scrivi_cella("", tipo_formato.testo)
                     Scrivi_cella(l_saldo_euro, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)
@@ -377,7 +377,7 @@ Partial Public Class ricalcolatore
                 Scrivi_cella("", tipo_formato.testo)
                 Scrivi_cella("Fido riscontrato", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                 l_saldo_euro = l_riga_rimessa.fido_corrente
-                If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(l_saldo_euro)
+                If l_tipo_valuta = VALUTA_LIRE Then riga_valori_competenza.Converti_Euro2Lira(l_saldo_euro)
                 ' The credit line is always written in column 4, whatever its sign.
                 Scrivi_cella(l_saldo_euro, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)
 
@@ -388,7 +388,7 @@ Partial Public Class ricalcolatore
                 Scrivi_cella("Cap. leg. extra pagato", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                 ' The extra capital paid is also always written in column 4.
                 l_saldo_euro = l_riga_rimessa.capitale_legittimo_extra_pagato
-                If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(l_saldo_euro)
+                If l_tipo_valuta = VALUTA_LIRE Then riga_valori_competenza.Converti_Euro2Lira(l_saldo_euro)
                 Scrivi_cella(l_saldo_euro, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)
 
                 ' The first new row is a blank separator; the second holds the payment list title.
@@ -414,7 +414,7 @@ Partial Public Class ricalcolatore
                         ' Payment rows carry no absorbed amount, so column 10 stays blank for
                         ' them.
                         l_saldo_disponibile_assorbimento = 0
-                        If (l_tipo_valuta = 0) Then
+                        If (l_tipo_valuta = VALUTA_LIRE) Then
                             l_riga_movimenti = l_riga_rimesse.movimento.Clone()
                             riga_movimenti.Converti_Euro2Lira(l_riga_movimenti)
                             riga_movimenti.Converti_Euro2Lira(l_saldo_disponibile_pagamento)
@@ -481,12 +481,12 @@ Partial Public Class ricalcolatore
                 ' pagato is converted the same way as the payment rows, so the comparison below is
                 ' made in the currency on screen.
                 Dim l_imponibile As Long = l_riga_rimessa.pagato
-                If (l_tipo_valuta = 0) Then riga_movimenti.Converti_Euro2Lira(l_imponibile)
+                If (l_tipo_valuta = VALUTA_LIRE) Then riga_movimenti.Converti_Euro2Lira(l_imponibile)
                 ' The tolerance depends on the currency: 100 when l_tipo_valuta is 0 (lire) and
                 ' 100000 when it is 1; any other value skips the check. For example, with
                 ' l_tipo_valuta 1, totals of 1250000 against pagato 1100000 differ by 150000 and
                 ' raise the warning.
-                If (l_tipo_valuta = 0 AndAlso (Abs(l_sum_assorbimenti) > 100 Or Abs(l_sum_pagamenti - l_imponibile) > 100)) OrElse (l_tipo_valuta = 1 AndAlso (Abs(l_sum_assorbimenti) > 100000 Or Abs(l_sum_pagamenti - l_imponibile) > 100000)) Then
+                If (l_tipo_valuta = VALUTA_LIRE AndAlso (Abs(l_sum_assorbimenti) > 100 Or Abs(l_sum_pagamenti - l_imponibile) > 100)) OrElse (l_tipo_valuta = VALUTA_EURO AndAlso (Abs(l_sum_assorbimenti) > 100000 Or Abs(l_sum_pagamenti - l_imponibile) > 100000)) Then
                     ' Silent mode only suppresses the message box; the check itself still runs.
                     If Not m_silent_mode Then
                         MsgBox("Rilevata discrepanza tra il totale pagamenti riportato in tabella e quello memorizzato durante il ricalcolo", MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)

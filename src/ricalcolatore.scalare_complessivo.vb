@@ -149,7 +149,7 @@ Partial Public Class ricalcolatore
         Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         ' Only in lire mode (0) do the number headers carry "/ 1000".
-        If l_tipo_valuta = 0 Then
+        If l_tipo_valuta = VALUTA_LIRE Then
             Scrivi_cella("NUMERI DEBITORI / " & 1000L.ToString(), tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("NUMERI CREDITORI / " & 1000L.ToString(), tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Else
@@ -162,7 +162,7 @@ Partial Public Class ricalcolatore
         Scrivi_cella("DATA VALUTA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
-        If l_tipo_valuta = 0 Then
+        If l_tipo_valuta = VALUTA_LIRE Then
             Scrivi_cella("NUMERI DEBITORI / " & 1000L.ToString(), tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("NUMERI CREDITORI / " & 1000L.ToString(), tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Else
@@ -230,7 +230,7 @@ Partial Public Class ricalcolatore
                 Aggiungi_riga()
                 If incluso_scalare_banca = True Then
                     primo_banca = False
-                    If l_tipo_valuta = 1 Then
+                    If l_tipo_valuta = VALUTA_EURO Then
                         rateo = m_conto.lista_scalare(data_altra_banca)
                         debitori = rateo.debitori
                         creditori = rateo.creditori
@@ -262,7 +262,7 @@ Partial Public Class ricalcolatore
                     If primo_banca = False Then
                         saldo_banca = debitori_altra_banca
                         ' The carried balance is kept in euro and converted only for display.
-                        If l_tipo_valuta = 0 Then
+                        If l_tipo_valuta = VALUTA_LIRE Then
                             riga_valori_competenza.Converti_Euro2Lira(saldo_banca)
                         End If
                         Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)
@@ -274,7 +274,7 @@ Partial Public Class ricalcolatore
                 m_col_index = 7
                 If incluso_scalare_credito = True Then
                     primo_credito = False
-                    If l_tipo_valuta = 1 Then
+                    If l_tipo_valuta = VALUTA_EURO Then
                         rateo = m_scalare_complessivo(data_altro_credito)
                         debitori = rateo.debitori
                         creditori = rateo.creditori
@@ -297,7 +297,7 @@ Partial Public Class ricalcolatore
                 Else
                     If primo_credito = False Then
                         saldo_credito = debitori_altro_credito
-                        If l_tipo_valuta = 0 Then
+                        If l_tipo_valuta = VALUTA_LIRE Then
                             riga_valori_competenza.Converti_Euro2Lira(saldo_credito)
                         End If
                         Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)
@@ -316,7 +316,7 @@ Partial Public Class ricalcolatore
                     ' print "0".
                     differenziale = debitori_altro_credito - debitori_altra_banca
                     primo_differenziale = debitori_altra_banca
-                    If l_tipo_valuta = 0 Then
+                    If l_tipo_valuta = VALUTA_LIRE Then
                         riga_valori_competenza.Converti_Euro2Lira(differenziale)
                         riga_valori_competenza.Converti_Euro2Lira(primo_differenziale)
                     End If
@@ -355,7 +355,7 @@ Partial Public Class ricalcolatore
             If incluso_scalare_banca Then
                 Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 postergato = m_conto.postergati_scalare
-                If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(postergato)
+                If l_tipo_valuta = VALUTA_LIRE Then riga_valori_competenza.Converti_Euro2Lira(postergato)
                 Scrivi_cella(postergato, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)
                 ' Same sign as the per-row deviation: recalculated minus bank.
                 differenziale = -postergato
@@ -369,7 +369,7 @@ Partial Public Class ricalcolatore
                 m_col_index = 7
                 Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 postergato = m_postergati_complessivi
-                If l_tipo_valuta = 0 Then riga_valori_competenza.Converti_Euro2Lira(postergato)
+                If l_tipo_valuta = VALUTA_LIRE Then riga_valori_competenza.Converti_Euro2Lira(postergato)
                 Scrivi_cella(postergato, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)
                 differenziale += postergato
             End If

@@ -139,7 +139,7 @@ Partial Public Class ricalcolatore
             Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             'in lire i numeri sono riportati divisi per 1000
-            If l_tipo_valuta = 0 Then ' 0 significa lire
+            If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
                 Scrivi_cella("NUMERI DEBITORI / " & CInt(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 Scrivi_cella("NUMERI CREDITORI / " & CInt(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Else
@@ -152,7 +152,7 @@ Partial Public Class ricalcolatore
             Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             'in lire i numeri sono riportati divisi per 1000
-            If l_tipo_valuta = 0 Then ' 0 significa lire
+            If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
                 Scrivi_cella("NUMERI DEBITORI / " & CInt(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 Scrivi_cella("NUMERI CREDITORI / " & CInt(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Else
@@ -206,9 +206,9 @@ Partial Public Class ricalcolatore
                         ' Bank rows are stored in the quarter's own currency, so they are
                         ' converted only when the display currency differs.
                         If l_tipo_valuta <> l_trimestre.tipo_valuta Then
-                            If l_tipo_valuta = 0 Then ' 0 significa lire
+                            If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
                                 riga_scalare.Converti_Euro2Lira(livello_banca)
-                            ElseIf l_tipo_valuta = 1 Then
+                            ElseIf l_tipo_valuta = VALUTA_EURO Then
                                 riga_scalare.Converti_Lira2Euro(livello_banca)
                             End If
                         End If
@@ -218,7 +218,7 @@ Partial Public Class ricalcolatore
                         livello_ricalcolato = elenco_riga_scalare(indice_scaglioni_ricalcolati).saldi
                         ' Recalculated balances are always in euro, so only a lire display
                         ' converts them.
-                        If l_tipo_valuta = 0 Then ' 0 significa lire
+                        If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
                             riga_valori_competenza.Converti_Euro2Lira(livello_ricalcolato)
                         End If
                     End If
@@ -228,9 +228,9 @@ Partial Public Class ricalcolatore
                         ha_elementi_banca = True
                         livello_banca = l_trimestre.lista_scalare(indice_scaglioni_banca).saldi
                         If l_tipo_valuta <> l_trimestre.tipo_valuta Then
-                            If l_tipo_valuta = 0 Then ' 0 significa lire
+                            If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
                                 riga_scalare.Converti_Euro2Lira(livello_banca)
-                            ElseIf l_tipo_valuta = 1 Then
+                            ElseIf l_tipo_valuta = VALUTA_EURO Then
                                 riga_scalare.Converti_Lira2Euro(livello_banca)
                             End If
                         End If
@@ -238,7 +238,7 @@ Partial Public Class ricalcolatore
                         If indice_scaglioni_ricalcolati <= indice_ultima_nota_ricalcolato Then
                             ha_elementi_ricalcolati = True
                             livello_ricalcolato = elenco_riga_scalare(indice_scaglioni_ricalcolati).saldi
-                            If l_tipo_valuta = 0 Then ' 0 significa lire
+                            If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
                                 riga_valori_competenza.Converti_Euro2Lira(livello_ricalcolato)
                             End If
                         End If
@@ -259,7 +259,7 @@ Partial Public Class ricalcolatore
                     Dim creditivo_att As Int64
                     ' Only the branches that convert work on a clone; the unconverted branch reads
                     ' the stored row directly.
-                    If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 0 Then ' 0 significa lire
+                    If l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
                         riga_scalare_attuale = l_trimestre.lista_scalare(indice_scaglioni_banca).Clone
                         ' Debit and credit numbers are taken from the row before it is converted,
                         ' then converted through their own calls; the cells below print these
@@ -269,7 +269,7 @@ Partial Public Class ricalcolatore
                         riga_scalare.Converti_Euro2Lira(riga_scalare_attuale)
                         riga_scalare.Converti_Euro2Lira(debitivo_att)
                         riga_scalare.Converti_Euro2Lira(creditivo_att)
-                    ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = 1 Then
+                    ElseIf l_tipo_valuta <> l_trimestre.tipo_valuta AndAlso l_tipo_valuta = VALUTA_EURO Then
                         riga_scalare_attuale = l_trimestre.lista_scalare(indice_scaglioni_banca).Clone
                         debitivo_att = riga_scalare_attuale.debitori
                         creditivo_att = riga_scalare_attuale.creditori
@@ -311,7 +311,7 @@ Partial Public Class ricalcolatore
                     Dim creditivo_att As Int64
                     ' The recalculated list is in euro, so the euro display uses the stored row
                     ' and any other value converts a clone.
-                    If l_tipo_valuta = 1 Then
+                    If l_tipo_valuta = VALUTA_EURO Then
                         riga_scalare_attuale = elenco_riga_scalare(indice_scaglioni_ricalcolati)
                         debitivo_att = riga_scalare_attuale.debitori
                         creditivo_att = riga_scalare_attuale.creditori
@@ -390,9 +390,9 @@ Partial Public Class ricalcolatore
                     ' Bank postponed amount follows the same conversion rule as bank balances; the
                     ' recalculated one follows the euro-only rule.
                     If l_tipo_valuta <> l_trimestre.tipo_valuta Then
-                        If l_tipo_valuta = 0 Then ' 0 significa lire
+                        If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
                             riga_scalare.Converti_Euro2Lira(postergati_valuta)
-                        ElseIf l_tipo_valuta = 1 Then
+                        ElseIf l_tipo_valuta = VALUTA_EURO Then
                             riga_scalare.Converti_Lira2Euro(postergati_valuta)
                         End If
                     End If
@@ -409,7 +409,7 @@ Partial Public Class ricalcolatore
                     m_col_index = 7
                     Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                     postergati_valuta = m_postergati_trimestre(l_trimestre.anno - ANNO_OFFSET, l_trimestre.quarto - 1)
-                    If l_tipo_valuta = 0 Then ' 0 significa lire
+                    If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
                         riga_valori_competenza.Converti_Euro2Lira(postergati_valuta)
                     End If
                     Scrivi_cella(postergati_valuta, tipo_formato.valuta, DataGridViewContentAlignment.MiddleRight)

@@ -51,7 +51,7 @@ Partial Public Class ricalcolatore
             Dim l_ritenuta As Long = l_dettaglio_creditori2.ritenuta_fiscale
             ' When m_tipo_valuta is 0 both amounts pass through Converti_Euro2Lira. The net below
             ' is derived from the converted gross, so both must stay in the same unit.
-            If Me.m_tipo_valuta = 0 Then
+            If Me.m_tipo_valuta = VALUTA_LIRE Then
                 riga_valori_competenza.Converti_Euro2Lira(l_lordi)
                 riga_valori_competenza.Converti_Euro2Lira(l_ritenuta)
 
@@ -146,7 +146,7 @@ Partial Public Class ricalcolatore
                 ' For interest the orphans are formatted as numeri. For CMS they are a calculation
                 ' base and use the currency format.
                 If l_tipo = tipo_competenza.tasso_debito Or l_tipo = tipo_competenza.tasso_credito Then
-                    If Me.m_tipo_valuta = 0 Then
+                    If Me.m_tipo_valuta = VALUTA_LIRE Then
                         ' The "(/1000)" label is added only when m_tipo_valuta is 0.
                         Scrivi_cella("Numeri orfani" + l_testo_intra_fido + "non liquidati (/" + 1000.ToString() + ")", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                     Else
@@ -163,7 +163,7 @@ Partial Public Class ricalcolatore
                     Aggiungi_riga()
                     Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)
                     If l_tipo = tipo_competenza.tasso_debito Then
-                        If Me.m_tipo_valuta = 0 Then
+                        If Me.m_tipo_valuta = VALUTA_LIRE Then
                             Scrivi_cella("Numeri orfani" + l_testo_extra + "non liquidati (/" + 1000.ToString() + ")", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                         Else
                             Scrivi_cella("Numeri orfani" + l_testo_extra + "non liquidati", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
@@ -378,7 +378,7 @@ Partial Public Class ricalcolatore
             If l_tipo = tipo_competenza.tasso_credito And l_capitalizza > 0 Then
                 Dim l_lordi As Long = l_dettaglio_creditori2.interessi_lordi
                 Dim l_ritenuta As Long = l_dettaglio_creditori2.ritenuta_fiscale
-                If Me.m_tipo_valuta = 0 Then
+                If Me.m_tipo_valuta = VALUTA_LIRE Then
                     riga_valori_competenza.Converti_Euro2Lira(l_lordi)
                     riga_valori_competenza.Converti_Euro2Lira(l_ritenuta)
 

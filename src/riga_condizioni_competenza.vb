@@ -431,7 +431,7 @@ Public Class riga_condizioni_competenza
                 If (Not numeric) AndAlso (String.Compare(Left(str_riga, indice - 1).Trim, "Nessun limite", True) = 0) Then
                     m_limite = Int64.MaxValue
                 Else
-                    If l_tipo_valuta = 0 Then
+                    If l_tipo_valuta = VALUTA_LIRE Then
                         If (Not Long.TryParse(Left(str_riga, indice - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, m_limite)) Then
                             err_msg &= "valore limite (fido) non valido"
                             Return False
@@ -546,7 +546,7 @@ Public Class riga_condizioni_competenza
                     stringa_temp &= vbTab & "Nessun limite"
                 End If
             Else
-                If l_tipo_valuta = 0 Then
+                If l_tipo_valuta = VALUTA_LIRE Then
                     ' The lire limit is written with digit grouping; load accepts it through
                     ' AllowThousands.
                     stringa_temp &= vbTab & FormatNumber(m_limite, 0, TriState.True, TriState.False, TriState.True)
@@ -642,7 +642,7 @@ Public Class riga_condizioni_competenza
             If (Not numeric) AndAlso (String.Compare(Left(input_string, indice - 1).Trim, "Nessun limite", True) = 0) Then
                 m_limite = System.Int64.MaxValue
             Else
-                If l_tipo_valuta = 0 Then
+                If l_tipo_valuta = VALUTA_LIRE Then
                     If (Not Long.TryParse(Left(input_string, indice - 1), NumberStyles.AllowLeadingWhite Or NumberStyles.AllowTrailingWhite Or NumberStyles.AllowLeadingSign Or NumberStyles.AllowThousands, STILE_CULTURA, m_limite)) Then
                         err_msg = "valore limite (fido) non valido"
                         Return False

@@ -956,7 +956,7 @@ Public Class riga_movimenti
                 Return False
             End If
             ' Lire must be whole numbers; these styles allow no decimal point.
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 If Not Long.TryParse(Microsoft.VisualBasic.Left(m_line, num_cont - 1), _
                                      Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowTrailingWhite Or _
                                      Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowThousands, _
@@ -992,7 +992,7 @@ Public Class riga_movimenti
                 err_msg = err_msg & "valore avere non trovato"
                 Return False
             End If
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 If Not Long.TryParse(Microsoft.VisualBasic.Left(m_line, num_cont - 1), _
                                      Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowTrailingWhite Or _
                                      Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowThousands, _
@@ -1057,7 +1057,7 @@ Public Class riga_movimenti
                 Return False
             End If
             ' The rettifiche may be negative, so the bound applies to the absolute value.
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 If Not Long.TryParse(Microsoft.VisualBasic.Left(m_line, num_cont - 1), _
                                      Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowTrailingWhite Or _
                                      Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowThousands, _
@@ -1085,7 +1085,7 @@ Public Class riga_movimenti
                 err_msg = err_msg & "valore rettifica_ricalcolo non trovato"
                 Return False
             End If
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 If Not Long.TryParse(Microsoft.VisualBasic.Left(m_line, num_cont - 1), _
                                      Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowTrailingWhite Or _
                                      Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowThousands, _
@@ -1157,7 +1157,7 @@ Public Class riga_movimenti
         Try
             m_line = m_data.ToString(DTFI.ShortDatePattern)
             m_line = m_line & vbTab & m_valuta.ToString(DTFI.ShortDatePattern)
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 ' Lire are written with digit grouping and a leading minus. load accepts both
                 ' through AllowThousands and AllowLeadingSign.
                 m_line = m_line & vbTab & FormatNumber(m_dare, 0, TriState.True, TriState.False, TriState.True)
@@ -1174,7 +1174,7 @@ Public Class riga_movimenti
                 m_line = m_line & vbTab & m_descrizione.ToString
                 m_line = m_line & vbTab & m_rimessa.ToString
             End If
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 m_line = m_line & vbTab & FormatNumber(m_rettifica_banca, 0, TriState.True, TriState.False, TriState.True)
                 m_line = m_line & vbTab & FormatNumber(m_rettifica_ricalcolo, 0, TriState.True, TriState.False, TriState.True)
             Else

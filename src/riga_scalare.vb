@@ -221,7 +221,7 @@ Public Class riga_scalare
             End If
             ' Zero reads whole units and rejects a decimal point. Any other value reads a decimal
             ' amount and stores it scaled by 1,000,000, so 12.5 becomes 12500000.
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 If Not Int64.TryParse(Left(InputLine, idx_1 - 1), NumberStyles.AllowLeadingSign Or NumberStyles.AllowLeadingWhite Or _
                                    NumberStyles.AllowTrailingWhite Or NumberStyles.AllowThousands, STILE_CULTURA, Me.m_saldi) OrElse _
                               Math.Abs(Me.m_saldi) > MAX_VALUE_LIRA Then
@@ -248,7 +248,7 @@ Public Class riga_scalare
                 err_msg += "valore rettifica banca non trovato"
                 Return False
             End If
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 If Not Int64.TryParse(Left(InputLine, idx_1 - 1), NumberStyles.AllowLeadingSign Or NumberStyles.AllowLeadingWhite Or _
                                    NumberStyles.AllowTrailingWhite Or NumberStyles.AllowThousands, STILE_CULTURA, Me.m_rettifica_banca) OrElse _
                               Math.Abs(Me.m_rettifica_banca) > MAX_VALUE_LIRA Then
@@ -275,7 +275,7 @@ Public Class riga_scalare
                 err_msg += "valore rettifica ricalcolo non trovato"
                 Return False
             End If
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 If Not Int64.TryParse(Left(InputLine, idx_1 - 1), NumberStyles.AllowLeadingSign Or NumberStyles.AllowLeadingWhite Or _
                                    NumberStyles.AllowTrailingWhite Or NumberStyles.AllowThousands, STILE_CULTURA, Me.m_rettifica_ricalcolo) OrElse _
                               Math.Abs(Me.m_rettifica_ricalcolo) > MAX_VALUE_LIRA Then
@@ -341,7 +341,7 @@ Public Class riga_scalare
             ' Always writes the layout with messaggio, which load reads only for versione_2 and
             ' later.
             output_line = Me.m_valuta.ToString(DTFI.ShortDatePattern)
-            If l_tipo_valuta = 0 Then
+            If l_tipo_valuta = VALUTA_LIRE Then
                 ' Digits are grouped, and load accepts the separators through AllowThousands.
                 ' Negatives use a minus sign rather than parentheses, which AllowLeadingSign reads
                 ' back.
