@@ -115,19 +115,19 @@ Partial Public Class Form_banca_usura
         ' Only the first three entries are offered (ia 0, 1, 2). This keeps the numbers and
         ' competenze choices within the three slots of the arrays sized below.
         For Each itempo As Object In gestore_usura_datagrid.elenco_tipo_conto()
-            If ia > 2 Then Exit For
+            If ia > gestore_usura_datagrid.UPBOUND_tipo_conto_usura Then Exit For
             conto_usura_ComboBox.Items.Add(itempo)
             ia += 1
         Next itempo
         ia = 0
         For Each itempo As Object In gestore_usura_datagrid.elenco_tipo_caricamento_numeri_usura()
-            If ia > 2 Then Exit For
+            If ia > gestore_usura_datagrid.UPBOUND_tipo_caricamento_numeri_usura Then Exit For
             caricamento_numeri_ComboBox.Items.Add(itempo)
             ia += 1
         Next itempo
         ia = 0
         For Each itempo As Object In gestore_usura_datagrid.elenco_tipo_caricamento_competenze_usura()
-            If ia > 2 Then Exit For
+            If ia > gestore_usura_datagrid.UPBOUND_tipo_caricamento_competenze_usura Then Exit For
             caricamento_competenze_ComboBox.Items.Add(itempo)
             ia += 1
         Next itempo
@@ -137,7 +137,7 @@ Partial Public Class Form_banca_usura
         ia = 0
         ' Only the first two entries are offered here. The formula list above is added in full.
         For Each itempo As Object In gestore_usura_datagrid.elenco_tipo_rettifica_competenze_usura()
-            If ia > 1 Then Exit For
+            If ia > gestore_usura_datagrid.UPBOUND_tipo_rettifica_competenze_usura Then Exit For
             rettifica_competenze_ComboBox.Items.Add(itempo)
             ia += 1
         Next itempo

@@ -55,7 +55,7 @@ Partial Public Class Form_principale
             m_instance_always_running = True
         Else
             m_instance_always_running = False
-            Timer1.Interval = 4000
+            Timer1.Interval = SPLASHSCREEN_DISPLAY_TIME
             Timer1.Start()
             Form_splash.Show()
             Application.DoEvents()

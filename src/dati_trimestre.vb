@@ -2097,7 +2097,7 @@ Partial Public Class dati_trimestre
       'se la data_fine viene usata in modalità estesa allora la data qui considerata termina alla seguente data inizio trimestre meno un giorno
       discrepanza = Math.Abs((p_lista_scalare(l_index_scalare_fine).saldi + p_postergati_scalare) - p_lista_scalare(p_lista_scalare.Count - 1).saldi)
       'si definisce una soglia di discrepanza tollerabile per ciascuna valuta
-      If (p_tipo_valuta = VALUTA_LIRE And discrepanza > 100L) Or (p_tipo_valuta = VALUTA_EURO And discrepanza > 100000L) Then
+      If (p_tipo_valuta = VALUTA_LIRE And discrepanza > TOLLERANZA_LIRE) Or (p_tipo_valuta = VALUTA_EURO And discrepanza > TOLLERANZA_EURO) Then
         MsgBox("E' stata riscontrata una discrepanza tra la valuta postergata del conto scalare e quella dei movimenti del trimestre aggiornato.", MsgBoxStyle.Exclamation, stringhe_messaggi.MSG0x0000)
       End If
 

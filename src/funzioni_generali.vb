@@ -492,7 +492,7 @@ Module funzioni_generali
                     And
                     (l_totalwidth > l_totalheight _
                      Or
-                     l_datagrid.Columns.Count >= 12) Then 'possibile miglioramento dei settings
+                     l_datagrid.Columns.Count >= MINIMO_COLONNE_LANDSCAPE) Then 'possibile miglioramento dei settings
                 If Not sAlreadyAskedLandscapeQuestion Then
                     Ripristina_cursore()
                     Dim l_MSG As String

@@ -165,9 +165,9 @@ Partial Public Class gestore_usura_datagrid
                 ' Numeri in lire rows are multiplied by 1000 before use. Euro rows are used as
                 ' stored.
                 If IsRowLire(row) Then
-                    x = CLng(.Cells(m_Inumeri).Value) * 1000.0
+                    x = CLng(.Cells(m_Inumeri).Value) * SCALA_NUMERI_LIRE
                 Else
-                    x = CLng(.Cells(m_Inumeri).Value) * 1.0
+                    x = CLng(.Cells(m_Inumeri).Value) * SCALA_NUMERI_EURO
                 End If
 
                 ' The interest part of the TEG uses the actual days in the quarter's calendar

@@ -356,9 +356,9 @@ Partial Public Class gestore_usura_datagrid
 
                 'calcola il periodo
                 If IsRowLire(row) Then
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1000.0 '<-- converte in Euro
+                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
                 Else
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1.0
+                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
                 End If
 
                 ' Despite its name this is the number of days in the year, 365 or 366, used to
@@ -488,9 +488,9 @@ Partial Public Class gestore_usura_datagrid
 
                 'calcola il periodo
                 If IsRowLire(row) Then
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1000.0 '<-- converte in Euro
+                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
                 Else
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1.0
+                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
                 End If
 
                 l_ggtrimestre = BASE_CALCOLO_INTERESSI
@@ -608,9 +608,9 @@ Partial Public Class gestore_usura_datagrid
 
                 'calcola il periodo
                 If IsRowLire(row) Then
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1000.0 '<-- converte in Euro
+                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
                 Else
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1.0
+                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
                 End If
 
                 l_ggtrimestre = BASE_CALCOLO_INTERESSI
@@ -718,9 +718,9 @@ Partial Public Class gestore_usura_datagrid
 
                 'calcola il periodo
                 If IsRowLire(row) Then
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1000.0 '<-- converte in Euro
+                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
                 Else
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * 1.0
+                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
                 End If
 
                 l_ggtrimestre = BASE_CALCOLO_INTERESSI

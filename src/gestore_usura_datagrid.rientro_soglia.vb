@@ -53,9 +53,9 @@ Partial Public Class gestore_usura_datagrid
             If IsRowLire(row) Then                            ' if fatto x evitare lo sporco di numero quindi in milioni di Lire.
                 ' Lire rows hold numeri in thousands. Example: 5,000 in the cell becomes
                 ' 5,000,000.
-                numeri = CLng(rigale.Cells(m_Inumeri).Value) * 1000.0  ' la componente numero e' qui in migliaia di lire.
+                numeri = CLng(rigale.Cells(m_Inumeri).Value) * SCALA_NUMERI_LIRE  ' la componente numero e' qui in migliaia di lire.
             Else                                                     ' cio' orile per l'utente, e' stata usata perche non sarebbe possibile immettere euro
-                numeri = CLng(rigale.Cells(m_Inumeri).Value) * 1.0                         ' la componente numero e' qui in euro
+                numeri = CLng(rigale.Cells(m_Inumeri).Value) * SCALA_NUMERI_EURO                         ' la componente numero e' qui in euro
             End If
             ' Interest is annualised as interessi * n / numeri, with n = 366 in leap years. The
             ' result is subtracted from the threshold cell, so both must be on the same scale.
@@ -262,9 +262,9 @@ Partial Public Class gestore_usura_datagrid
             rigale = m_usura_DataGrid.Rows(row)
             dataele = rigale.Cells(m_Itrimestre).Value         ' la fonte primaria della data e' la colonna trimestre che contiene la data in formato DateTime piattaforma-specifico
             If IsRowLire(row) Then                              ' if fatto x evitare lo sporco di numero quindi in milioni di Lire.
-                numeri = CLng(rigale.Cells(m_Inumeri).Value) * 1000.0  ' la componente numero e' qui in migliaia di lire.
+                numeri = CLng(rigale.Cells(m_Inumeri).Value) * SCALA_NUMERI_LIRE  ' la componente numero e' qui in migliaia di lire.
             Else                                                     ' cio' orile per l'utente, e' stata usata perche non sarebbe possibile immettere euro
-                numeri = CLng(rigale.Cells(m_Inumeri).Value) * 1.0                         ' la componente numero e' qui in euro
+                numeri = CLng(rigale.Cells(m_Inumeri).Value) * SCALA_NUMERI_EURO                         ' la componente numero e' qui in euro
             End If
 
             n = BASE_CALCOLO_INTERESSI

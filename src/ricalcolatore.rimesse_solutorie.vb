@@ -486,7 +486,7 @@ Partial Public Class ricalcolatore
                 ' 100000 when it is 1; any other value skips the check. For example, with
                 ' l_tipo_valuta 1, totals of 1250000 against pagato 1100000 differ by 150000 and
                 ' raise the warning.
-                If (l_tipo_valuta = VALUTA_LIRE AndAlso (Abs(l_sum_assorbimenti) > 100 Or Abs(l_sum_pagamenti - l_imponibile) > 100)) OrElse (l_tipo_valuta = VALUTA_EURO AndAlso (Abs(l_sum_assorbimenti) > 100000 Or Abs(l_sum_pagamenti - l_imponibile) > 100000)) Then
+                If (l_tipo_valuta = VALUTA_LIRE AndAlso (Abs(l_sum_assorbimenti) > TOLLERANZA_LIRE Or Abs(l_sum_pagamenti - l_imponibile) > TOLLERANZA_LIRE)) OrElse (l_tipo_valuta = VALUTA_EURO AndAlso (Abs(l_sum_assorbimenti) > TOLLERANZA_EURO Or Abs(l_sum_pagamenti - l_imponibile) > TOLLERANZA_EURO)) Then
                     ' Silent mode only suppresses the message box; the check itself still runs.
                     If Not m_silent_mode Then
                         MsgBox("Rilevata discrepanza tra il totale pagamenti riportato in tabella e quello memorizzato durante il ricalcolo", MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
