@@ -27,7 +27,7 @@ Public Class Form_data_disponibile
 
     End Sub
 
-    Private Sub Form_data_disponibile_licenza_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_data_disponibile_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim r_cont As Integer
         Dim r_combo As ComboBox
         Dim r_modificato As Boolean

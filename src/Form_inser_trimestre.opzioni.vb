@@ -173,9 +173,9 @@ Partial Public Class Form_inser_trimestre
     Private Sub NomeConto_TextBox_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NomeConto_TextBox.DoubleClick
         ' The notes dialog is modal and edits m_conto directly. It is disposed here because
         ' ShowDialog does not dispose it.
-        Dim foNN As Form_nota_conto = New Form_nota_conto(m_conto)
-        foNN.ShowDialog()
-        foNN.Dispose()
+        Dim frm_nota_conto As Form_nota_conto = New Form_nota_conto(m_conto)
+        frm_nota_conto.ShowDialog()
+        frm_nota_conto.Dispose()
     End Sub
 
     ''' <summary>

@@ -52,9 +52,9 @@ Partial Public Class Form_principale
             ' UBound of the matching process array is above 0 only when at least two processes
             ' share this name, so another copy is already running. In that case no splash or timer
             ' is started.
-            m_instance_always_running = True
+            m_instance_already_running = True
         Else
-            m_instance_always_running = False
+            m_instance_already_running = False
             Timer1.Interval = SPLASHSCREEN_DISPLAY_TIME
             Timer1.Start()
             Form_splash.Show()
@@ -74,7 +74,7 @@ Partial Public Class Form_principale
             Dim INNER_CODICE As String = ""
             Dim REGERROR As Boolean
             Dim INNER_MESSAGE As String = ""
-            If m_instance_always_running Then
+            If m_instance_already_running Then
                 MsgBox("Un'istanza del software è già in esecuzione.", MsgBoxStyle.Information, MSG0x0000)
                 Application.Exit()
                 Exit Sub

@@ -132,7 +132,7 @@ Partial Public Class Form_principale
     ''' <summary>
     ''' Flag che determina se l'applicazione deve rimanere aperta anche senza form
     ''' </summary>
-    Private m_instance_always_running As Boolean
+    Private m_instance_already_running As Boolean
 
     ''' <summary>
     ''' Tipo della valuta

@@ -7,8 +7,8 @@ Partial Public Class Form_principale
     Private Sub visualizzazione_banca_trimestre_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles visualizzazione_banca_trimestre_Button.Click
         Dim trimestri_conto As List(Of dati_trimestre) = m_conto_banca.get_trimestri_allocati
         Dim form_banca As Form_banca_trimestre = Nothing
-        Dim no_trimestre As Boolean = True
-        Dim formulaire As Form_banca_trimestre
+        Dim trimestre_gia_aperto As Boolean = True
+        Dim vista_trimestre As Form_banca_trimestre
         Dim trimestre As dati_trimestre
 
         'verifica Calcolo bancario e Conto Storico Complessivo
@@ -91,18 +91,18 @@ Partial Public Class Form_principale
 
         'look for a frame matching the trimester
         For Each trimestre In trimestri_conto
-            ' no_trimestre is reset for each quarter and ends True only when an open view matches
+            ' trimestre_gia_aperto is reset for each quarter and ends True only when an open view matches
             ' that quarter. So after the loop it is True when every allocated quarter is already
             ' shown, and also when get_trimestri_allocati returned an empty list.
-            no_trimestre = False
-            For Each formulaire In m_lista_form_banca_trimestre
+            trimestre_gia_aperto = False
+            For Each vista_trimestre In m_lista_form_banca_trimestre
                 ' Two views match only when both year and quarter are equal.
-                If trimestre.anno = formulaire.anno And trimestre.quarto = formulaire.quarto Then
-                    no_trimestre = True
+                If trimestre.anno = vista_trimestre.anno And trimestre.quarto = vista_trimestre.quarto Then
+                    trimestre_gia_aperto = True
                     Exit For
                 End If
             Next
-            If (no_trimestre = False) Then
+            If (trimestre_gia_aperto = False) Then
                 form_banca = New Form_banca_trimestre(m_calcolatore_banca, m_conto_banca, trimestre.anno, trimestre.quarto)
                 Exit For
             End If
@@ -112,7 +112,7 @@ Partial Public Class Form_principale
         ' least one view exists. It then moves the public last_quarto/last_anno pair one quarter
         ' forward and uses it for the new view. For example, 2019 quarter 4 becomes 2020 quarter
         ' 1, and 2020 quarter 2 becomes 2020 quarter 3.
-        If no_trimestre And m_lista_form_banca_trimestre.Count > 0 Then
+        If trimestre_gia_aperto And m_lista_form_banca_trimestre.Count > 0 Then
             'increment the date to the next quarter if possible (usefull only if all the form was loaded before).
             'Try and increment to the next value in the sequence 
             If last_quarto < 4 Then
@@ -298,10 +298,10 @@ Partial Public Class Form_principale
     End Sub
     Private Sub visualizzazione_ricalcolo_trimestre_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles visualizzazione_ricalcolo_trimestre_Button.Click
         Dim trimestri_conto As List(Of dati_trimestre) = m_conto_banca.get_trimestri_allocati
-        Dim no_trimestre As Boolean = True
+        Dim trimestre_gia_aperto As Boolean = True
         Dim form_ricalcolo As Form_ricalcolo_trimestre = Nothing
         Dim trimestre As dati_trimestre
-        Dim formulaire As Form_ricalcolo_trimestre
+        Dim vista_trimestre As Form_ricalcolo_trimestre
         ' The bank calculator's state is captured here for the same comparison made after the
         ' recalculation in ricalcolo_Button_Click.
         Dim eventual_calcolo_bancario_is_calcolato As Boolean
@@ -361,22 +361,22 @@ Partial Public Class Form_principale
         'look for a frame matching the trimester
         For Each trimestre In trimestri_conto
             ' This uses the same search as the bank views, but over the open recalculation views.
-            ' no_trimestre is True when every allocated quarter already has one.
-            no_trimestre = False
-            For Each formulaire In m_lista_form_ricalcolo_trimestre
-                If trimestre.anno = formulaire.anno And trimestre.quarto = formulaire.quarto Then
-                    no_trimestre = True
+            ' trimestre_gia_aperto is True when every allocated quarter already has one.
+            trimestre_gia_aperto = False
+            For Each vista_trimestre In m_lista_form_ricalcolo_trimestre
+                If trimestre.anno = vista_trimestre.anno And trimestre.quarto = vista_trimestre.quarto Then
+                    trimestre_gia_aperto = True
                     Exit For
                 End If
             Next
-            If (no_trimestre = False) Then
+            If (trimestre_gia_aperto = False) Then
                 form_ricalcolo = New Form_ricalcolo_trimestre(m_ricalcolatore, m_conto_banca, trimestre.anno, trimestre.quarto)
                 Exit For
             End If
         Next
         ' This is the same quarter advance as for bank views, and it shares last_anno/last_quarto
         ' with them. Opening either kind of view therefore moves the quarter used by the other.
-        If no_trimestre And m_lista_form_ricalcolo_trimestre.Count > 0 Then
+        If trimestre_gia_aperto And m_lista_form_ricalcolo_trimestre.Count > 0 Then
             'increment the date to the next quarter if possible(usefull only if all the form was loaded before)
             If last_quarto < 4 Then
                 last_quarto = last_quarto + 1

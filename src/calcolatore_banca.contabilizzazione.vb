@@ -670,17 +670,17 @@ Partial Public Class calcolatore_banca
             ' A zero or credit total goes wholly within the limit.
             saldo_extra = 0
         Else
-            Dim dato_sforo_la_MS As Int64
+            Dim fido_in_vigore As Int64
 
-            If Not dati_ricalcolo.IsExtraFido(lista_fidi, data_MS, valore_MS, dato_sforo_la_MS) Then
+            If Not dati_ricalcolo.IsExtraFido(lista_fidi, data_MS, valore_MS, fido_in_vigore) Then
                 'il saldo intra_fido maggiormente sforato e' minore del MS: quindi e' tutto da considerarsi Tasso_Intra
                 saldo_intra = saldo_globale
                 saldo_extra = 0
             Else
                 ' The within-limit part is the share of the maximum overdraft returned by
-                ' IsExtraFido in dato_sforo_la_MS. Example: total 900, MS 3000 and
-                ' dato_sforo_la_MS 1000 give 300 within and 600 beyond.
-                saldo_intra = CLng(saldo_globale * (dato_sforo_la_MS / valore_MS))
+                ' IsExtraFido in fido_in_vigore. Example: total 900, MS 3000 and
+                ' fido_in_vigore 1000 give 300 within and 600 beyond.
+                saldo_intra = CLng(saldo_globale * (fido_in_vigore / valore_MS))
                 saldo_extra = saldo_globale - saldo_intra
             End If
         End If

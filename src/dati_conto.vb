@@ -793,58 +793,58 @@ Partial Public Class dati_conto
         If disposed Then
             Throw New ObjectDisposedException(Me.GetType().ToString(), "dati_conto.genera_stringa_postergati(): This object has been disposed.")
         End If
-        Dim loc_test_string1 As String
-        loc_test_string1 = ""
+        Dim loc_messaggio As String
+        loc_messaggio = ""
         ' Each count is a number of quarters; 1 takes the singular text and more take the plural.
         ' A separator is added only when a later message will follow, and nothing is shown when
         ' all counts are 0 or when silent.
         If l_msg_type_1 > 0 Then
             If l_msg_type_1 = 1 Then
-                loc_test_string1 = loc_test_string1 &
+                loc_messaggio = loc_messaggio &
     "I movimenti postergati un trimestre, inserito come conto scalare, sono stati considerati con valuta fittizia al primo giorno del trimestre successivo."
             Else
-                loc_test_string1 = loc_test_string1 &
+                loc_messaggio = loc_messaggio &
     "I movimenti postergati di " & l_msg_type_1.ToString & " trimestri, inseriti come conto scalare, sono stati considerati con valuta fittizia al primo giorno del trimestre successivo."
             End If
             If l_msg_type_2 > 0 Or l_msg_type_3 > 0 Or l_msg_type_4 > 0 Then
-                loc_test_string1 = loc_test_string1 & vbLf & vbCr & vbLf & vbCr
+                loc_messaggio = loc_messaggio & vbLf & vbCr & vbLf & vbCr
             End If
         End If
         If l_msg_type_2 > 0 Then
             If l_msg_type_2 = 1 Then
-                loc_test_string1 = loc_test_string1 &
+                loc_messaggio = loc_messaggio &
     "I movimenti postergati un trimestre, inserito come conto scalare, sono stati ripresi con competenza nel trimestre successivo, sempre inserito come conto scalare. E' consigliabile verificare la consistenza di tali dati, qualora il conto scalare di un trimestre non riprenda necessariamente tutte le valute postergate del trimestre precedente."
             Else
-                loc_test_string1 = loc_test_string1 &
+                loc_messaggio = loc_messaggio &
     "I movimenti postergati di " & l_msg_type_2.ToString & " trimestri, inseriti come conto scalare, sono stati ripresi con competenza nel trimestre successivo, sempre inserito come conto scalare. E' consigliabile verificare la consistenza di tali dati, qualora il conto scalare di un trimestre non riprenda necessariamente tutte le valute postergate del trimestre precedente."
             End If
             If l_msg_type_3 > 0 Or l_msg_type_4 > 0 Then
-                loc_test_string1 = loc_test_string1 & vbLf & vbCr & vbLf & vbCr
+                loc_messaggio = loc_messaggio & vbLf & vbCr & vbLf & vbCr
             End If
         End If
         If l_msg_type_3 > 0 Then
             If l_msg_type_3 = 1 Then
-                loc_test_string1 = loc_test_string1 &
+                loc_messaggio = loc_messaggio &
     "I movimenti postergati un trimestre, inserito come conto scalare, sono stati considerati con valuta fittizia al primo giorno del trimestre successivo. E' consigliabile verificare la consistenza di tali dati, in quanto il trimestre successivo, sempre inserito come conto scalare, non riprende necessariamente tutte le valute postergate del trimestre precedente."
             Else
-                loc_test_string1 = loc_test_string1 &
+                loc_messaggio = loc_messaggio &
     "I movimenti postergati di " & l_msg_type_3.ToString & " trimestri, inseriti come conto scalare, sono stati considerati con valuta fittizia al primo giorno del trimestre successivo. E' consigliabile verificare la consistenza di tali dati, in quanto il trimestre successivo, sempre inserito come conto scalare, non riprende necessariamente tutte le valute postergate del trimestre precedente."
             End If
             If l_msg_type_4 > 0 Then
-                loc_test_string1 = loc_test_string1 & vbLf & vbCr & vbLf & vbCr
+                loc_messaggio = loc_messaggio & vbLf & vbCr & vbLf & vbCr
             End If
         End If
         If l_msg_type_4 > 0 Then
             If l_msg_type_4 = 1 Then
-                loc_test_string1 = loc_test_string1 &
+                loc_messaggio = loc_messaggio &
     "I movimenti postergati un trimestre, inserito come conto scalare, sono stati depurati da valute ulteriormente successive inserite nei precedenti trimestri."
             Else
-                loc_test_string1 = loc_test_string1 &
+                loc_messaggio = loc_messaggio &
     "I movimenti postergati di " & l_msg_type_4.ToString & " trimestri, inseriti come conto scalare, sono stati depurati da valute ulteriormente successive inserite nei precedenti trimestri."
             End If
         End If
-        If loc_test_string1 <> "" And l_silent = False Then
-            MsgBox(loc_test_string1, MsgBoxStyle.Information, MSG0x0000)
+        If loc_messaggio <> "" And l_silent = False Then
+            MsgBox(loc_messaggio, MsgBoxStyle.Information, MSG0x0000)
         End If
     End Sub
     ''' <summary>
@@ -1241,8 +1241,8 @@ Partial Public Class dati_conto
         Dim consistente As Boolean
         Dim loc_i, flag_error As Integer
         Dim last_message As String
-        Dim ValueReader As IO.StreamReader = Nothing
-        Dim ValueWriter As IO.StreamWriter = Nothing
+        Dim log_reader As IO.StreamReader = Nothing
+        Dim log_writer As IO.StreamWriter = Nothing
         Dim intestazione_log, auxline As String
         Dim tutte_insieme, debito_insieme, spese_insieme As Boolean
         Dim loc_i2 As Integer
@@ -1277,9 +1277,9 @@ Partial Public Class dati_conto
 
             ' The log file is opened without append, so each run replaces the previous log of the
             ' same name.
-            ValueWriter = My.Computer.FileSystem.OpenTextFileWriter(file_name, False)
-            If IsNothing(ValueWriter) = False Then
-                ValueWriter.WriteLine("NOTA PRELIMINARE" & vbCr & vbLf & "Il programma cerca tra i movimenti caricati il movimento di addebito/accredito di valuta e importo pari alla somma algebrica " &
+            log_writer = My.Computer.FileSystem.OpenTextFileWriter(file_name, False)
+            If IsNothing(log_writer) = False Then
+                log_writer.WriteLine("NOTA PRELIMINARE" & vbCr & vbLf & "Il programma cerca tra i movimenti caricati il movimento di addebito/accredito di valuta e importo pari alla somma algebrica " &
                     "delle competenze inserite in fase di caricamento (in elementi competenze). Se non trova un movimento rispondente a tali requisiti, nel seguito di questo file " &
                     "viene riportata la segnalazione di 'ERRORE'. In tal caso è necessario tornare all’inserimento dati e correggere l'anomalia, controllando importo e valuta " &
                     "del movimento di addebito competenze; " &
@@ -1289,9 +1289,9 @@ Partial Public Class dati_conto
                     "ATTENZIONE nel caso di caricamento per scalare in cui di norma alla data di addebito delle competenze non viene trovato un movimento di importo " &
                     "esattamente pari a quello delle competenze stesse. I messaggi di ATTENZIONE segnalano quindi potenziali incongruenze che comunque non inficiano " &
                     "la correttezza dei risultati.")
-                ValueWriter.WriteLine(vbTab)
-                ValueWriter.WriteLine(intestazione_log)
-                ValueWriter.WriteLine(vbTab)
+                log_writer.WriteLine(vbTab)
+                log_writer.WriteLine(intestazione_log)
+                log_writer.WriteLine(vbTab)
             End If
             'se le rettifiche sono gia' state modificate da una precedente associazione occorre riaggiornare il conto
             If m_rettifiche_modificate Then
@@ -1306,8 +1306,8 @@ Partial Public Class dati_conto
                 If Me.AggiornaConto(m_anno_ultimo_aggiornamento,
                                     m_quarto_ultimo_aggiornamento, False, l_silent_mode) = False Then
                     last_message = "ERRORE nell'aggiornamento del conto storico complessivo"
-                    If IsNothing(ValueWriter) = False Then
-                        ValueWriter.WriteLine(last_message)
+                    If IsNothing(log_writer) = False Then
+                        log_writer.WriteLine(last_message)
                     End If
                     flag_error = 2
                 End If
@@ -1364,8 +1364,8 @@ Partial Public Class dati_conto
                             last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                         End If
 
-                        If IsNothing(ValueWriter) = False Then
-                            ValueWriter.WriteLine(last_message)
+                        If IsNothing(log_writer) = False Then
+                            log_writer.WriteLine(last_message)
                         End If
                         flag_error = 1
                         Continue For
@@ -1402,8 +1402,8 @@ Partial Public Class dati_conto
                                 last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                             End If
 
-                            If IsNothing(ValueWriter) = False Then
-                                ValueWriter.WriteLine(last_message)
+                            If IsNothing(log_writer) = False Then
+                                log_writer.WriteLine(last_message)
                             End If
                             flag_error = 1
                             GoTo prossimo_trimestre
@@ -1423,8 +1423,8 @@ Partial Public Class dati_conto
                                     last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                                 End If
 
-                                If IsNothing(ValueWriter) = False Then
-                                    ValueWriter.WriteLine(last_message)
+                                If IsNothing(log_writer) = False Then
+                                    log_writer.WriteLine(last_message)
                                 End If
                                 flag_error = 1
                                 GoTo prossimo_trimestre
@@ -1444,8 +1444,8 @@ Partial Public Class dati_conto
                                     last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                                 End If
 
-                                If IsNothing(ValueWriter) = False Then
-                                    ValueWriter.WriteLine(last_message)
+                                If IsNothing(log_writer) = False Then
+                                    log_writer.WriteLine(last_message)
                                 End If
                                 flag_error = 1
                                 GoTo prossimo_trimestre
@@ -1480,7 +1480,7 @@ Partial Public Class dati_conto
                         'tutte le competenze hanno la stessa valuta: cerco un movimento complessivo
                         If Associa_movimento_per_descrizione(totale_data, totale_competenza, subrettifica_creditori,
                                                              tipo_ricerca.globale, ptr_trimestre1, data_operazione,
-                                                             ptr_trimestre2, ValueWriter) = True Then
+                                                             ptr_trimestre2, log_writer) = True Then
                             Continue For
                         End If
                         ' The search by value runs only after the search by descrizione has
@@ -1488,7 +1488,7 @@ Partial Public Class dati_conto
                         ' decides which movement gets the rettifica.
                         If Associa_movimento_per_valore(totale_data, totale_competenza, subrettifica_creditori,
                                                         tipo_ricerca.globale, ptr_trimestre1, data_operazione,
-                                                        ptr_trimestre2, ValueWriter) = True Then
+                                                        ptr_trimestre2, log_writer) = True Then
                             Continue For
                         End If
                         ' A zero total with creditori to keep needs a single movement to hold the
@@ -1501,8 +1501,8 @@ Partial Public Class dati_conto
                                 last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                             End If
 
-                            If IsNothing(ValueWriter) = False Then
-                                ValueWriter.WriteLine(last_message)
+                            If IsNothing(log_writer) = False Then
+                                log_writer.WriteLine(last_message)
                             End If
                             flag_error = 1
                             Continue For
@@ -1514,10 +1514,10 @@ Partial Public Class dati_conto
                     If creditori_competenza <> 0 AndAlso
                         Associa_movimento_per_descrizione(creditori_data, creditori_competenza, subrettifica_creditori,
                                                           tipo_ricerca.solo_creditori, ptr_trimestre1, data_operazione,
-                                                          ptr_trimestre2, ValueWriter) = False AndAlso
+                                                          ptr_trimestre2, log_writer) = False AndAlso
                         Associa_movimento_per_valore(creditori_data, creditori_competenza, subrettifica_creditori,
                                                      tipo_ricerca.solo_creditori, ptr_trimestre1, data_operazione,
-                                                     ptr_trimestre2, ValueWriter) = False Then
+                                                     ptr_trimestre2, log_writer) = False Then
                         last_message = "ERRORE nel trimestre " & ptr_trimestre1.quarto.ToString & ", anno " & ptr_trimestre1.anno.ToString & ": " &
                           "impossibile identificare un movimento compatibile con gli interessi creditori"
                         If tutte_insieme Then
@@ -1528,8 +1528,8 @@ Partial Public Class dati_conto
                             last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                         End If
 
-                        If IsNothing(ValueWriter) = False Then
-                            ValueWriter.WriteLine(last_message)
+                        If IsNothing(log_writer) = False Then
+                            log_writer.WriteLine(last_message)
                         End If
                         flag_error = 1
                         Continue For
@@ -1540,12 +1540,12 @@ Partial Public Class dati_conto
                         'le competenze a debito hanno la stessa valuta: cerco un movimento complessivo
                         If Associa_movimento_per_descrizione(debito_data, debito_competenza,
                                                              0, tipo_ricerca.tutti_debito, ptr_trimestre1, data_operazione,
-                                                             ptr_trimestre2, ValueWriter) = True Then
+                                                             ptr_trimestre2, log_writer) = True Then
                             Continue For
                         End If
                         If Associa_movimento_per_valore(debito_data, debito_competenza,
                                                         0, tipo_ricerca.tutti_debito, ptr_trimestre1, data_operazione,
-                                                        ptr_trimestre2, ValueWriter) = True Then
+                                                        ptr_trimestre2, log_writer) = True Then
                             Continue For
                         End If
                     End If
@@ -1556,18 +1556,18 @@ Partial Public Class dati_conto
                     If debitori_competenza <> 0 Then
                         debitori_associati = Associa_movimento_per_descrizione(debitori_data, debitori_competenza,
                                                                                0, tipo_ricerca.solo_debitori, ptr_trimestre1, data_operazione,
-                                                                               ptr_trimestre2, ValueWriter) OrElse
+                                                                               ptr_trimestre2, log_writer) OrElse
                                              Associa_movimento_per_valore(debitori_data, debitori_competenza,
                                                                           0, tipo_ricerca.solo_debitori, ptr_trimestre1, data_operazione,
-                                                                          ptr_trimestre2, ValueWriter)
+                                                                          ptr_trimestre2, log_writer)
                     End If
                     If CMS_competenza <> 0 Then
                         CMS_associate = Associa_movimento_per_descrizione(CMS_data, CMS_competenza,
                                                                           0, tipo_ricerca.solo_CMS, ptr_trimestre1, data_operazione,
-                                                                          ptr_trimestre2, ValueWriter) OrElse
+                                                                          ptr_trimestre2, log_writer) OrElse
                                         Associa_movimento_per_valore(CMS_data, CMS_competenza,
                                                                      0, tipo_ricerca.solo_CMS, ptr_trimestre1, data_operazione,
-                                                                     ptr_trimestre2, ValueWriter)
+                                                                     ptr_trimestre2, log_writer)
                     End If
                     ' Exactly one of debitori or CMS unmatched is an error. When both are
                     ' unmatched with different dates, that is an error too. With the same valuta
@@ -1585,8 +1585,8 @@ Partial Public Class dati_conto
                             last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                         End If
 
-                        If IsNothing(ValueWriter) = False Then
-                            ValueWriter.WriteLine(last_message)
+                        If IsNothing(log_writer) = False Then
+                            log_writer.WriteLine(last_message)
                         End If
                         flag_error = 1
                     ElseIf CMS_associate = False And debitori_associati Then
@@ -1600,18 +1600,18 @@ Partial Public Class dati_conto
                             last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                         End If
 
-                        If IsNothing(ValueWriter) = False Then
-                            ValueWriter.WriteLine(last_message)
+                        If IsNothing(log_writer) = False Then
+                            log_writer.WriteLine(last_message)
                         End If
                         flag_error = 1
                     ElseIf debitori_associati = False And CMS_associate = False AndAlso
                         (debitori_data <> CMS_data OrElse (debitori_competenza + CMS_competenza <> 0 AndAlso
                         Associa_movimento_per_descrizione(debitori_data, debitori_competenza + CMS_competenza,
                                                           0, tipo_ricerca.debito_no_spese, ptr_trimestre1, data_operazione,
-                                                          ptr_trimestre2, ValueWriter) = False AndAlso
+                                                          ptr_trimestre2, log_writer) = False AndAlso
                         Associa_movimento_per_valore(debitori_data, debitori_competenza + CMS_competenza,
                                                      0, tipo_ricerca.debito_no_spese, ptr_trimestre1, data_operazione,
-                                                     ptr_trimestre2, ValueWriter) = False)) Then
+                                                     ptr_trimestre2, log_writer) = False)) Then
                         last_message = "ERRORE nel trimestre " & ptr_trimestre1.quarto.ToString & ", anno " & ptr_trimestre1.anno.ToString & ": " &
                           "impossibile identificare un movimento compatibile con CMS e interessi debitori, né singolarmente " &
                           "né tra essi sommati"
@@ -1623,8 +1623,8 @@ Partial Public Class dati_conto
                             last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                         End If
 
-                        If IsNothing(ValueWriter) = False Then
-                            ValueWriter.WriteLine(last_message)
+                        If IsNothing(log_writer) = False Then
+                            log_writer.WriteLine(last_message)
                         End If
                         flag_error = 1
                     Else
@@ -1634,12 +1634,12 @@ Partial Public Class dati_conto
                             'le spese hanno la stessa valuta: cerco un movimento complessivo
                             If Associa_movimento_per_descrizione(altre_spese_data, altre_spese_competenza,
                                                                  0, tipo_ricerca.solo_spese, ptr_trimestre1, data_operazione,
-                                                                 ptr_trimestre2, ValueWriter) = True Then
+                                                                 ptr_trimestre2, log_writer) = True Then
                                 Continue For
                             End If
                             If Associa_movimento_per_valore(altre_spese_data, altre_spese_competenza,
                                                             0, tipo_ricerca.solo_spese, ptr_trimestre1, data_operazione,
-                                                            ptr_trimestre2, ValueWriter) = True Then
+                                                            ptr_trimestre2, log_writer) = True Then
                                 Continue For
                             End If
                         End If
@@ -1651,11 +1651,11 @@ Partial Public Class dati_conto
                                 Associa_movimento_per_descrizione(plist_comp(loc_i2).valuta,
                                                                   plist_comp(loc_i2).avere - plist_comp(loc_i2).dare,
                                                                   0, tipo_ricerca.solo_spese, ptr_trimestre1, data_operazione,
-                                                                  ptr_trimestre2, ValueWriter) = False AndAlso
+                                                                  ptr_trimestre2, log_writer) = False AndAlso
                                 Associa_movimento_per_valore(plist_comp(loc_i2).valuta,
                                                              plist_comp(loc_i2).avere - plist_comp(loc_i2).dare,
                                                              0, tipo_ricerca.solo_spese, ptr_trimestre1, data_operazione,
-                                                             ptr_trimestre2, ValueWriter) = False Then
+                                                             ptr_trimestre2, log_writer) = False Then
                                 last_message = "ERRORE nel trimestre " & ptr_trimestre1.quarto.ToString & ", anno " & ptr_trimestre1.anno.ToString & ": " &
                                     "impossibile identificare un movimento compatibile con la voce di spesa alla riga " & (loc_i2 + 1).ToString
                                 If spese_insieme Then
@@ -1665,8 +1665,8 @@ Partial Public Class dati_conto
                                     last_message &= vbCr & vbLf & vbTab & "salto al trimestre successivo..."
                                 End If
 
-                                If IsNothing(ValueWriter) = False Then
-                                    ValueWriter.WriteLine(last_message)
+                                If IsNothing(log_writer) = False Then
+                                    log_writer.WriteLine(last_message)
                                 End If
                                 flag_error = 1
                             End If
@@ -1688,8 +1688,8 @@ prossimo_trimestre:
             ptr_trimestre1 = Nothing
             ' Always restores the order by data operazione and valuta, also after an exception.
             m_lista_movimenti.Sort(AddressOf comparatore.ComparaMovimentiByDataOperazioneValuta)
-            If IsNothing(ValueWriter) = False Then
-                ValueWriter.Close()
+            If IsNothing(log_writer) = False Then
+                log_writer.Close()
             End If
             Ripristina_cursore()
         End Try
@@ -1720,20 +1720,20 @@ prossimo_trimestre:
         ' Without errors, the log is read back to see whether warnings followed the header. If
         ' none did, the log is deleted.
         If My.Computer.FileSystem.FileExists(file_name) Then
-            ValueReader = My.Computer.FileSystem.OpenTextFileReader(file_name)
+            log_reader = My.Computer.FileSystem.OpenTextFileReader(file_name)
         End If
-        If IsNothing(ValueReader) = False Then
+        If IsNothing(log_reader) = False Then
             'cerco l'intestazione del log e controllo se sono seguiti messaggi
             Do
                 ' Skips to the header line. The loop also stops on an empty line, since comparing
                 ' with Nothing is True for an empty string in VB.
-                auxline = ValueReader.ReadLine
+                auxline = log_reader.ReadLine
             Loop While auxline <> Nothing AndAlso String.Compare(auxline.Trim, intestazione_log, False) <> 0
             ' After the header the writer put one tab line. The second ReadLine is the first
             ' warning, and Nothing means no warning was written.
-            auxline = ValueReader.ReadLine
-            auxline = ValueReader.ReadLine
-            ValueReader.Close()
+            auxline = log_reader.ReadLine
+            auxline = log_reader.ReadLine
+            log_reader.Close()
             If IsNothing(auxline) = False Then
                 If l_silent_mode = False Then
                     If MsgBox("L'associazione delle competenze cartacee ai movimenti del conto è terminata con alcune eccezioni." &

@@ -2280,7 +2280,7 @@ Partial Public Class dati_ricalcolo
 			Optional ByRef row_index As Long = 0) As Boolean
 
 		Dim stringa As String
-		Dim nonAccettare As Boolean
+		Dim riga_accettata As Boolean
 		Dim msgstring As String
 
 		' The field order must match Save line for line. Each field is one line. A missing or
@@ -2829,12 +2829,12 @@ Partial Public Class dati_ricalcolo
 
 				Dim riga As New riga_condizioni_competenza
 				msgstring = ""
-				' riga.load returns True when the row is to be kept, so a True nonAccettare
-				' means accept. Its message text goes to the log when the row is skipped.
-				nonAccettare = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index, False)
+				' riga.load returns True when the row is to be kept. Its message text goes to
+				' the log when the row is skipped.
+				riga_accettata = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index, False)
 				'perforza se nelle variabili globali non c'è esattamente il valore usato
 				'allora rimanda il valore definito in variabile globale
-				If nonAccettare Then
+				If riga_accettata Then
 					'controllo 
 					For lt2 = 0 To Me.m_lista_tassi_credito.Count - 1
 						' A row with the same decorrenza and limite as one already in the list
@@ -2843,12 +2843,12 @@ Partial Public Class dati_ricalcolo
 						If riga.decorrenza = Me.m_lista_tassi_credito(lt2).decorrenza AndAlso _
 								riga.limite = Me.m_lista_tassi_credito(lt2).limite Then
 							msgstring = msgstring & "decorrenza e limite già presenti nell'elenco"
-							nonAccettare = False
+							riga_accettata = False
 							Exit For
 						End If
 					Next
 				End If
-				If Not nonAccettare Then
+				If Not riga_accettata Then
 					If Not IsNothing(logFileWriter) Then
 						logFileWriter.WriteLine("Riga " & row_index.ToString & _
 								", saltato caricamento di un tasso a credito dei parametri ricalcolo: " & vbCrLf & msgstring)
@@ -2907,21 +2907,21 @@ Partial Public Class dati_ricalcolo
 
 				Dim riga As New riga_condizioni_competenza
 				msgstring = ""
-				nonAccettare = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index, False)
+				riga_accettata = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index, False)
 				'perforza se nelle variabili globali non c'è esattamente il valore usato
 				'allora rimanda il valore definito in variabile globale
-				If nonAccettare Then
+				If riga_accettata Then
 					'controllo 
 					For lt2 = 0 To Me.m_lista_tassi_debito.Count - 1
 						If riga.decorrenza = Me.m_lista_tassi_debito(lt2).decorrenza AndAlso _
 								riga.limite = Me.m_lista_tassi_debito(lt2).limite Then
 							msgstring = msgstring & "decorrenza e limite già presenti nell'elenco"
-							nonAccettare = False
+							riga_accettata = False
 							Exit For
 						End If
 					Next
 				End If
-				If Not nonAccettare Then
+				If Not riga_accettata Then
 					If Not IsNothing(logFileWriter) Then
 						logFileWriter.WriteLine("Riga " & row_index.ToString & _
 								", saltato caricamento di un tasso a debito dei parametri ricalcolo: " & vbCrLf & msgstring)
@@ -2995,21 +2995,21 @@ Partial Public Class dati_ricalcolo
 
 				Dim riga As New riga_condizioni_competenza
 				msgstring = ""
-				nonAccettare = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index, False)
+				riga_accettata = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index, False)
 				'perforza se nelle variabili globali non c'è esattamente il valore usato
 				'allora rimanda il valore definito in variabile globale
-				If nonAccettare Then
+				If riga_accettata Then
 					'controllo 
 					For lt2 = 0 To Me.m_lista_CMS.Count - 1
 						If riga.decorrenza = Me.m_lista_CMS(lt2).decorrenza AndAlso _
 								riga.limite = Me.m_lista_CMS(lt2).limite Then
 							msgstring = msgstring & "decorrenza e limite già presenti nell'elenco"
-							nonAccettare = False
+							riga_accettata = False
 							Exit For
 						End If
 					Next
 				End If
-				If Not nonAccettare Then
+				If Not riga_accettata Then
 					If Not IsNothing(logFileWriter) Then
 						logFileWriter.WriteLine("Riga " & row_index.ToString & _
 								", saltato caricamento di un aliquota CMS dei parametri ricalcolo: " & vbCrLf & msgstring)
@@ -3049,22 +3049,22 @@ Partial Public Class dati_ricalcolo
 				msgstring = ""
 				' The last argument is True only for fidi, the same flag Save passes when
 				' writing them, so fidi rows use a different line layout from the rate rows.
-				nonAccettare = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index, True)
+				riga_accettata = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index, True)
 				'perforza se nelle variabili globali non c'è esattamente il valore usato
 				'allora rimanda il valore definito in variabile globale
-				If nonAccettare Then
+				If riga_accettata Then
 					'controllo 
 					For lt2 = 0 To Me.m_lista_fidi.Count - 1
 						' For fidi a repeated decorrenza is enough to skip the row; the limite
 						' is not compared.
 						If riga.decorrenza = Me.m_lista_fidi(lt2).decorrenza Then
 							msgstring = msgstring & "decorrenza già presente nell'elenco"
-							nonAccettare = False
+							riga_accettata = False
 							Exit For
 						End If
 					Next
 				End If
-				If Not nonAccettare Then
+				If Not riga_accettata Then
 					If Not IsNothing(logFileWriter) Then
 						logFileWriter.WriteLine("Riga " & row_index.ToString & _
 								", saltato caricamento di un fido dei parametri ricalcolo: " & vbCrLf & msgstring)
@@ -3101,8 +3101,8 @@ Partial Public Class dati_ricalcolo
 
 				Dim riga As New riga_movimenti
 				msgstring = ""
-				nonAccettare = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index)
-				If Not nonAccettare Then
+				riga_accettata = riga.load(stringa, numeric, versione, Me.m_tipo_valuta, msgstring, row_index)
+				If Not riga_accettata Then
 					If Not IsNothing(logFileWriter) Then
 						logFileWriter.WriteLine("Riga " & row_index.ToString & _
 								", saltato caricamento di un movimento di storno/correzione dei parametri ricalcolo: " & vbCrLf & msgstring)
@@ -3310,17 +3310,17 @@ Partial Public Class dati_ricalcolo
 					Return False
 				End If
 				' Besides the enum forms, a Boolean is accepted here: True maps to banca and
-				' False to rettificato. nonAccettare is reused only as a scratch Boolean for
+				' False to rettificato. riga_accettata is reused only as a scratch Boolean for
 				' that parse.
 				If Not tipo_utilizza_saldo_TryParse(stringa, m_utilizza_saldo) Then
-					If Not Boolean_TryParse(stringa, nonAccettare) Then
+					If Not Boolean_TryParse(stringa, riga_accettata) Then
 						If Not IsNothing(logFileWriter) Then
 							logFileWriter.WriteLine("Riga " & row_index.ToString & _
 									", errore nel caricamento dei parametri ricalcolo: flag tipo utilizza saldo non valido")
 						End If
 						Return False
 					Else
-						If nonAccettare Then
+						If riga_accettata Then
 							m_utilizza_saldo = tipo_utilizza_saldo.banca
 						Else
 							m_utilizza_saldo = tipo_utilizza_saldo.rettificato

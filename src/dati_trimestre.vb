@@ -2723,7 +2723,7 @@ Partial Public Class dati_trimestre
     Dim l_message As String = ""
     Dim l_notifica As String
     Dim l_riga_saltata As String
-    Dim hidden_loaded As Boolean = True
+    Dim riga_valida As Boolean = True
     Dim data_inizio As DateTime
     Dim data_fine As DateTime
     Dim count As Integer
@@ -2922,19 +2922,19 @@ tipo_valuta:
 
             ' l_message collects the reasons for a skipped row. The checks below append to it only
             ' while the row is still valid.
-            hidden_loaded = row_movimento.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index)
+            riga_valida = row_movimento.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index)
 
             'verifica le date di inizio trimestre e fine trimestre
-            If hidden_loaded AndAlso row_movimento.data < data_inizio Then
+            If riga_valida AndAlso row_movimento.data < data_inizio Then
               l_message = l_message & "data operazione antecedente all'inizio del trimestre"
-              hidden_loaded = False
+              riga_valida = False
             End If
-            If hidden_loaded AndAlso row_movimento.data > data_fine Then
+            If riga_valida AndAlso row_movimento.data > data_fine Then
               l_message = l_message & "data operazione successiva alla fine del trimestre"
-              hidden_loaded = False
+              riga_valida = False
             End If
 
-            If Not hidden_loaded Then
+            If Not riga_valida Then
               If Not IsNothing(logFileWriter) Then
                 logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                         l_riga_saltata)
@@ -3078,27 +3078,27 @@ tipo_valuta:
             'carica e verifica la correttezza del singolo movimento
             row_scalare = New riga_scalare()
 
-            hidden_loaded = row_scalare.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index)
+            riga_valida = row_scalare.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index)
 
             'verifica le date di inizio trimestre e fine trimestre
-            If hidden_loaded AndAlso row_scalare.valuta > data_fine Then
+            If riga_valida AndAlso row_scalare.valuta > data_fine Then
               ' Scalare rows may be dated before the quarter start (earlier residui), but not
               ' after its end.
               l_message = l_message & "data valuta successiva alla fine del trimestre"
-              hidden_loaded = False
+              riga_valida = False
             End If
-            If hidden_loaded Then
+            If riga_valida Then
               ' Two scalare rows with the same valuta are not allowed; the later one is skipped.
               For count = 0 To m_lista_scalare.Count - 1
                 'ritorna falso se trova lo stesso movimento più di una volta
                 If row_scalare.valuta = m_lista_scalare(count).valuta Then
                   l_message = l_message & "data valuta già presente nel conto scalare"
-                  hidden_loaded = False
+                  riga_valida = False
                   Exit For
                 End If
               Next
             End If
-            If Not hidden_loaded Then
+            If Not riga_valida Then
               If Not IsNothing(logFileWriter) Then
                 logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                         l_riga_saltata)
@@ -3143,30 +3143,30 @@ tipo_valuta:
         Else
           'carica e verifica la correttezza del singolo movimento
           row_condizione = New riga_condizioni_competenza
-          hidden_loaded = row_condizione.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index, False)
+          riga_valida = row_condizione.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index, False)
 
           'verifica le date di inizio trimestre e fine trimestre
-          If hidden_loaded AndAlso row_condizione.decorrenza < data_inizio Then
+          If riga_valida AndAlso row_condizione.decorrenza < data_inizio Then
             l_message = l_message & "data decorrenza antecedente all'inizio del trimestre"
-            hidden_loaded = False
+            riga_valida = False
           End If
-          If hidden_loaded AndAlso row_condizione.decorrenza > data_fine Then
+          If riga_valida AndAlso row_condizione.decorrenza > data_fine Then
             l_message = l_message & "data decorrenza successiva alla fine del trimestre"
-            hidden_loaded = False
+            riga_valida = False
           End If
-          If hidden_loaded Then
+          If riga_valida Then
             ' A condition row is a duplicate when both decorrenza and limite match a row already
             ' loaded.
             For count = 0 To m_lista_tassi_debito.Count - 1
               'ritorna falso se trova lo stesso movimento più di una volta
               If row_condizione.decorrenza = m_lista_tassi_debito(count).decorrenza AndAlso row_condizione.limite = m_lista_tassi_debito(count).limite Then
                 l_message = l_message & "decorrenza e limite già presenti nell'elenco"
-                hidden_loaded = False
+                riga_valida = False
                 Exit For
               End If
             Next
           End If
-          If Not hidden_loaded Then
+          If Not riga_valida Then
             If Not IsNothing(logFileWriter) Then
               logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                       l_riga_saltata)
@@ -3208,28 +3208,28 @@ tipo_valuta:
         Else
           'carica e verifica la correttezza del singolo movimento
           row_condizione2 = New riga_condizioni_competenza
-          hidden_loaded = row_condizione2.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index, False)
+          riga_valida = row_condizione2.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index, False)
 
           'verifica le date di inizio trimestre e fine trimestre
-          If hidden_loaded AndAlso row_condizione2.decorrenza < data_inizio Then
+          If riga_valida AndAlso row_condizione2.decorrenza < data_inizio Then
             l_message = l_message & "data decorrenza antecedente all'inizio del trimestre"
-            hidden_loaded = False
+            riga_valida = False
           End If
-          If hidden_loaded AndAlso row_condizione2.decorrenza > data_fine Then
+          If riga_valida AndAlso row_condizione2.decorrenza > data_fine Then
             l_message = l_message & "data decorrenza successiva alla fine del trimestre"
-            hidden_loaded = False
+            riga_valida = False
           End If
-          If hidden_loaded Then
+          If riga_valida Then
             For count = 0 To m_lista_tassi_credito.Count - 1
               'ritorna falso se trova lo stesso movimento più di una volta
               If row_condizione2.decorrenza = m_lista_tassi_credito(count).decorrenza AndAlso row_condizione2.limite = m_lista_tassi_credito(count).limite Then
                 l_message = l_message & "decorrenza e limite già presenti nell'elenco"
-                hidden_loaded = False
+                riga_valida = False
                 Exit For
               End If
             Next
           End If
-          If Not hidden_loaded Then
+          If Not riga_valida Then
             If Not IsNothing(logFileWriter) Then
               logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                       l_riga_saltata)
@@ -3271,28 +3271,28 @@ tipo_valuta:
         Else
           'carica e verifica la correttezza del singolo movimento
           row_condizione3 = New riga_condizioni_competenza
-          hidden_loaded = row_condizione3.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index, False)
+          riga_valida = row_condizione3.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index, False)
 
           'verifica le date di inizio trimestre e fine trimestre
-          If hidden_loaded AndAlso row_condizione3.decorrenza < data_inizio Then
+          If riga_valida AndAlso row_condizione3.decorrenza < data_inizio Then
             l_message = l_message & "data decorrenza antecedente all'inizio del trimestre"
-            hidden_loaded = False
+            riga_valida = False
           End If
-          If hidden_loaded AndAlso row_condizione3.decorrenza > data_fine Then
+          If riga_valida AndAlso row_condizione3.decorrenza > data_fine Then
             l_message = l_message & "data decorrenza successiva alla fine del trimestre"
-            hidden_loaded = False
+            riga_valida = False
           End If
-          If hidden_loaded Then
+          If riga_valida Then
             For count = 0 To m_lista_CMS.Count - 1
               'ritorna falso se trova lo stesso movimento più di una volta
               If row_condizione3.decorrenza = m_lista_CMS(count).decorrenza AndAlso row_condizione3.limite = m_lista_CMS(count).limite Then
                 l_message = l_message & "decorrenza e limite già presenti nell'elenco"
-                hidden_loaded = False
+                riga_valida = False
                 Exit For
               End If
             Next
           End If
-          If Not hidden_loaded Then
+          If Not riga_valida Then
             If Not IsNothing(logFileWriter) Then
               logFileWriter.WriteLine("Riga " & row_index.ToString & ", " & _
                                       l_riga_saltata)
@@ -3404,19 +3404,19 @@ tipo_valuta:
         Else
           'carica e verifica la correttezza della singola riga cartacea
           row_movimento = New riga_movimenti
-          hidden_loaded = row_movimento.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index)
+          riga_valida = row_movimento.load(l_stringa, numeric, versione, m_tipo_valuta, l_message, row_index)
 
           'verifica le date di inizio trimestre e fine trimestre
-          If hidden_loaded AndAlso row_movimento.data < data_inizio Then
+          If riga_valida AndAlso row_movimento.data < data_inizio Then
             l_message = l_message & "data operazione antecedente all'inizio del trimestre"
-            hidden_loaded = False
+            riga_valida = False
           End If
-          If hidden_loaded AndAlso row_movimento.data > data_fine Then
+          If riga_valida AndAlso row_movimento.data > data_fine Then
             l_message = l_message & "data operazione successiva alla fine del trimestre"
-            hidden_loaded = False
+            riga_valida = False
           End If
 
-          If Not hidden_loaded Then
+          If Not riga_valida Then
             'segnala l'errore e poi:
             'se è stato totalmente caricato crea una nuova riga
             'se l'indice supera il range da errore

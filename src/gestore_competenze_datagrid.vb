@@ -1127,7 +1127,7 @@ Public Class gestore_competenze_datagrid
 
             Case m_Idecorrenza
 
-                Dim data_infedele_incursore As Boolean = False
+                Dim data_fuori_ordine As Boolean = False
 
                 'controlla la coerenza delle riga aggiornata
 
@@ -1138,7 +1138,7 @@ Public Class gestore_competenze_datagrid
                     If CDate(m_competenze_DataGrid.Rows(e.RowIndex).Cells(m_Idecorrenza).Value) < _
                                 CDate(m_competenze_DataGrid.Rows(e.RowIndex - 1).Cells(m_Idecorrenza).Value) Then
 
-                        data_infedele_incursore = True
+                        data_fuori_ordine = True
 
                     End If
 
@@ -1149,13 +1149,13 @@ Public Class gestore_competenze_datagrid
                     If CDate(m_competenze_DataGrid.Rows(e.RowIndex + 1).Cells(m_Idecorrenza).Value) < _
                             CDate(m_competenze_DataGrid.Rows(e.RowIndex).Cells(m_Idecorrenza).Value) Then
 
-                        data_infedele_incursore = True
+                        data_fuori_ordine = True
 
                     End If
 
                 End If
 
-                If data_infedele_incursore Then
+                If data_fuori_ordine Then
 
                     Call GestisciNotifiche(m_competenze_DataGrid, _
                                            e.RowIndex, _
@@ -1175,7 +1175,7 @@ Public Class gestore_competenze_datagrid
 
             Case m_Ilimite
 
-                Dim valore_limite_infedele_incursore As Boolean = False
+                Dim limite_fuori_ordine As Boolean = False
 
                 ' Among rows with the same date, limits are expected in ascending order. Breaking
                 ' that order only warns.
@@ -1186,7 +1186,7 @@ Public Class gestore_competenze_datagrid
                        CDate(m_competenze_DataGrid.Rows(e.RowIndex).Cells(m_Idecorrenza).Value) = _
                                 CDate(m_competenze_DataGrid.Rows(e.RowIndex - 1).Cells(m_Idecorrenza).Value) Then
 
-                        valore_limite_infedele_incursore = True
+                        limite_fuori_ordine = True
 
                     End If
 
@@ -1199,13 +1199,13 @@ Public Class gestore_competenze_datagrid
                        CDate(m_competenze_DataGrid.Rows(e.RowIndex + 1).Cells(m_Idecorrenza).Value) = _
                                 CDate(m_competenze_DataGrid.Rows(e.RowIndex).Cells(m_Idecorrenza).Value) Then
 
-                        valore_limite_infedele_incursore = True
+                        limite_fuori_ordine = True
 
                     End If
 
                 End If
 
-                If valore_limite_infedele_incursore Then
+                If limite_fuori_ordine Then
 
                     Call GestisciNotifiche(m_competenze_DataGrid, _
                                            e.RowIndex, _

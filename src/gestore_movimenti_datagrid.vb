@@ -1554,7 +1554,7 @@ Public Class gestore_movimenti_datagrid
                         ' list.
                         If String.IsNullOrEmpty(CStr(Me.m_movimenti_DataGrid.Rows(Me.m_movimenti_DataGrid.CurrentCellAddress.Y).Cells(Me.m_movimenti_DataGrid.CurrentCellAddress.X).GetEditedFormattedValue(Me.m_movimenti_DataGrid.CurrentCellAddress.Y, _
                             DataGridViewDataErrorContexts.CurrentCellChange))) Then
-                            'Milestone successivo open liberamente la combobox
+                            'Al passo successivo la combobox si apre liberamente
                             myb_row = True
                             ' ChrW(e.KeyCode) gives the right character only for keys whose code
                             ' equals it, such as digits and capital letters.
@@ -1756,7 +1756,7 @@ RETURN_ERROR:
         Dim i As Integer
         Dim riga_data As DateTime
         Dim riga_data_valuta As DateTime
-        Dim riga_issue As Long
+        Dim riga_Dare As Long
         Dim riga_Avere As Long
         Dim riga_operazione As tipo_operazione
         Dim riga_rimessa As tipo_rimessa
@@ -1782,7 +1782,7 @@ RETURN_ERROR:
         ' return False at once.
         If Me.m_read_only Or IsNothing(Me.m_trimestre) Then Return False
 
-        Dim myb_d_value As Double
+        Dim valore_euro_letto As Double
 
         dialog.Filter = "Dati movimenti (*.mvn)|*.mvn|File di testo (*.txt)|*.txt|Tutti i file (*.*)|*.*"
         dialog.FilterIndex = 1
@@ -1854,7 +1854,7 @@ RETURN_ERROR:
                     Continue Do
                 End If
 
-                riga_issue = 0
+                riga_Dare = 0
                 riga_Avere = 0
                 riga_operazione = tipo_operazione.generica_data_valuta
                 riga_rimessa = DEFAULT_RIMESSA_MOVIMENTI
@@ -1911,8 +1911,8 @@ RETURN_ERROR:
                     i = Len(riga) + 1
                 End If
                 If i = 1 Then
-                    'Valore vuoto forse di Issue
-                    riga_issue = 0
+                    'Valore Dare vuoto
+                    riga_Dare = 0
                 ElseIf Me.m_tipo_valuta = VALUTA_LIRE Then
                     'LIRE
                     If Not Long.TryParse(Microsoft.VisualBasic.Left$(riga, i - 1), NumberStyles.AllowLeadingWhite Or _
@@ -1920,7 +1920,7 @@ RETURN_ERROR:
                                             NumberStyles.AllowLeadingSign Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            riga_issue) OrElse riga_issue > riga_movimenti.MAX_VALUE_LIRA Then
+                                            riga_Dare) OrElse riga_Dare > riga_movimenti.MAX_VALUE_LIRA Then
                         out_string = "Riga " & num_riga.ToString & ": valore Dare non valido"
                         GoTo NOT_VALID_LINE
                     End If
@@ -1932,17 +1932,17 @@ RETURN_ERROR:
                                             NumberStyles.AllowDecimalPoint Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            myb_d_value) OrElse myb_d_value > riga_movimenti.MAX_VALUE_EURO Then
+                                            valore_euro_letto) OrElse valore_euro_letto > riga_movimenti.MAX_VALUE_EURO Then
                         out_string = "Riga " & num_riga.ToString & ": valore Dare non valido"
                         GoTo NOT_VALID_LINE
                     End If
                     'ADATTAMENTO EURO
-                    riga_issue = CLng(1000000 * myb_d_value)
+                    riga_Dare = CLng(1000000 * valore_euro_letto)
                 End If
                 ' Stored as in manual entry: an amount of 12.5 euro becomes 12500000, and lire
                 ' stay whole. A negative dare is refused; the corrections further on may be
                 ' negative.
-                If riga_issue < 0 Then
+                If riga_Dare < 0 Then
                     out_string = "Riga " & num_riga.ToString & ": valore Dare negativo non ammesso"
                     GoTo NOT_VALID_LINE
                 End If
@@ -1982,12 +1982,12 @@ RETURN_ERROR:
                                             NumberStyles.AllowDecimalPoint Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            myb_d_value) OrElse myb_d_value > riga_movimenti.MAX_VALUE_EURO Then
+                                            valore_euro_letto) OrElse valore_euro_letto > riga_movimenti.MAX_VALUE_EURO Then
                         out_string = "Riga " & num_riga.ToString & ": valore Avere non valido"
                         GoTo NOT_VALID_LINE
                     End If
                     'ADATTAMENTO EURO
-                    riga_Avere = CLng(1000000 * myb_d_value)
+                    riga_Avere = CLng(1000000 * valore_euro_letto)
                 End If
                 If riga_Avere < 0 Then
                     out_string = "Riga " & num_riga.ToString & ": valore Avere negativo non ammesso"
@@ -2062,12 +2062,12 @@ RETURN_ERROR:
                                             NumberStyles.AllowDecimalPoint Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            myb_d_value) OrElse Math.Abs(myb_d_value) > riga_movimenti.MAX_VALUE_EURO Then
+                                            valore_euro_letto) OrElse Math.Abs(valore_euro_letto) > riga_movimenti.MAX_VALUE_EURO Then
                         out_string = "Riga " & num_riga.ToString & ": valore rettifica banca non valido"
                         GoTo NOT_VALID_LINE
                     End If
                     'ADATTAMENTO EURO
-                    riga_rettifica_banca = CLng(1000000 * myb_d_value)
+                    riga_rettifica_banca = CLng(1000000 * valore_euro_letto)
                 End If
 
                 If i = Len(riga) + 1 Then
@@ -2102,12 +2102,12 @@ RETURN_ERROR:
                                             NumberStyles.AllowDecimalPoint Or _
                                             NumberStyles.AllowThousands, _
                                             STILE_CULTURA, _
-                                            myb_d_value) OrElse Math.Abs(myb_d_value) > riga_movimenti.MAX_VALUE_EURO Then
+                                            valore_euro_letto) OrElse Math.Abs(valore_euro_letto) > riga_movimenti.MAX_VALUE_EURO Then
                         out_string = "Riga " & num_riga.ToString & ": valore rettifica ricalcolo non valido"
                         GoTo NOT_VALID_LINE
                     End If
                     'ADATTAMENTO EURO
-                    riga_rettifica_ricalcolo = CLng(1000000 * myb_d_value)
+                    riga_rettifica_ricalcolo = CLng(1000000 * valore_euro_letto)
                 End If
 
                 If i = Len(riga) + 1 Then
@@ -2138,11 +2138,11 @@ NEXT_FIELD:
 
                 ' The same description-versus-amount rules as verifica_combo_descrizione apply,
                 ' but here the line is rejected rather than corrected.
-                If riga_movimenti.IsOperazioneDare(riga_operazione) AndAlso riga_issue < riga_Avere Then
+                If riga_movimenti.IsOperazioneDare(riga_operazione) AndAlso riga_Dare < riga_Avere Then
                     out_string = "Riga " & num_riga.ToString & ": descrizione per operazione in dare in disaccordo con i valori attuali di dare/avere"
                     GoTo NOT_VALID_LINE
                 End If
-                If riga_movimenti.IsOperazioneAvere(riga_operazione) AndAlso riga_issue > riga_Avere Then
+                If riga_movimenti.IsOperazioneAvere(riga_operazione) AndAlso riga_Dare > riga_Avere Then
                     out_string = "Riga " & num_riga.ToString & ": descrizione per operazione in avere in disaccordo con i valori attuali di dare/avere"
                     GoTo NOT_VALID_LINE
                 End If
@@ -2151,7 +2151,7 @@ NEXT_FIELD:
                 appo_movimento = New riga_movimenti
                 With appo_movimento
                     ' New Date(0) as availability date is shown blank by CellFormatting.
-                    .SetAllData(riga_data, riga_data_valuta, riga_issue, riga_Avere, _
+                    .SetAllData(riga_data, riga_data_valuta, riga_Dare, riga_Avere, _
                                   riga_operazione, riga_rimessa, riga_rettifica_banca, riga_rettifica_ricalcolo, _
                                   New Date(0), riga_nota, riga_messaggio)
                     striscia_posizione = striscia_posizione + 1

@@ -337,12 +337,12 @@ Partial Public Class gestore_usura_datagrid
     Private Sub Calcolo_rientro_soglia_BdI_2002_interessi(ByVal row As Integer, ByRef rettifica_spese As Long, ByRef rettifica_CMS As Long, ByRef rettifica_interessi As Long, _
                                                Optional ByVal azzera_CMS As Boolean = False)
         Dim competenze_PMS As Double, competenze_PCS As Double, competenze_PPS As Double, c_competenze As Double, c_competenze2 As Double
-        Dim l_data As Date, l_ggtrimestre As Integer
+        Dim l_data As Date, l_giorni_anno As Integer
         Dim l_deltagiorni As Integer
         Dim supero_soglia_PMS As Double
         Dim supero_soglia_PCS As Double
         Dim supero_soglia_PPS As Double
-        Dim l_accordato_periodo As Double
+        Dim l_numeri As Double
 
         ' The outputs start at zero, so the early exit for zero numbers and the Catch both leave
         ' "no correction".
@@ -356,19 +356,18 @@ Partial Public Class gestore_usura_datagrid
 
                 'calcola il periodo
                 If IsRowLire(row) Then
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
+                    l_numeri = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
                 Else
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
+                    l_numeri = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
                 End If
 
-                ' Despite its name this is the number of days in the year, 365 or 366, used to
-                ' annualise the numbers.
-                l_ggtrimestre = BASE_CALCOLO_INTERESSI
-                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = BASE_CALCOLO_INTERESSI_BISESTILE
+                ' The number of days in the year, 365 or 366, used to annualise the numbers.
+                l_giorni_anno = BASE_CALCOLO_INTERESSI
+                If Date.IsLeapYear(l_data.Year) = True Then l_giorni_anno = BASE_CALCOLO_INTERESSI_BISESTILE
 
                 ' Zero numbers mean no use of the credit line. Leaving here also avoids dividing
                 ' by zero in the rate below.
-                If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
+                If Abs(l_numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
                 'N.B. Il rapporto deve essere sempre minore uguale di uno.
                 'Se così non fosse per eventuali errori umani l'algoritmo
@@ -376,11 +375,11 @@ Partial Public Class gestore_usura_datagrid
                 If azzera_CMS = True Then
                     '[azzerante]
                     'determina gli interessi con il Massimo Scoperto
-                    competenze_PMS = CLng(.Cells(Me.m_Iinteressi).Value) * (l_ggtrimestre / l_accordato_periodo) 'interessi solo
+                    competenze_PMS = CLng(.Cells(Me.m_Iinteressi).Value) * (l_giorni_anno / l_numeri) 'interessi solo
                 Else
                     '[senza]
                     'determina gli interessi senza il Massimo Scoperto
-                    competenze_PMS = (CLng(.Cells(Me.m_Iinteressi).Value) + CLng(.Cells(Me.m_ICMS).Value)) * (l_ggtrimestre / l_accordato_periodo) 'interessi+CMS
+                    competenze_PMS = (CLng(.Cells(Me.m_Iinteressi).Value) + CLng(.Cells(Me.m_ICMS).Value)) * (l_giorni_anno / l_numeri) 'interessi+CMS
                 End If
 
                 ' With no days at the overdraft peak, all fees and other fees are cancelled, and
@@ -419,7 +418,7 @@ Partial Public Class gestore_usura_datagrid
 
                 'Periodo commissioni su massimo - gestione CMS / Periodo senza oneri oppure con oneri ma senza utilizzo del fido
                 ' PMS = accordato * (pmi - I/(m/360)) - ( CMS+ (1 - NU * pmi))
-                supero_soglia_PCS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_accordato_periodo / l_ggtrimestre) - CLng(.Cells(Me.m_Iinteressi).Value)
+                supero_soglia_PCS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_numeri / l_giorni_anno) - CLng(.Cells(Me.m_Iinteressi).Value)
 
                 'rettifica CMS
                 rettifica_CMS = CLng(.Cells(Me.m_ICMS).Value) - supero_soglia_PCS  'importo della rettifica usura di CMS
@@ -440,7 +439,7 @@ Partial Public Class gestore_usura_datagrid
 
                 'Periodo ordinario - gestione del rilevamento dell'eccesso
                 ' PDS = accordato * (pmi - I/(m/360))
-                competenze_PPS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_accordato_periodo / l_ggtrimestre)
+                competenze_PPS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_numeri / l_giorni_anno)
 
                 'rettifica interessi
                 rettifica_interessi = CLng(.Cells(Me.m_Iinteressi).Value) - competenze_PPS   'importo della rettifica usura di interessi
@@ -471,12 +470,12 @@ Partial Public Class gestore_usura_datagrid
     'calcola il rientro della soglia di un singolo trimestre
     Private Sub Calcolo_rientro_soglia_BdI_2002_oneri(ByVal row As Integer, ByRef rettifica_spese As Long, ByRef rettifica_CMS As Long, ByRef rettifica_interessi As Long)
         Dim competenze_PMS As Double, competenze_PCS As Double, competenze_PPS As Double, c_competenze As Double, c_competenze2 As Double
-        Dim l_data As Date, l_ggtrimestre As Integer
+        Dim l_data As Date, l_giorni_anno As Integer
         Dim l_deltagiorni As Integer
         Dim supero_soglia_PMS As Double
         Dim supero_soglia_PCS As Double
         Dim supero_soglia_PPS As Double
-        Dim l_accordato_periodo As Double
+        Dim l_numeri As Double
 
         rettifica_spese = 0
         rettifica_CMS = 0
@@ -488,15 +487,15 @@ Partial Public Class gestore_usura_datagrid
 
                 'calcola il periodo
                 If IsRowLire(row) Then
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
+                    l_numeri = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
                 Else
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
+                    l_numeri = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
                 End If
 
-                l_ggtrimestre = BASE_CALCOLO_INTERESSI
-                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = BASE_CALCOLO_INTERESSI_BISESTILE
+                l_giorni_anno = BASE_CALCOLO_INTERESSI
+                If Date.IsLeapYear(l_data.Year) = True Then l_giorni_anno = BASE_CALCOLO_INTERESSI_BISESTILE
 
-                If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
+                If Abs(l_numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
                 'N.B. Il rapporto deve essere sempre minore uguale di uno.
                 'Se così non fosse per eventuali errori umani l'algoritmo
@@ -504,7 +503,7 @@ Partial Public Class gestore_usura_datagrid
 
                 '[interessi+SDF]
                 'determina gli interessi senza le commissioni + oneri
-                competenze_PMS = CLng(.Cells(Me.m_Iinteressi).Value) * (l_ggtrimestre / l_accordato_periodo) 'interessi+spese+altre+SDF
+                competenze_PMS = CLng(.Cells(Me.m_Iinteressi).Value) * (l_giorni_anno / l_numeri) 'interessi+spese+altre+SDF
 
                 ' With no days at the peak, fees, other fees and the overdraft charge held in the
                 ' CMS column are all cancelled. The interest stage still follows.
@@ -564,7 +563,7 @@ Partial Public Class gestore_usura_datagrid
 
                 'Periodo ordinario - gestione del rilevamento dell'eccesso
                 ' PDS = accordato * (pmi -I/(m/360))
-                competenze_PPS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_accordato_periodo / l_ggtrimestre)
+                competenze_PPS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_numeri / l_giorni_anno)
 
                 'rettifica interessi
                 rettifica_interessi = CLng(.Cells(Me.m_Iinteressi).Value) - competenze_PPS   'importo della rettifica usura di interessi
@@ -592,11 +591,11 @@ Partial Public Class gestore_usura_datagrid
     'calcola il rientro della soglia di un singolo trimestre
     Private Sub Calcolo_rientro_soglia_Circ_2005(ByVal row As Integer, ByRef rettifica_spese As Long, ByRef rettifica_CMS As Long, ByRef rettifica_interessi As Long)
         Dim competenze_PMS As Double, competenze_PCS As Double, c_competenze2 As Double
-        Dim l_data As Date, l_ggtrimestre As Integer
+        Dim l_data As Date, l_giorni_anno As Integer
         Dim l_deltagiorni As Integer
         Dim supero_soglia_PMS As Double
         Dim supero_soglia_PCS As Double
-        Dim l_accordato_periodo As Double
+        Dim l_numeri As Double
 
         rettifica_spese = 0
         rettifica_CMS = 0
@@ -608,15 +607,15 @@ Partial Public Class gestore_usura_datagrid
 
                 'calcola il periodo
                 If IsRowLire(row) Then
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
+                    l_numeri = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
                 Else
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
+                    l_numeri = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
                 End If
 
-                l_ggtrimestre = BASE_CALCOLO_INTERESSI
-                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = BASE_CALCOLO_INTERESSI_BISESTILE
+                l_giorni_anno = BASE_CALCOLO_INTERESSI
+                If Date.IsLeapYear(l_data.Year) = True Then l_giorni_anno = BASE_CALCOLO_INTERESSI_BISESTILE
 
-                If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
+                If Abs(l_numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
                 'N.B. Il rapporto deve essere sempre minore uguale di uno.
                 'Se così non fosse per eventuali errori umani l'algoritmo
@@ -644,7 +643,7 @@ Partial Public Class gestore_usura_datagrid
                 End If
 
                 'Periodo ordinario - gestione del rilevamento dell'eccesso
-                competenze_PCS = CLng(.Cells(Me.m_Iinteressi).Value) * (l_ggtrimestre / l_accordato_periodo)
+                competenze_PCS = CLng(.Cells(Me.m_Iinteressi).Value) * (l_giorni_anno / l_numeri)
                 If Abs(CLng(.Cells(Me.m_Iaccscoperto).Value)) < EPSILON_TOLERANCE_ZERO Then
                     'spese con utilizzo del fido = 0
                     supero_soglia_PCS = 0
@@ -673,7 +672,7 @@ Partial Public Class gestore_usura_datagrid
                 End If
 
                 'PPS = accordato * (pmi - I/(m/360))
-                c_competenze2 = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_accordato_periodo / l_ggtrimestre)
+                c_competenze2 = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_numeri / l_giorni_anno)
 
                 'rettifica interessi
                 rettifica_interessi = CLng(.Cells(Me.m_Iinteressi).Value) - c_competenze2   'importo della rettifica usura di interessi
@@ -701,12 +700,12 @@ Partial Public Class gestore_usura_datagrid
     'calcola il rientro della soglia di un singolo trimestre
     Private Sub Calcolo_rientro_soglia_TAEG(ByVal row As Integer, ByRef rettifica_spese As Long, ByRef rettifica_CMS As Long, ByRef rettifica_interessi As Long)
         Dim competenze_PMS As Double, competenze_PCS As Double, competenze_PPS As Double
-        Dim l_data As Date, l_ggtrimestre As Integer
+        Dim l_data As Date, l_giorni_anno As Integer
         Dim l_deltagiorni As Integer
         Dim supero_soglia_PMS As Double
         Dim supero_soglia_PCS As Double
         Dim supero_soglia_PPS As Double
-        Dim l_accordato_periodo As Double
+        Dim l_numeri As Double
 
         rettifica_spese = 0
         rettifica_CMS = 0
@@ -718,22 +717,22 @@ Partial Public Class gestore_usura_datagrid
 
                 'calcola il periodo
                 If IsRowLire(row) Then
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
+                    l_numeri = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_LIRE '<-- converte in Euro
                 Else
-                    l_accordato_periodo = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
+                    l_numeri = CLng(.Cells(Me.m_Inumeri).Value) * SCALA_NUMERI_EURO
                 End If
 
-                l_ggtrimestre = BASE_CALCOLO_INTERESSI
-                If Date.IsLeapYear(l_data.Year) = True Then l_ggtrimestre = BASE_CALCOLO_INTERESSI_BISESTILE
+                l_giorni_anno = BASE_CALCOLO_INTERESSI
+                If Date.IsLeapYear(l_data.Year) = True Then l_giorni_anno = BASE_CALCOLO_INTERESSI_BISESTILE
 
-                If Abs(l_accordato_periodo) < EPSILON_TOLERANCE_ZERO Then Exit Sub
+                If Abs(l_numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
                 'N.B. Il rapporto deve essere sempre minore uguale di uno.
                 'Se così non fosse per eventuali errori umani l'algoritmo
                 'deve impedire rettifiche maggiori del 100%
 
                 'PMS = accordato *(pmi-G/m) - CMS - int
-                competenze_PMS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_accordato_periodo / l_ggtrimestre)
+                competenze_PMS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_numeri / l_giorni_anno)
                 ' Example: allowed 1,200, interest 900 and CMS 200 leave 100. Fees of 160 are then
                 ' corrected by 60.
                 competenze_PMS = competenze_PMS - CLng(.Cells(Me.m_Iinteressi).Value) - CLng(.Cells(Me.m_ICMS).Value)
@@ -754,7 +753,7 @@ Partial Public Class gestore_usura_datagrid
                 End If
 
                 'PCS = accordato(pmi-G/m) - int
-                competenze_PCS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_accordato_periodo / l_ggtrimestre)
+                competenze_PCS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_numeri / l_giorni_anno)
                 ' Once the fees are cancelled, only interest is deducted from the allowed amount,
                 ' and CMS must fit in what is left.
                 supero_soglia_PCS = competenze_PCS - CLng(.Cells(Me.m_Iinteressi).Value)   'importo della rettifica usura di commissioni
@@ -775,7 +774,7 @@ Partial Public Class gestore_usura_datagrid
                 End If
 
                 'PDS = accordato *(pmi-G/m)
-                competenze_PPS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_accordato_periodo / l_ggtrimestre)
+                competenze_PPS = CDbl(.Cells(Me.m_Isogliausura).Value) * (l_numeri / l_giorni_anno)
 
                 'rettifica interessi
                 rettifica_interessi = CLng(.Cells(Me.m_Iinteressi).Value) - competenze_PPS   'importo della rettifica usura di interessi

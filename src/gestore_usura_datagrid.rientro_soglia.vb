@@ -37,7 +37,7 @@ Partial Public Class gestore_usura_datagrid
             Dim n As Integer
             Dim AnnoBisestile As Boolean
             Dim numeri As Double
-            Dim ggm As Integer
+            Dim num_trimestri_cumulati As Integer
             Dim dataele As Date
             Dim scoperto_medio_fido_p_xcum1 As Long
             Dim scoperto_medio_fido_p_xcum2 As Long
@@ -67,10 +67,10 @@ Partial Public Class gestore_usura_datagrid
             If Math.Abs(numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
             CMS_produzione_cum = CLng(rigale.Cells(m_ICMS).Value)
             spese_produzione_cum = CLng(rigale.Cells(m_Ispese).Value) + CLng(rigale.Cells(m_Ialtrespese).Value)
-            ggm = 1
+            num_trimestri_cumulati = 1
             ' A) calcolo  le componenti di spesa interessi, commissione di massimo scoperto, altre commissioni
             scoperto_medio_fido_p_xcum1 = CLng(rigale.Cells(m_Iaccscoperto).Value)
-            ' Looks back at most three quarters. ggm counts the quarters summed (1 to 4) and later
+            ' Looks back at most three quarters. num_trimestri_cumulati counts the quarters summed (1 to 4) and later
             ' scales the annual threshold to that many quarters.
             For j = 1 To 3
                 ' Rows below m_ROW_OFFSET are not data quarters, so the look-back stops there.
@@ -103,7 +103,7 @@ Partial Public Class gestore_usura_datagrid
                     End If
                     CMS_produzione_cum = CMS_produzione_cum + CMS_trimestre_prec
                     spese_produzione_cum = spese_produzione_cum + spese_trimestre_prec
-                    ggm = ggm + 1
+                    num_trimestri_cumulati = num_trimestri_cumulati + 1
                 Else
                     ' Lo scoperto medio non puo' fare dei balzi trimestrali che siano superiori a [100] milioni.
                     ' Ogni differenza maggiore di tale valore che dovesse risultare automaticamente implica che
@@ -166,9 +166,9 @@ Partial Public Class gestore_usura_datagrid
                 rettifica_CMS = CLng(CMS_produzione_cum)
             Else
                 ' calcolo lo storno a retroso nei trimestri precedenti della componente "spese"
-                sogliaspese = (ggm / 4) * CLng(rigale.Cells(m_Iaccscoperto).Value) * (CDbl(rigale.Cells(m_Isogliausura).Value) - s_scoperto_medio_fido_portafoglio_addendo1) - CMS_produzione_cum
-                ' Fee room is the threshold capacity for ggm quarters minus the cumulated CMS.
-                ' Example: ggm 2, accscoperto 100,000, threshold minus addendo1 = 0.04 gives 0.5 *
+                sogliaspese = (num_trimestri_cumulati / 4) * CLng(rigale.Cells(m_Iaccscoperto).Value) * (CDbl(rigale.Cells(m_Isogliausura).Value) - s_scoperto_medio_fido_portafoglio_addendo1) - CMS_produzione_cum
+                ' Fee room is the threshold capacity for num_trimestri_cumulati quarters minus the cumulated CMS.
+                ' Example: num_trimestri_cumulati 2, accscoperto 100,000, threshold minus addendo1 = 0.04 gives 0.5 *
                 ' 100,000 * 0.04 = 2,000. Minus CMS 500 that leaves 1,500, so fees of 2,000 need a
                 ' correction of 500.
                 rettifica_spese = CLng(spese_produzione_cum - sogliaspese)
@@ -179,10 +179,10 @@ Partial Public Class gestore_usura_datagrid
                     ' altrimenti
                     sogliaspese = 0
                     ' With fees fully reversed, sogliaspese is 0 here, so the entire capacity for
-                    ' ggm quarters becomes the room for CMS.
+                    ' num_trimestri_cumulati quarters becomes the room for CMS.
                     rettifica_spese = CLng(spese_produzione_cum)
                     ' calcolo lo storno della componete CMS che gmm deflaziona.
-                    sogliaCMS = (ggm / 4) * CLng(rigale.Cells(m_Iaccscoperto).Value) * (CDbl(rigale.Cells(m_Isogliausura).Value) - s_scoperto_medio_fido_portafoglio_addendo1) - sogliaspese
+                    sogliaCMS = (num_trimestri_cumulati / 4) * CLng(rigale.Cells(m_Iaccscoperto).Value) * (CDbl(rigale.Cells(m_Isogliausura).Value) - s_scoperto_medio_fido_portafoglio_addendo1) - sogliaspese
                     rettifica_CMS = CLng(CMS_produzione_cum - sogliaCMS)
                     If sogliaCMS >= 0 Then
                         If rettifica_CMS < 0 Then rettifica_CMS = 0
@@ -225,7 +225,7 @@ Partial Public Class gestore_usura_datagrid
 
 
     ''' <summary>
-    ''' Same correction order as the 2009 rule, but the capital is Kymax, the larger of accordato
+    ''' Same correction order as the 2009 rule, but the capital is capitale_riferimento, the larger of accordato
     ''' and max scoperto, and earlier quarters are not cumulated.
     ''' </summary>
     Private Sub Calcolo_rientro_soglia_BdI_2016(ByVal row As Integer, ByRef rettifica_spese As Long, ByRef rettifica_CMS As Long, ByRef rettifica_interessi As Long, ByRef rettifica_NONannualizzati As Long, Optional ByVal IsDoubleClicked As Boolean = False)
@@ -253,7 +253,7 @@ Partial Public Class gestore_usura_datagrid
             Dim sogliaCMS, sogliainteressi, sogliaspese As Double
             Dim n As Integer
             Dim dataele As Date
-            Dim Kymax As Long
+            Dim capitale_riferimento As Long
 #End Region
             '                                     PUNTO 1
             '                       CALCOLO DEL GRADO DI SFORAMENTO DELLA SOGLIA.
@@ -272,24 +272,24 @@ Partial Public Class gestore_usura_datagrid
             If AnnoBisestile Then n = BASE_CALCOLO_INTERESSI_BISESTILE
             If Math.Abs(numeri) < EPSILON_TOLERANCE_ZERO Then Exit Sub
 
-            Kymax = 0
+            capitale_riferimento = 0
             ' Zero and Int64.MaxValue in accordato are both treated as no accordato, and the
             ' capital falls back to max scoperto. Otherwise the larger absolute value is used.
-            ' Example: accordato 50,000 and max scoperto -80,000 give Kymax 80,000.
+            ' Example: accordato 50,000 and max scoperto -80,000 give capitale_riferimento 80,000.
             If CLng(rigale.Cells(m_Iaccordato).Value) = 0 Or CLng(rigale.Cells(m_Iaccordato).Value) = Int64.MaxValue Then
-                Kymax = Math.Abs(CLng(rigale.Cells(m_Imaxscoperto).Value))
+                capitale_riferimento = Math.Abs(CLng(rigale.Cells(m_Imaxscoperto).Value))
             ElseIf Math.Abs(CLng(rigale.Cells(m_Iaccordato).Value)) >= Math.Abs(CLng(rigale.Cells(m_Imaxscoperto).Value)) Then
-                Kymax = Math.Abs(CLng(rigale.Cells(m_Iaccordato).Value))
+                capitale_riferimento = Math.Abs(CLng(rigale.Cells(m_Iaccordato).Value))
             Else
-                Kymax = Math.Abs(CLng(rigale.Cells(m_Imaxscoperto).Value))
+                capitale_riferimento = Math.Abs(CLng(rigale.Cells(m_Imaxscoperto).Value))
             End If
 
             ' A.a) CALCOLO PER GLI INTERESSI DECURTATI DELLA PARTE DI INTERESSI DI CAPITALE NON PRODOTTO
             interessi_produzione_cum = CLng(rigale.Cells(m_Iinteressi).Value) * (n / numeri)
             COSTI_Prodotti_da_attribuire_a_DT = CLng(rigale.Cells(m_ICMS).Value) + CLng(rigale.Cells(m_Ispese).Value) + CLng(rigale.Cells(m_Ialtrespese).Value)
-            ' Turns the quarter's CMS and fees into an annual rate on a quarter of Kymax. Example:
-            ' costs 1,000 with Kymax 80,000 give 4 * 1,000 / 80,000 = 0.05.
-            COSTI_Prodotti_da_attribuire_a_DT = 4 * COSTI_Prodotti_da_attribuire_a_DT / Kymax
+            ' Turns the quarter's CMS and fees into an annual rate on a quarter of capitale_riferimento. Example:
+            ' costs 1,000 with capitale_riferimento 80,000 give 4 * 1,000 / 80,000 = 0.05.
+            COSTI_Prodotti_da_attribuire_a_DT = 4 * COSTI_Prodotti_da_attribuire_a_DT / capitale_riferimento
 
 
             '________________________________________________________________ CALCOLO DELLO STORNO PER GLI INTERESSI DI CAPITALE NON PRODOTTO
@@ -319,7 +319,7 @@ Partial Public Class gestore_usura_datagrid
 
 
             '________________________________________________________________CALCOLO DELLO STORNO PER GLI INTERESSI, IL COMPARTO SPESE E LA COMMISSIONE DI MASSIMO SCOPERTO
-            If Kymax < EPSILON_TOLERANCE_ZERO Then
+            If capitale_riferimento < EPSILON_TOLERANCE_ZERO Then
                 sogliaspese = 0
                 sogliaCMS = 0
                 ' With no capital, the current quarter's fees and CMS are reversed in full and the
@@ -328,8 +328,8 @@ Partial Public Class gestore_usura_datagrid
                 rettifica_CMS = CLng(rigale.Cells(m_ICMS).Value)
             Else
                 ' calcolo lo storno del compoarto spese
-                ' 0.25 * Kymax * (soglia_usura - Oi - Oa - Oc) = Isp + Il + Ap + Op
-                sogliaspese = 0.25 * Kymax * (CDbl(rigale.Cells(m_Isogliausura).Value) - interessi_produzione_cum) - CLng(rigale.Cells(m_ICMS).Value)
+                ' 0.25 * capitale_riferimento * (soglia_usura - Oi - Oa - Oc) = Isp + Il + Ap + Op
+                sogliaspese = 0.25 * capitale_riferimento * (CDbl(rigale.Cells(m_Isogliausura).Value) - interessi_produzione_cum) - CLng(rigale.Cells(m_ICMS).Value)
                 rettifica_spese = CLng(CLng(rigale.Cells(m_Ispese).Value) + CLng(rigale.Cells(m_Ialtrespese).Value) - sogliaspese)
                 If sogliaspese >= 0 Then
                     If rettifica_spese < 0 Then rettifica_spese = 0
@@ -339,8 +339,8 @@ Partial Public Class gestore_usura_datagrid
                     sogliaspese = 0
                     rettifica_spese = CLng(rigale.Cells(m_Ispese).Value) + CLng(rigale.Cells(m_Ialtrespese).Value)
                     ' calcolo lo storno del'altro costo in questo caso la Commissione di massimo scoperto posto = 0 lo sforamento delle spese.
-                    ' 0.25 * Kymax * (soglia_usura - Oi) = Isp + Il + Ap + Op + Oc
-                    sogliaCMS = 0.25 * Kymax * (CDbl(rigale.Cells(m_Isogliausura).Value) - interessi_produzione_cum) - sogliaspese
+                    ' 0.25 * capitale_riferimento * (soglia_usura - Oi) = Isp + Il + Ap + Op + Oc
+                    sogliaCMS = 0.25 * capitale_riferimento * (CDbl(rigale.Cells(m_Isogliausura).Value) - interessi_produzione_cum) - sogliaspese
                     rettifica_CMS = CLng(CLng(rigale.Cells(m_ICMS).Value) - sogliaCMS)
                     If sogliaCMS >= 0 Then
                         If rettifica_CMS < 0 Then rettifica_CMS = 0

@@ -202,8 +202,8 @@ Partial Public Class ricalcolatore
             Dim row_index_ric_trimestre As Integer = row_index_inizio_trimestre
 
             Dim totale_rettifiche_interessi_debitori As Int64 = 0
-            Dim totale_rettifiche_usura_chimica As Int64 = 0
-            Dim totale_rettifiche_usura_chimica_dare As Int64 = 0
+            Dim totale_rettifiche_CMS_avere As Int64 = 0
+            Dim totale_rettifiche_CMS_dare As Int64 = 0
             Dim totale_rettifiche_interessi_creditori As Int64 = 0
 
             ' A quarter that is missing or not consistent shows no bank rows and adds nothing to
@@ -253,8 +253,8 @@ Partial Public Class ricalcolatore
                                 totale_rettifiche_interessi_debitori += globale_avere
                                 totale_rettifiche_interessi_creditori += globale_dare
                             ElseIf riga.descrizione = tipo_operazione.rettifica_CMS_banca Then
-                                totale_rettifiche_usura_chimica += globale_avere
-                                totale_rettifiche_usura_chimica_dare += globale_dare
+                                totale_rettifiche_CMS_avere += globale_avere
+                                totale_rettifiche_CMS_dare += globale_dare
                             End If
 
                         End If
@@ -434,8 +434,8 @@ Partial Public Class ricalcolatore
                     ' avere 0, with a bank interest rettifica of avere 30. Avere becomes -30, and
                     ' the swap below turns the row into dare 80, avere 0. The rettifica row then
                     ' adds avere 30, which nets 50 as before.
-                    riga.dare = riga.dare - (totale_rettifiche_interessi_creditori + totale_rettifiche_usura_chimica_dare)
-                    riga.avere = riga.avere - (totale_rettifiche_interessi_debitori + totale_rettifiche_usura_chimica)
+                    riga.dare = riga.dare - (totale_rettifiche_interessi_creditori + totale_rettifiche_CMS_dare)
+                    riga.avere = riga.avere - (totale_rettifiche_interessi_debitori + totale_rettifiche_CMS_avere)
 
                     ' A negative side moves to the other side with its sign flipped, which keeps
                     ' dare minus avere the same. When both sides are negative they trade places:
@@ -510,8 +510,8 @@ Partial Public Class ricalcolatore
 
                     Dim riga_rettifica_cms As riga_movimenti = m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)(0).Clone
                     riga_rettifica_cms.flag_ordine = m_capitalizzazioni_spese(anno_ric - ANNO_OFFSET, quarto_ric - 1)(0).flag_ordine + 2
-                    riga_rettifica_cms.dare = totale_rettifiche_usura_chimica_dare
-                    riga_rettifica_cms.avere = totale_rettifiche_usura_chimica
+                    riga_rettifica_cms.dare = totale_rettifiche_CMS_dare
+                    riga_rettifica_cms.avere = totale_rettifiche_CMS_avere
 
                     If riga_rettifica_cms.avere <> 0 Or riga_rettifica_cms.dare <> 0 Then
                         totale_dare_capitalizzazioni_titolo_ric_spese += riga_rettifica_cms.dare - riga_rettifica_cms.avere

@@ -400,27 +400,27 @@ Partial Public Class ricalcolatore
                 Scrivi_cella("LISTA PAGAMENTI", tipo_formato.testo, DataGridViewContentAlignment.MiddleLeft)
                 Scrivi_intestazione_rimessa()
 
-                Dim l_dico_trovati_pagamenti As Boolean = False
-                Dim l_riga_rimesse As rimessa_solutoria.dati_competenza_rimessa
+                Dim l_trovati_pagamenti As Boolean = False
+                Dim l_pagamento As rimessa_solutoria.dati_competenza_rimessa
                 Dim l_num_pagamenti As Integer = 0
                 Dim l_sum_pagamenti As Long = 0
                 Dim l_sum_assorbimenti As Long = 0
                 ' pagamenti set to Nothing is handled here as an empty list.
                 If Not IsNothing(l_riga_rimessa.pagamenti) Then
-                    For Each l_riga_rimesse In l_riga_rimessa.pagamenti
-                        l_dico_trovati_pagamenti = True
+                    For Each l_pagamento In l_riga_rimessa.pagamenti
+                        l_trovati_pagamenti = True
 
-                        l_saldo_disponibile_pagamento = l_riga_rimesse.importo
+                        l_saldo_disponibile_pagamento = l_pagamento.importo
                         ' Payment rows carry no absorbed amount, so column 10 stays blank for
                         ' them.
                         l_saldo_disponibile_assorbimento = 0
                         If (l_tipo_valuta = VALUTA_LIRE) Then
-                            l_riga_movimenti = l_riga_rimesse.movimento.Clone()
+                            l_riga_movimenti = l_pagamento.movimento.Clone()
                             riga_movimenti.Converti_Euro2Lira(l_riga_movimenti)
                             riga_movimenti.Converti_Euro2Lira(l_saldo_disponibile_pagamento)
                             riga_movimenti.Converti_Euro2Lira(l_saldo_disponibile_assorbimento)
                         Else
-                            l_riga_movimenti = l_riga_rimesse.movimento
+                            l_riga_movimenti = l_pagamento.movimento
                         End If
 
                         Aggiungi_riga()
@@ -449,7 +449,7 @@ Partial Public Class ricalcolatore
 
                 ' With no payments, the method writes a single "Nessun dato" row in column 9 and
                 ' returns, so the totals row and the discrepancy check are skipped.
-                If Not l_dico_trovati_pagamenti Then
+                If Not l_trovati_pagamenti Then
                     Aggiungi_riga()
                     m_DataGrid.Rows(m_row_index).DefaultCellStyle = l_stile
                     Scrivi_cella("", tipo_formato.testo)

@@ -243,7 +243,7 @@ Public Class RecalculationTests
         Assert.False(ric.ricalcolo(False))
         Assert.False(ric.IsCalcolato)
     End Sub
-#Region "Issue 13: the quarter's last balance, the bank's figures after a second recalculation"
+#Region "The quarter's last balance, the bank's figures after a second recalculation"
     <Fact>
     Public Sub Quarter_scalare_ends_with_the_capitalisation_of_the_quarters_last_day()
         ' the recalculated Q1 interest (5%: 6,027397) is booked on 31/3, where the bank's charge is annulled:
