@@ -186,38 +186,38 @@ Partial Public Class calcolatore_banca
         Dim vuota_banca As Boolean
         Dim vuota_calcolato As Boolean
         vuota_banca = True : vuota_calcolato = True
-        Dim data_banca As Boolean
-        Dim data_calcolato As Boolean
-        Dim Data_mancanti_banca As Long
-        Dim Data_mancanti_calcolato As Long
+        Dim riga_banca_presente As Boolean
+        Dim riga_calcolato_presente As Boolean
+        Dim ultimo_saldo_banca As Long
+        Dim ultimo_saldo_calcolato As Long
 
-        Data_mancanti_banca = 0
-        Data_mancanti_calcolato = 0
+        ultimo_saldo_banca = 0
+        ultimo_saldo_calcolato = 0
         Do
-            data_banca = False
-            data_calcolato = False
+            riga_banca_presente = False
+            riga_calcolato_presente = False
             ' This merges the two ledgers by value date. The earlier date goes first, and equal
-            ' dates share one grid row with both flags set. Data_mancanti_* keep the last balance
+            ' dates share one grid row with both flags set. ultimo_saldo_* keep the last balance
             ' shown on each side.
             If (ultima_riga_conto_scalare <= ultima_riga_conto_scalare_end) AndAlso (ultima_riga_scalare_complessivo <= ultima_riga_scalare_complessivo_end) Then
                 If (m_conto.lista_scalare(ultima_riga_conto_scalare).valuta <= m_scalare_complessivo(ultima_riga_scalare_complessivo).valuta) Then
-                    data_banca = True
-                    Data_mancanti_banca = m_conto.lista_scalare(ultima_riga_conto_scalare).saldi
+                    riga_banca_presente = True
+                    ultimo_saldo_banca = m_conto.lista_scalare(ultima_riga_conto_scalare).saldi
                 End If
                 If (m_conto.lista_scalare(ultima_riga_conto_scalare).valuta >= m_scalare_complessivo(ultima_riga_scalare_complessivo).valuta) Then
-                    data_calcolato = True
-                    Data_mancanti_calcolato = m_scalare_complessivo(ultima_riga_scalare_complessivo).saldi
+                    riga_calcolato_presente = True
+                    ultimo_saldo_calcolato = m_scalare_complessivo(ultima_riga_scalare_complessivo).saldi
                 End If
             ElseIf ultima_riga_conto_scalare <= ultima_riga_conto_scalare_end Then
-                data_banca = True
-                Data_mancanti_banca = m_conto.lista_scalare(ultima_riga_conto_scalare).saldi
+                riga_banca_presente = True
+                ultimo_saldo_banca = m_conto.lista_scalare(ultima_riga_conto_scalare).saldi
             ElseIf ultima_riga_scalare_complessivo <= ultima_riga_scalare_complessivo_end Then
-                data_calcolato = True
-                Data_mancanti_calcolato = m_scalare_complessivo(ultima_riga_scalare_complessivo).saldi
+                riga_calcolato_presente = True
+                ultimo_saldo_calcolato = m_scalare_complessivo(ultima_riga_scalare_complessivo).saldi
             End If
 
             ' The loop ends only when both sides are past their end index.
-            If (Not data_banca) And (Not data_calcolato) Then
+            If (Not riga_banca_presente) And (Not riga_calcolato_presente) Then
                 Exit Do
             Else
                 ' mentre ho meno righe del conto banca di quelle del calcolato, continuo ad inserire
@@ -226,7 +226,7 @@ Partial Public Class calcolatore_banca
                 Aggiungi_riga()
             End If
 
-            If data_banca Then
+            If riga_banca_presente Then
                 vuota_banca = False ' il conto banca è stato trovato...
                 ' carico il rigo corrente nella griglia
                 If l_tipo_valuta = VALUTA_EURO Then
@@ -255,7 +255,7 @@ Partial Public Class calcolatore_banca
                 ultima_riga_conto_scalare += 1
             ElseIf Not vuota_banca Then
                 ' accantonamneto mancante...
-                l_accantonamenti = Data_mancanti_banca
+                l_accantonamenti = ultimo_saldo_banca
                 If l_tipo_valuta = VALUTA_LIRE Then
                     riga_valori_competenza.Converti_Euro2Lira(l_accantonamenti)
                 End If
@@ -269,7 +269,7 @@ Partial Public Class calcolatore_banca
             ' or none.
             m_col_index = 7
 
-            If data_calcolato Then
+            If riga_calcolato_presente Then
                 vuota_calcolato = False ' il conto calcolato è stato trovato...
                 ' carico il rigo corrente nella griglia
                 If l_tipo_valuta = VALUTA_EURO Then
@@ -296,7 +296,7 @@ Partial Public Class calcolatore_banca
 
             ElseIf Not vuota_calcolato Then
                 ' accantonamneto mancante...
-                l_accantonamenti = Data_mancanti_calcolato
+                l_accantonamenti = ultimo_saldo_calcolato
                 If l_tipo_valuta = VALUTA_LIRE Then
                     riga_valori_competenza.Converti_Euro2Lira(l_accantonamenti)
                 End If
@@ -313,10 +313,10 @@ Partial Public Class calcolatore_banca
 
                 ' Calculated minus bank, so a positive value means the recalculated balance is
                 ' higher.
-                differenza_interessi = Data_mancanti_calcolato - Data_mancanti_banca
+                differenza_interessi = ultimo_saldo_calcolato - ultimo_saldo_banca
                 ' The denominator is converted the same way as the difference, so both parts of
                 ' the ratio are in the same unit.
-                denominatore = Data_mancanti_banca
+                denominatore = ultimo_saldo_banca
                 If l_tipo_valuta = VALUTA_LIRE Then
                     riga_valori_competenza.Converti_Euro2Lira(differenza_interessi)
                     riga_valori_competenza.Converti_Euro2Lira(denominatore)
@@ -340,12 +340,12 @@ Partial Public Class calcolatore_banca
 
         ' inserisco le scritture dei postergati
         '-------------------------------------------------------------------------
-        data_banca = ((ultima_riga_conto_scalare_end = m_conto.lista_scalare.Count - 1) And (m_conto.postergati_scalare <> 0))
-        data_calcolato = ((ultima_riga_scalare_complessivo_end = m_scalare_complessivo.Count - 1) And (m_postergati_complessivi <> 0))
+        riga_banca_presente = ((ultima_riga_conto_scalare_end = m_conto.lista_scalare.Count - 1) And (m_conto.postergati_scalare <> 0))
+        riga_calcolato_presente = ((ultima_riga_scalare_complessivo_end = m_scalare_complessivo.Count - 1) And (m_postergati_complessivi <> 0))
 
         Dim postergati_differenza As Double
         postergati_differenza = 0
-        If data_banca Or data_calcolato Then
+        If riga_banca_presente Or riga_calcolato_presente Then
             scalare_completato = True ' il conto banca è stato trovato...
 
             ' The first added row is left empty as a gap, and only the second one is doubled and
@@ -356,7 +356,7 @@ Partial Public Class calcolatore_banca
                 .Height = .Height * 2
             End With
             ' inserimento di T1 (se pertinnte)
-            If data_banca Then
+            If riga_banca_presente Then
                 Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 l_accantonamenti = m_conto.postergati_scalare
                 If l_tipo_valuta = VALUTA_LIRE Then
@@ -370,7 +370,7 @@ Partial Public Class calcolatore_banca
                 denominatore = l_accantonamenti
             End If
 
-            If data_calcolato Then
+            If riga_calcolato_presente Then
                 ' colonne di destra (1)
                 m_col_index = 7
                 Scrivi_cella("VALUTA POSTERGATA", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
@@ -384,7 +384,7 @@ Partial Public Class calcolatore_banca
             End If
             ' The difference and percentage are written only when both sides have a deferred
             ' amount. Otherwise postergati_differenza is not shown.
-            If data_banca And data_calcolato Then
+            If riga_banca_presente And riga_calcolato_presente Then
                 m_col_index = 14
                 ' scrittura del tasso
                 Scrivi_cella(postergati_differenza, tipo_formato.interessi, DataGridViewContentAlignment.MiddleRight) ' differenza

@@ -1824,14 +1824,14 @@ Partial Public Class dati_ricalcolo
 	End Function
 
 	'descrizione dei vari tipi di ordinamento data
-	Public Shared Function tipo_ordinamento_data2stringa(ByVal l_data_capitalizzazione As tipo_ordinamento_data) As String
+	Public Shared Function tipo_ordinamento_data2stringa(ByVal l_ordinamento_data As tipo_ordinamento_data) As String
 		' Every tipo_ordinamento_data member needs a branch, or the listing and the name
 		' lookup throw NotSupportedException.
-		If l_data_capitalizzazione = tipo_ordinamento_data.data_valuta Then
+		If l_ordinamento_data = tipo_ordinamento_data.data_valuta Then
 			Return "Data valuta"
-		ElseIf l_data_capitalizzazione = tipo_ordinamento_data.data_disponibilità Then
+		ElseIf l_ordinamento_data = tipo_ordinamento_data.data_disponibilità Then
 			Return "Data disponibilità"
-		ElseIf l_data_capitalizzazione = tipo_ordinamento_data.data_operazione Then
+		ElseIf l_ordinamento_data = tipo_ordinamento_data.data_operazione Then
 			Return "Data operazione"
 		Else
 			Throw New NotSupportedException("dati_ricalcolo.tipo_data_capitalizzazione2stringa(): Unknown capitalizzazione type.")

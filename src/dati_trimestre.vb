@@ -2261,8 +2261,8 @@ Partial Public Class dati_trimestre
   ''' direction given by the current m_tipo_valuta, which is updated only at the very end.
   ''' </summary>
   Public Function CambiaValuta() As Boolean
-    Dim ltemp As Long    'variabile temporanea di tipo long
-    Dim lLong As Long    'variabile temporanea di tipo long
+    Dim l_debitori As Long    'variabile temporanea di tipo long
+    Dim l_creditori As Long    'variabile temporanea di tipo long
     Dim lindex As Integer 'indice per scorrere le liste
 
     'se l'oggetto è stato distrutto solleva un'eccezione
@@ -2296,25 +2296,25 @@ Partial Public Class dati_trimestre
           ' are converted here one row at a time while keeping giorni. This is needed only when
           ' the rows have already been finalized.
           For lindex = 0 To m_lista_scalare.Count - 1
-            ltemp = m_lista_scalare(lindex).debitori
-            lLong = m_lista_scalare(lindex).creditori
-            Riga_scalare.Converti_Lira2Euro(ltemp)
-            Riga_scalare.Converti_Lira2Euro(lLong)
+            l_debitori = m_lista_scalare(lindex).debitori
+            l_creditori = m_lista_scalare(lindex).creditori
+            Riga_scalare.Converti_Lira2Euro(l_debitori)
+            Riga_scalare.Converti_Lira2Euro(l_creditori)
             m_lista_scalare(lindex).SetNonEditableData( _
                 m_lista_scalare(lindex).giorni, _
-                ltemp, _
-                lLong)
+                l_debitori, _
+                l_creditori)
           Next
 
           For lindex = 0 To m_residui_scalare.Count - 1
-            ltemp = m_residui_scalare(lindex).debitori
-            lLong = m_residui_scalare(lindex).creditori
-            Riga_scalare.Converti_Lira2Euro(ltemp)
-            Riga_scalare.Converti_Lira2Euro(lLong)
+            l_debitori = m_residui_scalare(lindex).debitori
+            l_creditori = m_residui_scalare(lindex).creditori
+            Riga_scalare.Converti_Lira2Euro(l_debitori)
+            Riga_scalare.Converti_Lira2Euro(l_creditori)
             m_residui_scalare(lindex).SetNonEditableData( _
                 m_residui_scalare(lindex).giorni, _
-                ltemp, _
-                lLong)
+                l_debitori, _
+                l_creditori)
           Next
         End If
 
@@ -2349,25 +2349,25 @@ Partial Public Class dati_trimestre
         'ricostruisce i campi che dipendono dai giorni (lasciati inalterati)
         If m_consistente Then
           For lindex = 0 To m_lista_scalare.Count - 1
-            ltemp = m_lista_scalare(lindex).debitori
-            lLong = m_lista_scalare(lindex).creditori
-            Riga_scalare.Converti_Euro2Lira(ltemp)
-            Riga_scalare.Converti_Euro2Lira(lLong)
+            l_debitori = m_lista_scalare(lindex).debitori
+            l_creditori = m_lista_scalare(lindex).creditori
+            Riga_scalare.Converti_Euro2Lira(l_debitori)
+            Riga_scalare.Converti_Euro2Lira(l_creditori)
             m_lista_scalare(lindex).SetNonEditableData( _
                      m_lista_scalare(lindex).giorni, _
-                     ltemp, _
-                     lLong)
+                     l_debitori, _
+                     l_creditori)
           Next
 
           For lindex = 0 To m_residui_scalare.Count - 1
-            ltemp = m_residui_scalare(lindex).debitori
-            lLong = m_residui_scalare(lindex).creditori
-            Riga_scalare.Converti_Euro2Lira(ltemp)
-            Riga_scalare.Converti_Euro2Lira(lLong)
+            l_debitori = m_residui_scalare(lindex).debitori
+            l_creditori = m_residui_scalare(lindex).creditori
+            Riga_scalare.Converti_Euro2Lira(l_debitori)
+            Riga_scalare.Converti_Euro2Lira(l_creditori)
             m_residui_scalare(lindex).SetNonEditableData( _
                      m_residui_scalare(lindex).giorni, _
-                     ltemp, _
-                     lLong)
+                     l_debitori, _
+                     l_creditori)
           Next
         End If
 

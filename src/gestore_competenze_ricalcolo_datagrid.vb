@@ -580,36 +580,36 @@ Public Class gestore_competenze_ricalcolo_datagrid
         Dim l_lista As MyBindingList(Of riga_condizioni_competenza)
         l_lista = CType(m_competenze_DataGrid.DataSource, MyBindingList(Of riga_condizioni_competenza))
 
-        Dim date_corrente_inizio As Int32 = 0
-        For date_corrente_inizio = 0 To l_lista.Count - 1
-            If data_corrente = CDate(m_competenze_DataGrid.Rows(date_corrente_inizio).Cells(m_Idecorrenza).Value) Then Exit For
+        Dim riga_inizio As Int32 = 0
+        For riga_inizio = 0 To l_lista.Count - 1
+            If data_corrente = CDate(m_competenze_DataGrid.Rows(riga_inizio).Cells(m_Idecorrenza).Value) Then Exit For
         Next
-        Dim date_corrente_fine As Int32
-        For date_corrente_fine = l_lista.Count - 1 To 0 Step -1
-            If data_corrente = CDate(m_competenze_DataGrid.Rows(date_corrente_fine).Cells(m_Idecorrenza).Value) Then Exit For
+        Dim riga_fine As Int32
+        For riga_fine = l_lista.Count - 1 To 0 Step -1
+            If data_corrente = CDate(m_competenze_DataGrid.Rows(riga_fine).Cells(m_Idecorrenza).Value) Then Exit For
         Next
 
-        Dim date_corrente_buffer As Int32 = date_corrente_fine
-        Dim tassi_successivi_buffer As Int32
+        Dim riga_inserimento As Int32 = riga_fine
+        Dim i_tasso As Int32
         Dim i_competenza As Int32
         Dim r_competenza As riga_condizioni_competenza
-        For tassi_successivi_buffer = 0 To tassi_successivi.Count - 1
-            For i_competenza = date_corrente_inizio To date_corrente_fine
+        For i_tasso = 0 To tassi_successivi.Count - 1
+            For i_competenza = riga_inizio To riga_fine
                 r_competenza = l_lista.Item(i_competenza).Clone
-                r_competenza.decorrenza = tassi_successivi(tassi_successivi_buffer).data
-                r_competenza.parametro = tassi_successivi(tassi_successivi_buffer).aliquota
-                date_corrente_buffer += 1
-                l_lista.Insert(date_corrente_buffer, r_competenza)
+                r_competenza.decorrenza = tassi_successivi(i_tasso).data
+                r_competenza.parametro = tassi_successivi(i_tasso).aliquota
+                riga_inserimento += 1
+                l_lista.Insert(riga_inserimento, r_competenza)
             Next
         Next
 
         ' The check columns are unbound, so the clones carry no check state and it is set on the
         ' grid rows here.
-        For i_competenza = date_corrente_fine + 1 To date_corrente_buffer
+        For i_competenza = riga_fine + 1 To riga_inserimento
             m_competenze_DataGrid.Rows(i_competenza).Cells(ColumnIndex).Value = 1
         Next
 
-        m_competenze_DataGrid.CurrentCell = m_competenze_DataGrid.Rows(date_corrente_buffer).Cells(ColumnIndex)
+        m_competenze_DataGrid.CurrentCell = m_competenze_DataGrid.Rows(riga_inserimento).Cells(ColumnIndex)
     End Sub
 
 

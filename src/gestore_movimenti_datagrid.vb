@@ -769,7 +769,7 @@ Public Class gestore_movimenti_datagrid
         Dim combo_index As Integer
         Dim data_value As DateTime
         Dim err_msg As String = ""
-        Dim error_press As Boolean = False
+        Dim errore_presente As Boolean = False
 
         ' m_fast_combo is raised by PreviewKeyDown after it has already checked a combo value and
         ' written it itself. Validation is skipped here so that value is not checked a second
@@ -794,7 +794,7 @@ Public Class gestore_movimenti_datagrid
                                                     NumberStyles.AllowThousands, _
                                                     STILE_CULTURA, l_value) OrElse l_value > riga_movimenti.MAX_VALUE_LIRA Then
                                 err_msg = "Valore in Lire non corretto"
-                                error_press = True
+                                errore_presente = True
                             End If
                             ' The value is stored even when the check failed; the cancel in
                             ' Finally keeps it from being committed.
@@ -808,7 +808,7 @@ Public Class gestore_movimenti_datagrid
                                                     NumberStyles.AllowThousands, _
                                                     STILE_CULTURA, d_value) OrElse d_value > riga_movimenti.MAX_VALUE_EURO Then
                                 err_msg = "Valore in Euro non corretto"
-                                error_press = True
+                                errore_presente = True
                             End If
                             ' Euro stays a Double here. CellParsing multiplies it by 1000000 and
                             ' rounds it to a Long.
@@ -817,9 +817,9 @@ Public Class gestore_movimenti_datagrid
                         'COMPLETA LA GESTIONE DEL DATO IN MODALITà EURO
                         'Il dato è sotto la soglia di errore
                         'Un valore negativo anche nullo non è consentito
-                        If error_press = False AndAlso CDbl(Me.m_validated_value) < 0 Then
+                        If errore_presente = False AndAlso CDbl(Me.m_validated_value) < 0 Then
                             err_msg = "Valore negativo non ammesso"
-                            error_press = True
+                            errore_presente = True
                         End If
 
                     Case Me.m_IrettBanca, Me.m_IrettRicalc      'COLONNE RETTIFICA
@@ -837,7 +837,7 @@ Public Class gestore_movimenti_datagrid
                                                     STILE_CULTURA, l_value) OrElse Math.Abs(l_value) > riga_movimenti.MAX_VALUE_LIRA Then
                                 'errore
                                 err_msg = "Valore in Lire non corretto"
-                                error_press = True
+                                errore_presente = True
                             End If
                             Me.m_validated_value = l_value
                             ' Exit Sub runs the Finally block first, so a rejected correction
@@ -853,7 +853,7 @@ Public Class gestore_movimenti_datagrid
                                                     STILE_CULTURA, d_value) OrElse Math.Abs(d_value) > riga_movimenti.MAX_VALUE_EURO Then
                                 'errore
                                 err_msg = "Valore in Euro non corretto"
-                                error_press = True
+                                errore_presente = True
                             End If
                             Me.m_validated_value = d_value
                             Exit Sub
@@ -870,15 +870,15 @@ Public Class gestore_movimenti_datagrid
                         If Not IsNothing(Me.m_trimestre) AndAlso Not CalcolaData(s_val, data_value, Me.m_trimestre.anno) _
                         OrElse IsNothing(Me.m_trimestre) AndAlso Not CalcolaData(s_val, data_value, -1) Then
                             err_msg = "Data non valida"
-                            error_press = True
+                            errore_presente = True
                         End If
-                        If Not error_press And data_value < Me.m_data_inizio_solare Then
+                        If Not errore_presente And data_value < Me.m_data_inizio_solare Then
                             err_msg = "Data operazione antecedente all'inizio del trimestre"
-                            error_press = True
+                            errore_presente = True
                         End If
-                        If Not error_press And data_value > Me.m_data_fine_solare Then
+                        If Not errore_presente And data_value > Me.m_data_fine_solare Then
                             err_msg = "Data operazione successiva alla fine del trimestre"
-                            error_press = True
+                            errore_presente = True
                         End If
                         Me.m_validated_value = data_value
                         Exit Sub
@@ -891,7 +891,7 @@ Public Class gestore_movimenti_datagrid
                         ' range.
                         If Not CalcolaData(s_val, data_value, -1) Then
                             err_msg = "Data non valida"
-                            error_press = True
+                            errore_presente = True
                         End If
                         Me.m_validated_value = data_value
                         Exit Sub
@@ -905,7 +905,7 @@ Public Class gestore_movimenti_datagrid
                             If combo_index > 0 Then
                                 s_val = Microsoft.VisualBasic.Right$(s_val, Microsoft.VisualBasic.Len(s_val) - combo_index - 2)
                             End If
-                            error_press = verifica_combo_descrizione(s_val, _
+                            errore_presente = verifica_combo_descrizione(s_val, _
                                                                      e.RowIndex, e.ColumnIndex, _
                                                                      Me.m_validated_value, err_msg)
                         Else
@@ -922,7 +922,7 @@ Public Class gestore_movimenti_datagrid
                                 'Equivale all'evento ESC
                                 e.Cancel = True
                             Else
-                                error_press = verifica_combo_descrizione(s_val, _
+                                errore_presente = verifica_combo_descrizione(s_val, _
                                                                 e.RowIndex, e.ColumnIndex, _
                                                                 Me.m_validated_value, err_msg)
                             End If
@@ -933,7 +933,7 @@ Public Class gestore_movimenti_datagrid
                         If combo_index > 0 Then
                             s_val = Microsoft.VisualBasic.Right$(s_val, Microsoft.VisualBasic.Len(s_val) - combo_index - 2)
                         End If
-                        error_press = verifica_combo_rimessa(s_val, _
+                        errore_presente = verifica_combo_rimessa(s_val, _
                                                              e.RowIndex, e.ColumnIndex, _
                                                              Me.m_validated_value, err_msg)
                         Exit Sub
@@ -942,13 +942,13 @@ Public Class gestore_movimenti_datagrid
                         Exit Sub
                 End Select
             Catch Exc As Exception
-                error_press = True
+                errore_presente = True
                 err_msg = "Errore di runtime nella conversione numerica del valore inserito."
             Finally
                 ' Every Exit Sub inside the Try still passes through this Finally block. So each
-                ' case that set error_press gets the message, the error icon and the cancel, even
+                ' case that set errore_presente gets the message, the error icon and the cancel, even
                 ' when it left early.
-                If error_press Then
+                If errore_presente Then
                     MsgBox(err_msg, MsgBoxStyle.Critical, MSG0x0000)
                     Me.m_movimenti_DataGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Valore non corretto"
                     e.Cancel = True
@@ -1036,22 +1036,22 @@ Public Class gestore_movimenti_datagrid
                         ' In any other order the grid is sorted by position, the list is
                         ' renumbered 1..n in that order, and the user's column and direction are
                         ' put back. A grid with no sort column stays sorted by position.
-                        Dim ComparedColonna As DataGridViewColumn = Me.m_movimenti_DataGrid.SortedColumn
-                        Dim ComparedDirection As System.ComponentModel.ListSortDirection
+                        Dim colonna_ordinata As DataGridViewColumn = Me.m_movimenti_DataGrid.SortedColumn
+                        Dim direzione_ordinata As System.ComponentModel.ListSortDirection
                         If Me.m_movimenti_DataGrid.SortOrder = SortOrder.Descending Then
-                            ComparedDirection = System.ComponentModel.ListSortDirection.Descending
+                            direzione_ordinata = System.ComponentModel.ListSortDirection.Descending
                         Else
-                            ComparedDirection = System.ComponentModel.ListSortDirection.Ascending
+                            direzione_ordinata = System.ComponentModel.ListSortDirection.Ascending
                         End If
                         Me.m_movimenti_DataGrid.Sort(Me.m_movimenti_DataGrid.Columns(Me.m_Iposizione), System.ComponentModel.ListSortDirection.Ascending)
                         Dim p_val As Integer = 0
-                        Dim mutx_row As riga_movimenti
-                        For Each mutx_row In conto_movimenti
+                        Dim riga_movimento As riga_movimenti
+                        For Each riga_movimento In conto_movimenti
                             p_val += 1
-                            mutx_row.posizione = p_val
+                            riga_movimento.posizione = p_val
                         Next
-                        If Not IsNothing(ComparedColonna) Then
-                            Me.m_movimenti_DataGrid.Sort(ComparedColonna, ComparedDirection)
+                        If Not IsNothing(colonna_ordinata) Then
+                            Me.m_movimenti_DataGrid.Sort(colonna_ordinata, direzione_ordinata)
                         End If
                     End If
                 End If
@@ -1441,10 +1441,10 @@ Public Class gestore_movimenti_datagrid
         Dim err_msg As String = ""
         Static myb_row As Boolean = False
         Static myb_flag_down As Boolean = False
-        Static myb_DACANCELLARE As Char
+        Static myb_tasto_sospeso As Char
 
         ' This is the second phase of the last-row sequence started further down. The first typed
-        ' key was stored in myb_DACANCELLARE and Down was sent to open the list. When that Down
+        ' key was stored in myb_tasto_sospeso and Down was sent to open the list. When that Down
         ' arrives, the stored key is sent back to the control, and the next key event only clears
         ' myb_flag_down.
         If TypeOf (sender) Is DataGridViewComboBoxEditingControl And myb_row Then
@@ -1460,7 +1460,7 @@ Public Class gestore_movimenti_datagrid
                         Exit Sub        'Comando subito superato chiara evidente
                     ElseIf e.KeyCode = Keys.Down Then
                         myb_flag_down = True
-                        SendKeys.Send(myb_DACANCELLARE) 'Il keydown successivo funzionerà
+                        SendKeys.Send(myb_tasto_sospeso) 'Il keydown successivo funzionerà
                         Exit Sub
                     Else
                         myb_row = False
@@ -1558,7 +1558,7 @@ Public Class gestore_movimenti_datagrid
                             myb_row = True
                             ' ChrW(e.KeyCode) gives the right character only for keys whose code
                             ' equals it, such as digits and capital letters.
-                            myb_DACANCELLARE = ChrW(e.KeyCode)
+                            myb_tasto_sospeso = ChrW(e.KeyCode)
                             SendKeys.Send("{DOWN}")
                         End If
                     End If
@@ -1768,7 +1768,7 @@ RETURN_ERROR:
         Dim create_error As Boolean = False
         Dim conto_movimenti As MyBindingList(Of riga_movimenti)
         Dim appo_movimento As riga_movimenti
-        Dim striscia_posizione As Integer = 0
+        Dim posizione_progressiva As Integer = 0
         Dim flag_output_file As Boolean
         Dim out_file_log As String
         Dim cartella_log As String
@@ -1824,7 +1824,7 @@ RETURN_ERROR:
                 conto_movimenti.Clear()
                 Me.m_modified_controls = True
             End If
-            striscia_posizione = 0
+            posizione_progressiva = 0
             ' The first line is the header and is not parsed.
             riga = carica_testo.ReadLine
             num_riga += 1
@@ -2154,10 +2154,10 @@ NEXT_FIELD:
                     .SetAllData(riga_data, riga_data_valuta, riga_Dare, riga_Avere, _
                                   riga_operazione, riga_rimessa, riga_rettifica_banca, riga_rettifica_ricalcolo, _
                                   New Date(0), riga_nota, riga_messaggio)
-                    striscia_posizione = striscia_posizione + 1
+                    posizione_progressiva = posizione_progressiva + 1
                     ' Positions count accepted lines only, so they stay consecutive from 1 even
                     ' when some lines are rejected.
-                    .posizione = striscia_posizione
+                    .posizione = posizione_progressiva
                     conto_movimenti.Add(appo_movimento)
                     Me.m_modified_controls = True
                 End With

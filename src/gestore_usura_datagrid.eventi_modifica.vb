@@ -554,11 +554,11 @@ Partial Public Class gestore_usura_datagrid
         'carica elementi item manuali
         Dim elenco As Array = System.Enum.GetValues(GetType(tipo_conto_usura))
 
-        For l_ricorsione = tipo_conto_usura.manuale To elenco.GetUpperBound(0)
+        For valore_tipo = tipo_conto_usura.manuale To elenco.GetUpperBound(0)
 
             'se index non è specificato carica tutti gli item
-            If index < 0 OrElse index = l_ricorsione Then
-                l_controllo_tipo_conto.Items.Add(tipo_conto2stringa(l_ricorsione))
+            If index < 0 OrElse index = valore_tipo Then
+                l_controllo_tipo_conto.Items.Add(tipo_conto2stringa(valore_tipo))
             End If
         Next
 
@@ -581,14 +581,14 @@ Partial Public Class gestore_usura_datagrid
     ''' </summary>
     Public Shared Function tipo_conto_associa_indice(ByRef l_controllo_item As Object) As tipo_conto_usura
         Dim elenco As Array
-        Dim ricorsione As Integer = 0
+        Dim indice As Integer = 0
 
         elenco = System.Enum.GetValues(GetType(tipo_conto_usura))
-        For Each l_ricorsione In elenco
-            If String.Compare(tipo_conto2stringa(l_ricorsione), l_controllo_item, True) = 0 Then
-                Return CType(ricorsione, tipo_conto_usura)
+        For Each valore_tipo In elenco
+            If String.Compare(tipo_conto2stringa(valore_tipo), l_controllo_item, True) = 0 Then
+                Return CType(indice, tipo_conto_usura)
             End If
-            ricorsione += 1
+            indice += 1
         Next
 
         Return tipo_conto_usura.ordinario
@@ -683,11 +683,11 @@ Partial Public Class gestore_usura_datagrid
         'carica elementi item manuali
         Dim elenco As Array = System.Enum.GetValues(GetType(tipo_caricamento_numeri_usura))
 
-        For l_ricorsione = tipo_caricamento_numeri_usura.banca_modificato To elenco.GetUpperBound(0)
+        For valore_tipo = tipo_caricamento_numeri_usura.banca_modificato To elenco.GetUpperBound(0)
 
             'se index non è specificato carica tutti gli item
-            If index < 0 OrElse index = l_ricorsione Then
-                l_controllo_tipo_caricamento_numeri.Items.Add(tipo_caricamento_numeri_usura2stringa(l_ricorsione))
+            If index < 0 OrElse index = valore_tipo Then
+                l_controllo_tipo_caricamento_numeri.Items.Add(tipo_caricamento_numeri_usura2stringa(valore_tipo))
             End If
         Next
     End Sub

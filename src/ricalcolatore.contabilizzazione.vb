@@ -207,8 +207,8 @@ Partial Public Class ricalcolatore
             Dim saldo_scalare_per_precedente As Long
             Dim Scalare_periodo As List(Of riga_scalare) = Nothing
             Dim valuta_per_iniziale As Date
-            Dim l_data_capital_temp As Byte
-            Dim index_periodo_cont_iniziale_temp As Integer
+            Dim l_quarto_fine_temp As Byte
+            Dim l_anno_fine_temp As Integer
 
             ' Periods run in ascending order because each pass stores saldo_scalare_finale, and
             ' the next pass reads it as its opening balance. The first period of the list opens at
@@ -223,22 +223,20 @@ Partial Public Class ricalcolatore
                 With lista_periodi_corrente(periodo_temp)
                     ' For the period being recalculated the end is the quarter of trimestre;
                     ' earlier periods end at their own anno_finale and quarto_finale.
-                    ' index_periodo_cont_iniziale_temp holds a year and l_data_capital_temp a
-                    ' quarter.
                     If periodo_temp = index_periodo Then
-                        index_periodo_cont_iniziale_temp = anno_iniziale_contabile
-                        l_data_capital_temp = quarto_finale_contabile
+                        l_anno_fine_temp = anno_iniziale_contabile
+                        l_quarto_fine_temp = quarto_finale_contabile
                     Else
-                        index_periodo_cont_iniziale_temp = .anno_finale
-                        l_data_capital_temp = .quarto_finale
+                        l_anno_fine_temp = .anno_finale
+                        l_quarto_fine_temp = .quarto_finale
                     End If
                     ' valuta_per_iniziale becomes the end date of the scalar: the solar end of
                     ' that quarter, or ultima_data_possibile when the quarter runs past it. In the
                     ' latter case the movement cutoff is that same date instead of the accounting
                     ' end.
-                    valuta_per_iniziale = dati_trimestre.data_fine_solare(index_periodo_cont_iniziale_temp, l_data_capital_temp)
+                    valuta_per_iniziale = dati_trimestre.data_fine_solare(l_anno_fine_temp, l_quarto_fine_temp)
                     If valuta_per_iniziale <= ultima_data_possibile Then
-                        comparatore.data_confronto = dati_trimestre.data_fine_contabile(index_periodo_cont_iniziale_temp, l_data_capital_temp)
+                        comparatore.data_confronto = dati_trimestre.data_fine_contabile(l_anno_fine_temp, l_quarto_fine_temp)
                     Else
                         comparatore.data_confronto = ultima_data_possibile
                         valuta_per_iniziale = DateAdd(DateInterval.Day, 0, ultima_data_possibile)
@@ -298,7 +296,7 @@ Partial Public Class ricalcolatore
                     ' instead of adding a duplicate through Aggiungi_competenze_ricalcolo.
                     For Each competenza_temp As dati_competenze In trimestre.lista_competenze_ricalcolo
                         If competenza_temp.anno_iniziale = .anno_iniziale And competenza_temp.quarto_iniziale = .quarto_iniziale _
-                               And competenza_temp.anno_finale = index_periodo_cont_iniziale_temp And competenza_temp.quarto_finale = l_data_capital_temp _
+                               And competenza_temp.anno_finale = l_anno_fine_temp And competenza_temp.quarto_finale = l_quarto_fine_temp _
                                And competenza_temp.anno_capital = l_anno_capital And competenza_temp.quarto_capital = l_quarto_capital Then
                             dati_competenze_ricalcolo = competenza_temp
                             competenze_ricalcolo_preesistente = True
@@ -328,8 +326,8 @@ Partial Public Class ricalcolatore
                         ' matches on.
                         dati_competenze_ricalcolo.anno_iniziale = .anno_iniziale
                         dati_competenze_ricalcolo.quarto_iniziale = .quarto_iniziale
-                        dati_competenze_ricalcolo.anno_finale = index_periodo_cont_iniziale_temp
-                        dati_competenze_ricalcolo.quarto_finale = l_data_capital_temp
+                        dati_competenze_ricalcolo.anno_finale = l_anno_fine_temp
+                        dati_competenze_ricalcolo.quarto_finale = l_quarto_fine_temp
                         dati_competenze_ricalcolo.anno_capital = l_anno_capital
                         dati_competenze_ricalcolo.quarto_capital = l_quarto_capital
                     End If
@@ -351,7 +349,7 @@ Partial Public Class ricalcolatore
                             ' data is not recorded. l_valore_MS is the MS of this period alone,
                             ' since the scalar builder resets it on every call.
                             For index_tri_temp As Integer = index_trimestre - 1 To 0 Step -1
-                                If lista_trimestri(index_tri_temp).anno = index_periodo_cont_iniziale_temp And lista_trimestri(index_tri_temp).quarto = l_data_capital_temp Then
+                                If lista_trimestri(index_tri_temp).anno = l_anno_fine_temp And lista_trimestri(index_tri_temp).quarto = l_quarto_fine_temp Then
                                     lista_trimestri(index_tri_temp).Imposta_dati_usura_ricalcolo_Debitori(dati_competenze_ricalcolo, l_valore_MS, VALUTA_EURO)
                                     Exit For
                                 End If
@@ -372,7 +370,7 @@ Partial Public Class ricalcolatore
                             trimestre.Imposta_dati_usura_ricalcolo_CMS(dati_competenze_ricalcolo, VALUTA_EURO)
                         Else
                             For index_tri_temp As Integer = index_trimestre - 1 To 0 Step -1
-                                If lista_trimestri(index_tri_temp).anno = index_periodo_cont_iniziale_temp And lista_trimestri(index_tri_temp).quarto = l_data_capital_temp Then
+                                If lista_trimestri(index_tri_temp).anno = l_anno_fine_temp And lista_trimestri(index_tri_temp).quarto = l_quarto_fine_temp Then
                                     lista_trimestri(index_tri_temp).Imposta_dati_usura_ricalcolo_CMS(dati_competenze_ricalcolo, VALUTA_EURO)
                                     Exit For
                                 End If

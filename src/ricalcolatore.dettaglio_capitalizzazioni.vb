@@ -214,9 +214,9 @@ Partial Public Class ricalcolatore
                 ' The position in the bank's list decides the category: 0 credit interest, 1 debit
                 ' interest, 2 CMS, 3 and above spese. Rows with both amounts zero are skipped but
                 ' still take up their position.
-                For anno_ric_index = 0 To lista_competenze_cartacee.Count - 1
+                For posizione_competenza = 0 To lista_competenze_cartacee.Count - 1
 
-                    riga = lista_competenze_cartacee(anno_ric_index)
+                    riga = lista_competenze_cartacee(posizione_competenza)
 
                     If riga.avere <> 0 Or riga.dare <> 0 Then
                         esistenza_movimenti_trimestre = True
@@ -234,11 +234,11 @@ Partial Public Class ricalcolatore
                             riga_movimenti.Converti_Euro2Lira(globale_dare)
                         End If
 
-                        If anno_ric_index = 1 Then
+                        If posizione_competenza = tipo_competenza.tasso_debito Then
                             totale_dare_capitalizzazioni_ric_debitori += globale_dare - globale_avere
-                        ElseIf anno_ric_index = 2 Then
+                        ElseIf posizione_competenza = tipo_competenza.CMS Then
                             totale_dare_capitalizzazioni_ric_CMS += globale_dare - globale_avere
-                        ElseIf anno_ric_index = 0 Then
+                        ElseIf posizione_competenza = tipo_competenza.tasso_credito Then
                             ' Credit interest is summed as avere minus dare and the other
                             ' categories as dare minus avere. This matches the recalculated side
                             ' and the sign rule of the table per category at the end.

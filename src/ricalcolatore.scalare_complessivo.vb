@@ -12,12 +12,12 @@ Partial Public Class ricalcolatore
     ''' </summary>
     Public Sub Aggiorna_Griglia_Scalare_Complessivo(ByVal l_DataGrid As DataGridView, ByVal l_tipo_valuta As Byte, Optional ByVal ANNO As Integer = 1900, Optional ByVal QUARTO As Byte = 1, Optional ByVal ANNO_END As Integer = 2100, Optional ByVal QUARTO_END As Byte = 4)
         Dim NUM_COLONNE As Integer
-        Dim data_altra_banca As Integer
-        Dim data_altro_credito As Integer
-        Dim sostituiti As Integer
-        Dim sostituiti_creditori As Integer
-        Dim debitori_altra_banca As Long
-        Dim debitori_altro_credito As Long
+        Dim indice_banca As Integer
+        Dim indice_credito As Integer
+        Dim ultimo_indice_banca As Integer
+        Dim ultimo_indice_credito As Integer
+        Dim ultimo_saldo_banca As Long
+        Dim ultimo_saldo_credito As Long
         Dim debitori As Long
         Dim creditori As Long
         Dim saldo_banca As Long
@@ -181,20 +181,20 @@ Partial Public Class ricalcolatore
         ' FindLastIndex on "before start" plus one gives the first row on or after the start date.
         ' With no earlier row, -1 + 1 = 0. comparatore.data_confronto is shared state read by the
         ' predicates, so it must be set before each pair of searches.
-        data_altra_banca = m_conto.lista_scalare.FindLastIndex(AddressOf comparatore.ValutaScalarePrecedente) + 1
-        data_altro_credito = m_scalare_complessivo.FindLastIndex(AddressOf comparatore.ValutaScalarePrecedente) + 1
+        indice_banca = m_conto.lista_scalare.FindLastIndex(AddressOf comparatore.ValutaScalarePrecedente) + 1
+        indice_credito = m_scalare_complessivo.FindLastIndex(AddressOf comparatore.ValutaScalarePrecedente) + 1
         comparatore.data_confronto = dati_trimestre.data_fine_solare(ANNO_END, QUARTO_END)
         'trova l'ultima riga che ha la data uguale o antecedente a data_fine
         'da quest'indice scando per data decrescente
-        sostituiti = m_conto.lista_scalare.FindLastIndex(AddressOf comparatore.ValutaScalareNonSuccessiva)
-        sostituiti_creditori = m_scalare_complessivo.FindLastIndex(AddressOf comparatore.ValutaScalareNonSuccessiva)
+        ultimo_indice_banca = m_conto.lista_scalare.FindLastIndex(AddressOf comparatore.ValutaScalareNonSuccessiva)
+        ultimo_indice_credito = m_scalare_complessivo.FindLastIndex(AddressOf comparatore.ValutaScalareNonSuccessiva)
 
         validi = False
 
         primo_banca = True
         primo_credito = True
-        debitori_altra_banca = 0
-        debitori_altro_credito = 0
+        ultimo_saldo_banca = 0
+        ultimo_saldo_credito = 0
         '*******************************************************
         'AGGIUNGE LE RIGHE VALORIZZATE
         '******************************************************
@@ -204,24 +204,24 @@ Partial Public Class ricalcolatore
             ' Merge of two lists by value date, so both lists must be sorted by valuta. When both
             ' sides still have rows, the earlier date is printed. On equal dates both sides share
             ' one row. Each index advances only for the side it printed.
-            If data_altra_banca <= sostituiti And data_altro_credito <= sostituiti_creditori Then
-                If m_conto.lista_scalare(data_altra_banca).valuta <= m_scalare_complessivo(data_altro_credito).valuta Then
+            If indice_banca <= ultimo_indice_banca And indice_credito <= ultimo_indice_credito Then
+                If m_conto.lista_scalare(indice_banca).valuta <= m_scalare_complessivo(indice_credito).valuta Then
                     incluso_scalare_banca = True
                     ' These hold the last saldi printed for each side. A row where only the other
                     ' side has a date repeats that balance, since a balance holds until the next
                     ' date.
-                    debitori_altra_banca = m_conto.lista_scalare(data_altra_banca).saldi
+                    ultimo_saldo_banca = m_conto.lista_scalare(indice_banca).saldi
                 End If
-                If m_conto.lista_scalare(data_altra_banca).valuta >= m_scalare_complessivo(data_altro_credito).valuta Then
+                If m_conto.lista_scalare(indice_banca).valuta >= m_scalare_complessivo(indice_credito).valuta Then
                     incluso_scalare_credito = True
-                    debitori_altro_credito = m_scalare_complessivo(data_altro_credito).saldi
+                    ultimo_saldo_credito = m_scalare_complessivo(indice_credito).saldi
                 End If
-            ElseIf data_altra_banca <= sostituiti Then
+            ElseIf indice_banca <= ultimo_indice_banca Then
                 incluso_scalare_banca = True
-                debitori_altra_banca = m_conto.lista_scalare(data_altra_banca).saldi
-            ElseIf data_altro_credito <= sostituiti_creditori Then
+                ultimo_saldo_banca = m_conto.lista_scalare(indice_banca).saldi
+            ElseIf indice_credito <= ultimo_indice_credito Then
                 incluso_scalare_credito = True
-                debitori_altro_credito = m_scalare_complessivo(data_altro_credito).saldi
+                ultimo_saldo_credito = m_scalare_complessivo(indice_credito).saldi
             End If
             If incluso_scalare_banca Or incluso_scalare_credito Then
                 validi = True
@@ -231,7 +231,7 @@ Partial Public Class ricalcolatore
                 If incluso_scalare_banca = True Then
                     primo_banca = False
                     If l_tipo_valuta = VALUTA_EURO Then
-                        rateo = m_conto.lista_scalare(data_altra_banca)
+                        rateo = m_conto.lista_scalare(indice_banca)
                         debitori = rateo.debitori
                         creditori = rateo.creditori
                     Else
@@ -239,7 +239,7 @@ Partial Public Class ricalcolatore
                         ' list unchanged. The euro branch reads the row directly because nothing
                         ' there alters it. debitori and creditori are read before the clone is
                         ' converted and are then converted on their own.
-                        rateo = m_conto.lista_scalare(data_altra_banca).Clone()
+                        rateo = m_conto.lista_scalare(indice_banca).Clone()
                         debitori = rateo.debitori
                         creditori = rateo.creditori
                         riga_scalare.Converti_Euro2Lira(rateo)
@@ -254,13 +254,13 @@ Partial Public Class ricalcolatore
                     Scrivi_cella(rateo.nota, tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                     Scrivi_cella("", tipo_formato.testo, DataGridViewContentAlignment.NotSet)
                     'passo al successivo
-                    data_altra_banca = data_altra_banca + 1
+                    indice_banca = indice_banca + 1
                 Else
                     ' The bank has no entry for this date, so the date cell stays blank and its
                     ' last balance is carried. Before the first bank row nothing is written and
                     ' that side stays empty.
                     If primo_banca = False Then
-                        saldo_banca = debitori_altra_banca
+                        saldo_banca = ultimo_saldo_banca
                         ' The carried balance is kept in euro and converted only for display.
                         If l_tipo_valuta = VALUTA_LIRE Then
                             riga_valori_competenza.Converti_Euro2Lira(saldo_banca)
@@ -275,11 +275,11 @@ Partial Public Class ricalcolatore
                 If incluso_scalare_credito = True Then
                     primo_credito = False
                     If l_tipo_valuta = VALUTA_EURO Then
-                        rateo = m_scalare_complessivo(data_altro_credito)
+                        rateo = m_scalare_complessivo(indice_credito)
                         debitori = rateo.debitori
                         creditori = rateo.creditori
                     Else
-                        rateo = m_scalare_complessivo(data_altro_credito).Clone()
+                        rateo = m_scalare_complessivo(indice_credito).Clone()
                         debitori = rateo.debitori
                         creditori = rateo.creditori
                         riga_scalare.Converti_Euro2Lira(rateo)
@@ -293,10 +293,10 @@ Partial Public Class ricalcolatore
                     Scrivi_cella(creditori, tipo_formato.numeri, DataGridViewContentAlignment.MiddleRight)
                     Scrivi_cella(rateo.nota, tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                     'passo al successivo
-                    data_altro_credito = data_altro_credito + 1
+                    indice_credito = indice_credito + 1
                 Else
                     If primo_credito = False Then
-                        saldo_credito = debitori_altro_credito
+                        saldo_credito = ultimo_saldo_credito
                         If l_tipo_valuta = VALUTA_LIRE Then
                             riga_valori_competenza.Converti_Euro2Lira(saldo_credito)
                         End If
@@ -314,8 +314,8 @@ Partial Public Class ricalcolatore
                     ' Example: bank 1000 and recalculated 1050 give 50 and a ratio of 0.05. Bank 0
                     ' with recalculated 10 gives a ratio far above 1, printed as ">100". Both 0
                     ' print "0".
-                    differenziale = debitori_altro_credito - debitori_altra_banca
-                    primo_differenziale = debitori_altra_banca
+                    differenziale = ultimo_saldo_credito - ultimo_saldo_banca
+                    primo_differenziale = ultimo_saldo_banca
                     If l_tipo_valuta = VALUTA_LIRE Then
                         riga_valori_competenza.Converti_Euro2Lira(differenziale)
                         riga_valori_competenza.Converti_Euro2Lira(primo_differenziale)
@@ -338,10 +338,10 @@ Partial Public Class ricalcolatore
         Loop
         'condizione banca
         'la riga viene aggiunta se ci sono postergati
-        incluso_scalare_banca = (sostituiti = m_conto.lista_scalare.Count - 1) And (m_conto.postergati_scalare <> 0)
+        incluso_scalare_banca = (ultimo_indice_banca = m_conto.lista_scalare.Count - 1) And (m_conto.postergati_scalare <> 0)
         'condizione credito
         'la riga viene aggiunta se ci sono postergati
-        incluso_scalare_credito = (sostituiti_creditori = m_scalare_complessivo.Count - 1) And (m_postergati_complessivi <> 0)
+        incluso_scalare_credito = (ultimo_indice_credito = m_scalare_complessivo.Count - 1) And (m_postergati_complessivi <> 0)
         'aggiunta riga che riporta il postergato
         differenziale = 0
         If incluso_scalare_banca = True Or incluso_scalare_credito = True Then
