@@ -360,9 +360,7 @@ Partial Public Class Form_banca_usura
             If tipo_caricamento_competenze_currval = tipo_caricamento_competenze_usura.ricalcolo_modificato Then
                 tipo_caricamento_competenze_currval = tipo_caricamento_competenze_usura.ricalcolo
                 caricamento_competenze_ComboBox.SelectedIndex = CInt(tipo_caricamento_competenze_currval)
-                Dim toup As ComboBox = caricamento_competenze_ComboBox
-                gestore_usura_datagrid.tipo_caricamento_competenze_rimuovi_item_manuali(toup)
-                caricamento_competenze_ComboBox = toup
+                gestore_usura_datagrid.tipo_caricamento_competenze_rimuovi_item_manuali(caricamento_competenze_ComboBox)
             End If
             ' Only grids whose source is the recalculation are refreshed. Grids showing bank
             ' figures keep their current data.
@@ -397,9 +395,7 @@ Partial Public Class Form_banca_usura
             If tipo_caricamento_numeri_currval = tipo_caricamento_numeri_usura.ricalcolo_modificato Then
                 tipo_caricamento_numeri_currval = tipo_caricamento_numeri_usura.ricalcolo
                 caricamento_numeri_ComboBox.SelectedIndex = CInt(tipo_caricamento_numeri_currval)
-                Dim toup As ComboBox = caricamento_numeri_ComboBox
-                gestore_usura_datagrid.tipo_caricamento_numeri_rimuovi_item_manuali(toup)
-                caricamento_numeri_ComboBox = toup
+                gestore_usura_datagrid.tipo_caricamento_numeri_rimuovi_item_manuali(caricamento_numeri_ComboBox)
             End If
             m_gestore_usura1int.Aggiorna_Griglia_Numeri( _
                 m_numeri_trimestrali(tipo_caricamento_numeri_currval))
@@ -472,9 +468,7 @@ Partial Public Class Form_banca_usura
                 ' The combo is switched to the bank source only after the grids already hold that
                 ' data, and its manual entries are removed.
                 caricamento_competenze_ComboBox.SelectedIndex = CInt(tipo_caricamento_competenze_currval)
-                Dim toup As ComboBox = caricamento_competenze_ComboBox
-                gestore_usura_datagrid.tipo_caricamento_competenze_rimuovi_item_manuali(toup)
-                caricamento_competenze_ComboBox = toup
+                gestore_usura_datagrid.tipo_caricamento_competenze_rimuovi_item_manuali(caricamento_competenze_ComboBox)
             End If
 
             If tipo_caricamento_numeri_currval = tipo_caricamento_numeri_usura.ricalcolo OrElse _
@@ -505,9 +499,7 @@ Partial Public Class Form_banca_usura
                     m_numeri_trimestrali(tipo_caricamento_numeri_currval))
                 TabControl.Show()
                 caricamento_numeri_ComboBox.SelectedIndex = CInt(tipo_caricamento_numeri_currval)
-                Dim toup As ComboBox = caricamento_numeri_ComboBox
-                gestore_usura_datagrid.tipo_caricamento_numeri_rimuovi_item_manuali(toup)
-                caricamento_numeri_ComboBox = toup
+                gestore_usura_datagrid.tipo_caricamento_numeri_rimuovi_item_manuali(caricamento_numeri_ComboBox)
             End If
 
             ' The wait cursor is lifted only for the message and then re-enabled, because callers

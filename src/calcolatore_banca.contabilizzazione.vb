@@ -582,7 +582,7 @@ Partial Public Class calcolatore_banca
                     If (saldo_temp = 0) Then Exit Do
                     ' Balance above the highest limit of this decorrenza moves to the rows of
                     ' the previous decorrenza, starting again from a lower bound of zero.
-                    saldo_temp = saldo_temp - CType(limite_inf, Int64)
+                    saldo_temp = saldo_temp - limite_inf
 
                     'controlla se esistono ulteriori quote precedenti alla prima data considerata
                     ultimo_costo = indice_costo_inf - 1

@@ -13,7 +13,7 @@ Partial Public Class calcolatore_banca
         If tipo_valuta = VALUTA_LIRE Then
             ' For tipo_valuta 0 the header reads "NUMERI DEBITORI / 1000"; any other value omits
             ' the divisor.
-            num_debit = "NUMERI DEBITORI / " & (1000L).ToString
+            num_debit = "NUMERI DEBITORI / 1000"
         Else
             num_debit = "NUMERI DEBITORI"
         End If
@@ -33,7 +33,7 @@ Partial Public Class calcolatore_banca
         If tipo_valuta = VALUTA_LIRE Then
             ' For tipo_valuta 0 the header reads "NUMERI CREDITORI / 1000"; any other value omits
             ' the divisor.
-            num_cred = "NUMERI CREDITORI / " & (1000L).ToString
+            num_cred = "NUMERI CREDITORI / 1000"
         Else
             num_cred = "NUMERI CREDITORI"
         End If

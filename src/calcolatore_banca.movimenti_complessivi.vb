@@ -75,7 +75,7 @@ Partial Public Class calcolatore_banca : Implements IDisposable
         Dim lunghezza As Integer = 14
         ' Layout of 14 columns: 0-6 bank movement with rettifica, 7 narrow spacer, 8-13 calculated
         ' movement, which has no rettifica column.
-        For i As Integer = 0 To CInt(lunghezza - 1)
+        For i As Integer = 0 To lunghezza - 1
             ' aggiunge una colonna
             Dim c_new_Column As New DataGridViewTextBoxColumn()
             ' proprietà delle colonne

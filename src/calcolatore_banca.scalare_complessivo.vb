@@ -138,8 +138,8 @@ Partial Public Class calcolatore_banca
         Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)      ' giorni
         ' The "/ 1000" header appears only when the currency type is 0.
         If l_tipo_valuta = VALUTA_LIRE Then
-            Scrivi_cella("NUMERI DEBITORI / " & CLng(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' debitori
-            Scrivi_cella("NUMERI CREDITORI / " & CLng(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)   ' creditori
+            Scrivi_cella("NUMERI DEBITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' debitori
+            Scrivi_cella("NUMERI CREDITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)   ' creditori
         Else
             Scrivi_cella("NUMERI DEBITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' debitori
             Scrivi_cella("NUMERI CREDITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)   ' creditori
@@ -151,8 +151,8 @@ Partial Public Class calcolatore_banca
         Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' saldi
         Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)      ' giorni
         If l_tipo_valuta = VALUTA_LIRE Then
-            Scrivi_cella("NUMERI DEBITORI / " & CLng(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' debitori
-            Scrivi_cella("NUMERI CREDITORI / " & CLng(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)   ' creditori
+            Scrivi_cella("NUMERI DEBITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' debitori
+            Scrivi_cella("NUMERI CREDITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)   ' creditori
         Else
             Scrivi_cella("NUMERI DEBITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)    ' debitori
             Scrivi_cella("NUMERI CREDITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)   ' creditori

@@ -124,8 +124,8 @@ Partial Public Class calcolatore_banca
             Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             ' With display type 0 the numeri columns are labelled as divided by 1000.
             If l_tipo_valuta = VALUTA_LIRE Then
-                Scrivi_cella("NUMERI DEBITORI / " & 1000L.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
-                Scrivi_cella("NUMERI CREDITORI / " & 1000L.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+                Scrivi_cella("NUMERI DEBITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+                Scrivi_cella("NUMERI CREDITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Else
                 Scrivi_cella("NUMERI DEBITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 Scrivi_cella("NUMERI CREDITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
@@ -136,8 +136,8 @@ Partial Public Class calcolatore_banca
             Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             If l_tipo_valuta = VALUTA_LIRE Then
-                Scrivi_cella("NUMERI DEBITORI / " & 1000L.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
-                Scrivi_cella("NUMERI CREDITORI / " & 1000L.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+                Scrivi_cella("NUMERI DEBITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+                Scrivi_cella("NUMERI CREDITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Else
                 Scrivi_cella("NUMERI DEBITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 Scrivi_cella("NUMERI CREDITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)

@@ -155,7 +155,7 @@ Partial Public Class calcolatore_banca
                     ' In Lire the label says the numbers are in thousands. The value is
                     ' written as stored.
                     If Me.m_tipo_valuta = tipo_valuta.lira Then
-                        Scrivi_cella("Numeri orfani" & ml_spazio1 & "non liquidati (/" & 1000L.ToString & ")", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
+                        Scrivi_cella("Numeri orfani" & ml_spazio1 & "non liquidati (/1000)", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                     Else
                         Scrivi_cella("Numeri orfani" & ml_spazio1 & "non liquidati", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                     End If
@@ -176,7 +176,7 @@ Partial Public Class calcolatore_banca
                     ' for credit interest.
                     If l_tipo = tipo_competenza.tasso_debito Then
                         If Me.m_tipo_valuta = tipo_valuta.lira Then
-                            Scrivi_cella("Numeri orfani" & ml_spazio2 & "non liquidati (/" & 1000L.ToString & ")", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
+                            Scrivi_cella("Numeri orfani" & ml_spazio2 & "non liquidati (/1000)", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                         Else
                             Scrivi_cella("Numeri orfani" & ml_spazio2 & "non liquidati", tipo_formato.testo, DataGridViewContentAlignment.MiddleRight)
                         End If

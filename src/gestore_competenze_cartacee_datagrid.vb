@@ -782,7 +782,7 @@ L1:
                 ' vnota.
                 line &= CType(Row.HeaderCell.ToolTipText, String) & vbTab
                 ' Rows with every field empty, such as the new row, are not written.
-                If Not String.IsNullOrEmpty(CType(line, String).Trim(vbTab)) Then
+                If Not String.IsNullOrEmpty(line.Trim(vbTab)) Then
                     logFile.WriteLine(line)
                 End If
             Next
@@ -942,7 +942,7 @@ L1:
                     Else
                         data = data_fine_trimestre
                     End If
-                ElseIf Not CalcolaData(Left(CType(line, String), index - 1), data, -1) Then
+                ElseIf Not CalcolaData(Left(line, index - 1), data, -1) Then
                     err_msg = "Riga " & righe_lette.ToString & ": data valuta non valida"
                     If ind_riga > cc_array.GetUpperBound(0) Then
                         GoTo CaricamentoNonRiuscito
@@ -957,14 +957,14 @@ L1:
                         GoTo CaricamentoNonRiuscito
                     End If
                     ' strip data valuta
-                    line = Trim(Right(CType(line, String), Len(CType(line, String)) - index))
+                    line = Trim(Right(line, Len(line) - index))
                     ' Each field is cut off the front of line, including its tab, then Trim
                     ' removes spaces but not tabs. When no tab remains, index is set to Len + 1,
                     ' which marks the last field. An index of 1 means the field is empty, for
                     ' example two tabs in a row.
-                    index = InStr(1, CType(line, String), vbTab, CompareMethod.Text)
+                    index = InStr(1, line, vbTab, CompareMethod.Text)
                     If index < 1 Then
-                        index = Len(CType(line, String)) + 1
+                        index = Len(line) + 1
                     End If
                     If index = 1 Then
                         dare = 0
@@ -973,7 +973,7 @@ L1:
                         ' decimal point and stored unscaled. Any other value takes the decimal
                         ' branch, scaled by 1,000,000.
                         If m_tipo_valuta = VALUTA_LIRE Then
-                            If Int64.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, dare) Then
+                            If Int64.TryParse(Left(line, index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, dare) Then
                                 ' For fixed rows, a parse error jumps to VerificaCompetenza,
                                 ' keeping whatever fields were read so far, and err_msg is not
                                 ' written to the log. Only the CaricamentoNonRiuscito path logs.
@@ -989,7 +989,7 @@ L1:
                             End If
                         Else
                             '
-                            If Double.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, importo) AndAlso importo <= riga_movimenti.MAX_VALUE_EURO Then
+                            If Double.TryParse(Left(line, index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, importo) AndAlso importo <= riga_movimenti.MAX_VALUE_EURO Then
                                 ' The bound keeps the scaled value inside Int64: 9223372036853.775
                                 ' × 1,000,000 = 9223372036853775000, just under Int64.MaxValue.
                                 ' Amounts are stored in millionths. For example, 12.5 becomes
@@ -1008,17 +1008,17 @@ L1:
                             GoTo VerificaCompetenza
                         End If
                     End If
-                    If index <> Len(CType(line, String)) + 1 Then
-                        line = Trim(Right(CType(line, String), Len(CType(line, String)) - index))
-                        index = InStr(1, CType(line, String), vbTab, CompareMethod.Text)
+                    If index <> Len(line) + 1 Then
+                        line = Trim(Right(line, Len(line) - index))
+                        index = InStr(1, line, vbTab, CompareMethod.Text)
                         If index < 1 Then
-                            index = Len(CType(line, String)) + 1
+                            index = Len(line) + 1
                         End If
                         If index = 1 Then
                             avere = 0
                         Else
                             If m_tipo_valuta = VALUTA_LIRE Then
-                                If Int64.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, avere) Then
+                                If Int64.TryParse(Left(line, index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, avere) Then
                                     If avere > riga_movimenti.MAX_VALUE_LIRA Then
                                         err_msg = "Riga " & righe_lette.ToString & ": valore Avere non valido"
                                         If ind_riga > cc_array.GetUpperBound(0) Then GoTo CaricamentoNonRiuscito
@@ -1031,7 +1031,7 @@ L1:
                                 End If
                             Else
                                 '
-                                If Not Double.TryParse(Left(CType(line, String), index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, importo) OrElse importo > riga_movimenti.MAX_VALUE_EURO Then
+                                If Not Double.TryParse(Left(line, index - 1), System.Globalization.NumberStyles.AllowLeadingWhite Or System.Globalization.NumberStyles.AllowTrailingWhite Or System.Globalization.NumberStyles.AllowLeadingSign Or System.Globalization.NumberStyles.AllowDecimalPoint Or System.Globalization.NumberStyles.AllowThousands, STILE_CULTURA, importo) OrElse importo > riga_movimenti.MAX_VALUE_EURO Then
                                     err_msg = "Riga " & righe_lette.ToString & ": valore Avere non valido"
                                     If ind_riga > cc_array.GetUpperBound(0) Then GoTo CaricamentoNonRiuscito
                                     GoTo VerificaCompetenza
@@ -1045,16 +1045,16 @@ L1:
                                 GoTo VerificaCompetenza
                             End If
                         End If
-                        If index <> Len(CType(line, String)) + 1 Then
-                            line = Trim(Right(CType(line, String), Len(CType(line, String)) - index))
-                            index = InStr(1, CType(line, String), vbTab, CompareMethod.Text)
+                        If index <> Len(line) + 1 Then
+                            line = Trim(Right(line, Len(line) - index))
+                            index = InStr(1, line, vbTab, CompareMethod.Text)
                             If index < 1 Then
-                                index = Len(CType(line, String)) + 1
+                                index = Len(line) + 1
                             End If
                             If index = 1 Then
                                 descrizione = tipo_operazione.spese_trimestrali
                             Else
-                                If Not riga_movimenti.tipo_operazione_TryParse(Left(CType(line, String), index - 1), descrizione) Then
+                                If Not riga_movimenti.tipo_operazione_TryParse(Left(line, index - 1), descrizione) Then
                                     err_msg = "Riga " & righe_lette.ToString & ": descrizione operazione non valida"
                                     If ind_riga > cc_array.GetUpperBound(0) Then GoTo CaricamentoNonRiuscito
                                     GoTo VerificaCompetenza
@@ -1062,20 +1062,20 @@ L1:
                             End If
                             ' The fields after descrizione are nota and vnota. Save writes the row
                             ' header tooltip in the vnota position.
-                            If index <> Len(CType(line, String)) + 1 Then
-                                line = Trim(Right(CType(line, String), Len(CType(line, String)) - index))
-                                index = InStr(1, CType(line, String), vbTab, CompareMethod.Text)
+                            If index <> Len(line) + 1 Then
+                                line = Trim(Right(line, Len(line) - index))
+                                index = InStr(1, line, vbTab, CompareMethod.Text)
                                 If index = 0 Then
                                     nota = line
                                     vnota = ""
                                 Else
-                                    nota = Left(CType(line, String), index - 1)
-                                    line = Trim(Right(CType(line, String), Len(CType(line, String)) - index))
-                                    index = InStr(1, CType(line, String), vbTab, CompareMethod.Text)
+                                    nota = Left(line, index - 1)
+                                    line = Trim(Right(line, Len(line) - index))
+                                    index = InStr(1, line, vbTab, CompareMethod.Text)
                                     If index < 1 Then
-                                        index = Len(CType(line, String)) + 1
+                                        index = Len(line) + 1
                                     End If
-                                    vnota = Left(CType(line, String), index - 1)
+                                    vnota = Left(line, index - 1)
                                 End If
                             End If
                         End If

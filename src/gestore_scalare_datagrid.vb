@@ -92,14 +92,14 @@ Public Class gestore_scalare_datagrid
         ' Column 0 is always Data valuta, so > 0 also skips the -100 marker.
         If m_Idebitori > 0 Then
             If m_tipo_valuta = tipo_valuta.lira Then
-                m_scalare_DataGrid.Columns(m_Idebitori).Name = "Debitori / " & (1000L).ToString
+                m_scalare_DataGrid.Columns(m_Idebitori).Name = "Debitori / 1000"
             Else    ' attuali tipo_valuta.euro = 1
                 m_scalare_DataGrid.Columns(m_Idebitori).Name = "Debitori"
             End If
         End If
         If m_Icreditori > 0 Then
             If m_tipo_valuta = tipo_valuta.lira Then
-                m_scalare_DataGrid.Columns(m_Icreditori).Name = "Creditori / " & (1000L).ToString
+                m_scalare_DataGrid.Columns(m_Icreditori).Name = "Creditori / 1000"
             Else    ' attuali tipo_valuta.euro = 1
                 m_scalare_DataGrid.Columns(m_Icreditori).Name = "Creditori"
             End If

@@ -193,7 +193,7 @@ Partial Public Class ricalcolatore
             Dim row_index_inizio_trimestre As Integer = m_row_index
 
             ' The quarter label reads quarter then year, for example "3-1998".
-            Scrivi_cella(quarto_ric.ToString & CStr("-") & anno_ric.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleRight) 'trimestre
+            Scrivi_cella(quarto_ric.ToString & "-" & anno_ric.ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleRight) 'trimestre
 
             Scrivi_cella("", tipo_formato.testo)
             ' Both counters start at the quarter's first row, and each side adds one for every row

@@ -150,8 +150,8 @@ Partial Public Class ricalcolatore
         Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         ' Only in lire mode (0) do the number headers carry "/ 1000".
         If l_tipo_valuta = VALUTA_LIRE Then
-            Scrivi_cella("NUMERI DEBITORI / " & 1000L.ToString(), tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
-            Scrivi_cella("NUMERI CREDITORI / " & 1000L.ToString(), tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+            Scrivi_cella("NUMERI DEBITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+            Scrivi_cella("NUMERI CREDITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Else
             Scrivi_cella("NUMERI DEBITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("NUMERI CREDITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
@@ -163,8 +163,8 @@ Partial Public Class ricalcolatore
         Scrivi_cella("SALDI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         If l_tipo_valuta = VALUTA_LIRE Then
-            Scrivi_cella("NUMERI DEBITORI / " & 1000L.ToString(), tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
-            Scrivi_cella("NUMERI CREDITORI / " & 1000L.ToString(), tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+            Scrivi_cella("NUMERI DEBITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+            Scrivi_cella("NUMERI CREDITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
         Else
             Scrivi_cella("NUMERI DEBITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Scrivi_cella("NUMERI CREDITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)

@@ -140,8 +140,8 @@ Partial Public Class ricalcolatore
             Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             'in lire i numeri sono riportati divisi per 1000
             If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
-                Scrivi_cella("NUMERI DEBITORI / " & CInt(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
-                Scrivi_cella("NUMERI CREDITORI / " & CInt(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+                Scrivi_cella("NUMERI DEBITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+                Scrivi_cella("NUMERI CREDITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Else
                 Scrivi_cella("NUMERI DEBITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 Scrivi_cella("NUMERI CREDITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
@@ -153,8 +153,8 @@ Partial Public Class ricalcolatore
             Scrivi_cella("GIORNI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             'in lire i numeri sono riportati divisi per 1000
             If l_tipo_valuta = VALUTA_LIRE Then ' 0 significa lire
-                Scrivi_cella("NUMERI DEBITORI / " & CInt(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
-                Scrivi_cella("NUMERI CREDITORI / " & CInt(1000).ToString, tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+                Scrivi_cella("NUMERI DEBITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
+                Scrivi_cella("NUMERI CREDITORI / 1000", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
             Else
                 Scrivi_cella("NUMERI DEBITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
                 Scrivi_cella("NUMERI CREDITORI", tipo_formato.testo, DataGridViewContentAlignment.MiddleCenter)
