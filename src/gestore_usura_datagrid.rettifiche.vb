@@ -463,7 +463,7 @@ Partial Public Class gestore_usura_datagrid
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
-            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+            Avvisa_rettifica_non_calcolata(row, ex)
         End Try
     End Sub
 
@@ -584,7 +584,7 @@ Partial Public Class gestore_usura_datagrid
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
-            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+            Avvisa_rettifica_non_calcolata(row, ex)
         End Try
     End Sub
 
@@ -693,7 +693,7 @@ Partial Public Class gestore_usura_datagrid
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
-            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+            Avvisa_rettifica_non_calcolata(row, ex)
         End Try
     End Sub
 
@@ -796,7 +796,7 @@ Partial Public Class gestore_usura_datagrid
             rettifica_spese = 0
             rettifica_CMS = 0
             rettifica_interessi = 0
-            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+            Avvisa_rettifica_non_calcolata(row, ex)
         End Try
     End Sub
 

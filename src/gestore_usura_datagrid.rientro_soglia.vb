@@ -12,6 +12,14 @@ Partial Public Class gestore_usura_datagrid
 #End Region
 
     ''' <summary>
+    ''' Tells the user that the correction of a row could not be computed; the caller then returns
+    ''' zero corrections.
+    ''' </summary>
+    Private Sub Avvisa_rettifica_non_calcolata(ByVal row As Integer, ByVal ex As Exception)
+        MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+    End Sub
+
+    ''' <summary>
     ''' Corrects in a fixed order: non-annualised charges, then fees, then CMS, then interest. Each
     ''' step exits as soon as its remaining room under the threshold is non-negative, and
     ''' corrections are never negative.
@@ -219,7 +227,7 @@ Partial Public Class gestore_usura_datagrid
             rettifica_CMS = 0
             rettifica_interessi = 0
             rettifica_NONannualizzati = 0
-            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+            Avvisa_rettifica_non_calcolata(row, ex)
         End Try
     End Sub
 
@@ -371,7 +379,7 @@ Partial Public Class gestore_usura_datagrid
             rettifica_CMS = 0
             rettifica_interessi = 0
             rettifica_NONannualizzati = 0
-            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+            Avvisa_rettifica_non_calcolata(row, ex)
         End Try
     End Sub
 
@@ -409,7 +417,7 @@ Partial Public Class gestore_usura_datagrid
             rettifica_CMS = 0
             rettifica_interessi = 0
             rettifica_NONannualizzati = 0
-            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+            Avvisa_rettifica_non_calcolata(row, ex)
         End Try
     End Sub
 
@@ -442,7 +450,7 @@ Partial Public Class gestore_usura_datagrid
             rettifica_CMS = 0
             rettifica_interessi = 0
             rettifica_NONannualizzati = 0
-            MsgBox("ATTENZIONE: impossibile calcolare la rettifica per il rientro nella soglia di usura della riga " & (row - m_ROW_OFFSET + 1).ToString & ": " & ex.Message, MsgBoxStyle.Critical, stringhe_messaggi.MSG0x0000)
+            Avvisa_rettifica_non_calcolata(row, ex)
         End Try
     End Sub
 
