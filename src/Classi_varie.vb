@@ -110,7 +110,7 @@ Public Class MyBindingList(Of T)
     ''' Clear and each Add raise ListChanged on the list. The snapshot is emptied afterwards so the
     ''' next sort takes a fresh one.
     ''' </summary>
-    Public Sub RemoveSortCore()
+    Protected Overrides Sub RemoveSortCore()
         If m_IsSorted Then
             Me.Clear()
             For Each item As T In m_OriginalCollection

@@ -255,6 +255,13 @@ Public Class QuarterEntryMonoTests
             Dim saldo As riga_scalare = conto.get_trimestre(2003, 1).lista_scalare.Single()
             Assert.Equal(#1/10/2003#, saldo.valuta)
             Assert.Equal(1000000000L, saldo.saldi)
+            ' Sorted on the balance, the list goes back to the order typed when the sort is taken
+            ' away through its own interface.
+            Dim lista As New MyBindingList(Of riga_scalare) From {saldo, New riga_scalare With {.saldi = 2 * saldo.saldi}}
+            Dim elenco As ComponentModel.IBindingList = lista
+            elenco.ApplySort(ComponentModel.TypeDescriptor.GetProperties(GetType(riga_scalare))("saldi"), ComponentModel.ListSortDirection.Descending)
+            elenco.RemoveSort()
+            Assert.Same(saldo, lista(0))
         End Using
         ' The form's next new quarter would take the entry mode of this one.
         GetType(Form_inser_trimestre).GetField("m_last_trimestre", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
